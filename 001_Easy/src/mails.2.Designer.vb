@@ -1,0 +1,49 @@
+Partial Class mails
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Cm As ContextMenuStrip
+    Friend WithEvents LstKonten As ListBox
+    Friend WithEvents LsvMails As ListView
+    Friend WithEvents WebBrowser1 As WebBrowser
+    Friend WithEvents TimerWarten As Timer
+    Friend WithEvents RtfAn As RichTextBox
+    Friend WithEvents RtfCc As RichTextBox
+    Friend WithEvents RtfBcc As RichTextBox
+    Friend WithEvents RtfBetreff As RichTextBox
+    Friend WithEvents ColDatum As ColumnHeader
+    Friend WithEvents ColBetreff As ColumnHeader
+    Friend WithEvents ColVon As ColumnHeader
+    Friend WithEvents LblProgress As Label
+    Friend WithEvents LSVShadow As ListView
+    Friend WithEvents CmBody As ContextMenuStrip
+    Friend WithEvents CmAnlagen As ContextMenuStrip
+    Friend WithEvents cMBBearbeiten As ContextMenuStrip
+    Friend WithEvents ColAn As ColumnHeader
+    Friend WithEvents LstWichtig As ListBox
+    Friend WithEvents ChkLesBestätigung As CheckBox
+    Friend WithEvents Lsv As ListView
+    Friend WithEvents LsvThemen As ListView
+    Friend WithEvents LblHilfe As Label
+    Friend WithEvents CmHtml As ContextMenuStrip
+    Friend WithEvents CmBlock As ContextMenuStrip
+    Friend WithEvents lsvOrdner As ListView
+    Friend WithEvents CmMailListe As ContextMenuStrip
+    Friend WithEvents LblAnlagen As Label
+    Friend WithEvents BWNotify As System.ComponentModel.BackgroundWorker
+    Friend WithEvents TimernachEDK As Timer
+    Friend WithEvents TimerInDieMail As Timer
+    Friend WithEvents TxtAn As TextBox
+    Friend WithEvents TxtBcc As TextBox
+    Friend WithEvents TxtBetreff As TextBox
+    Friend WithEvents TxtCc As TextBox
+    Friend WithEvents TimerBreak As Timer
+    Friend WithEvents tv As TreeView
+    Friend WithEvents LstImap As ListBox
+    Friend WithEvents CmTv As ContextMenuStrip
+    Friend WithEvents TxtStatus As TextBox
+    Friend WithEvents TimerOnline As Timer
+    Friend WithEvents timerImapStatus As Timer
+    Friend WithEvents TimerImapMailVerschieben As Timer
+    Friend WithEvents CmImapLst As ContextMenuStrip
+    Friend WithEvents LabelVorRichEditNötig As Label
+End Class
