@@ -3,7 +3,6 @@ Imports System.IO
 Partial Public Class DateiEinfügen
     Inherits System.Windows.Forms.Form
 
-    Private Declare Ansi Function GetDriveType Lib "kernel32" Alias "GetDriveTypeA" (ByVal RootDir As String) As Integer
 
     Private Sub TVLW_KeyDown(sender As Object, e As KeyEventArgs) Handles TVLW.KeyDown
 

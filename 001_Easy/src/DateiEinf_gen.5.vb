@@ -7,13 +7,6 @@ Imports System.Threading
 Partial Public Class DateiEinfügen
     Inherits System.Windows.Forms.Form
 
-    <Runtime.InteropServices.DllImport("kernel32.dll", SetLastError:=True, CharSet:=Runtime.InteropServices.CharSet.Auto)>
-    Public Shared Function GetDiskFreeSpaceEx(ByVal lpDirectory As String,
-    ByRef lpFreeBytesAvailable As _ULARGE_INTEGER,
-    ByRef lpTotalNumberOfBytes As _ULARGE_INTEGER,
-    ByRef lpTotalNumberOfFreeBytes As _ULARGE_INTEGER) As Boolean
-    End Function
-
     ''' <summary>
     ''' Holds the 64-bit value that GetDiskFreeSpaceEx writes through each ByRef argument.
     ''' </summary>

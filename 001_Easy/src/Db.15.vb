@@ -3,7 +3,6 @@ Imports System.Threading
 Partial Public Class db
     Inherits System.Windows.Forms.Form
 
-    Dim BgFrequenz As Integer
 
 
     Private Sub ZeigDs(Nummer As Long, Seite As Long)

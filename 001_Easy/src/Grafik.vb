@@ -35,7 +35,7 @@ Public Class grafik
             If Module1.DiaSchau Then
                 ' GDateienMax is treated as the last valid index, not as the count.
                 If AktElement > Module1.GDateienMax Then Return
-                Module1.KopierDatei = Module1.GDateien.Item(AktElement).ToString
+                Module1.KopierDatei = Module1.GDateien(AktElement).ToString
 
             End If
             MyImage = New Bitmap(Module1.KopierDatei)

@@ -10,7 +10,6 @@ Partial Module Module1
     Public Const C2 As String = "\\"
     Public Const Abschnitt As String = "##"
     Public Const Lzz As String = "  "
-    Private Const SteuerzeichenZWA As String = ""
     Public Const a As String = " aktiviert"
 
     Public Const NoGo As String = " Datensatznummer EingabeBox Ergebnis LdD LdDMax Total  Zähler Zähler.hochzählen Zähler.runterzählen "

@@ -31,11 +31,12 @@ Partial Module Module1
     Public Const Braille = "Kurzschriftausgabe"
 
     Public Const cloudAnmeldungNötig = "Du musst Dich zuerst über das Extramenü für den Cloud-dienst anmelden!" & vbNewLine & "Anderenfalls deaktiviere in der Einstellungsverwaltung bei" & vbNewLine & "den Clouddiensten die aktuelle Voreinstellung!"
-    Public Const CloudOrdnerAufHP = "https://files.example/cloud/"
     Public Const C = "\"
     Public Const C6 = Chr(6)
     Public Const C7 = Chr(7)
     Public Const C8 = Chr(8)
+    Public Const vbAck = C6
+    Public Const vbBell = C7
     Public Const C160 As String = ChrW(160)
     Public CopyBreak As Boolean
     Public Const DateienJetztLöschen = "Sollen alle markierten Elemente endgültig gelöscht werden?"
@@ -68,9 +69,6 @@ Partial Module Module1
     Public Const FormatierAbFokuszeileDenBlockC = "Formatiert ab Fokuszeile den Absatz   Alt+F / AltGr+F"
     Public Const FormatC = "Formatiere das Dokument auf "
     Public Const FTon = "Fehlerton.wav"
-    Public Const FtpCloudBN = "ftpuser"
-    Public Const FtpCloudC = "ftp://ftpuser@cloud.files.example/"
-    Public Const FtpCloudPW = "<FTP_PASSWORD>"
     Public Const FtpMcOrdnerC = "ftp://files.example/html/"
 
     Public Const Fünftausend = 5000
@@ -141,8 +139,6 @@ Partial Module Module1
     Public Const NeuenDateinamenEingeben = "   Neuer Dateiname? "
     Public Const NichtGroß = " autom. bl. B. bzw. e.t.a. E.T.A. etc. evtl. gem. ggfl. nr. Nr. usw. vorl. "
     Public Const NotizC = "Notizen  F5"
-    Public Const NoGo = " Datensatznummer EingabeBox Ergebnis LdD LdDMax Total " & _
-        " Zähler Zähler.hochzählen Zähler.runterzählen "
 
     Public Const NummernzeichenFehlt = "Das Texttrennzeichen " & Chr(34) & "##" & Chr(34) & " ist nicht vorhanden!"
 
@@ -204,7 +200,6 @@ Partial Module Module1
         "Dieser Text ist als Information gedacht und kann von Dir nicht geändert werden!" & vbLf & _
         "Änderungen an dieser Datei gehen beim Speichern verloren!"
 
-    Public Const UnflätigeWorte = "ABGEWIXT ARMLEUCHTER ARSCH BEKLOPPT BESCHEUERT BESCHISSEN BLÖDMANN BUMS DRECKSKERL DRECKSACK DRISS FICK FLACHGEIST FOTZE GEIL GROßMAUL HURENSOHN IDIOT MÖSE NUTTE MISTKERL PIMMEL PISSE SCHEIß SCHLAMPE SPASTI VERARSCH VERDAMMT VERFLUCHT VERPISS VERRÜCKT VOLLIDIOT WARMDUSCHER WEICHEI WIXER"
 
     Public Const VAbschnittAnspringenC = "Vorherigen Abschnitt anspringen   Umschalt+F4"
     Public Const VRück = "Verlauf rückwärts   Alt+Pfeillinks"
@@ -217,9 +212,6 @@ Partial Module Module1
 
     Public Const ZehnTausend = 10000
     Public Const ZeilenAnfangsSuche = "Zeilenanfänge durchsuchen"
-    Public Const ZeilenStartC = "• - 1. 2. 3. 4. 5. 6. 7. 8. 9. " & _
-        " a) b c) d) e) f) g) h) ) i) j) " & _
-        "# ## ### #### ##### ###### "
     Public Const ZurücknehmenC = "Zurücknehmen   Strg+Z"
     Public Const ZwAblageLeeren = "Zwischenablage leeren   Alt+Z"
     Public Const ZwAblageIstLeer = "Die Zwischenablage ist leer!"

@@ -26,20 +26,20 @@ Public Class TwainAuswahl
 		LFarbe.SelectedIndex = CInt(Val(Param(3)) - 1)
 
 		LAufl.Items.Clear()
-		For A = 100 To 500 Step 100
+		For A As Integer = 100 To 500 Step 100
 			LAufl.Items.Add("Auflösung " & A.ToString & "  DPI")
 			If Val(Param(0)) = A Then LAufl.SelectedIndex = A \ 100 - 1
 		Next
 		Dim ZS As Integer = -1
 		LHell.Items.Clear()
-		For A = -900 To 900 Step 100
+		For A As Integer = -900 To 900 Step 100
 			ZS += 1
 			LHell.Items.Add("Helligkeit " & A.ToString & "   ")
 			If Val(Param(1)) = A Then LHell.SelectedIndex = ZS
 		Next
 		ZS = -1
 		LKontrast.Items.Clear()
-		For A = -900 To 900 Step 100
+		For A As Integer = -900 To 900 Step 100
 			ZS += 1
 			LKontrast.Items.Add("Kontrast " & A.ToString & "   ")
 			If Val(Param(2)) = A Then LKontrast.SelectedIndex = ZS

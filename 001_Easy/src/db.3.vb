@@ -6,11 +6,7 @@ Partial Public Class db
 
 #Region "Dim"
 
-    Private fName As Array, P As String(), Db As String(), Abfeld As Integer, ImFeldLänge As Integer,
-        ImFeldStart As Integer
-    Private bs As Integer,
-        F4Gedrückt As Boolean,
-        Geändert As Boolean
+    Private fName As Array
     Private Const ZaF As String = "Überblick aller Feiertage"
 
     Const DTZeigenC As String = "Dauertermine zeigen"

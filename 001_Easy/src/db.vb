@@ -44,6 +44,7 @@ Partial Public Class db
     Friend WithEvents BGMailCancel As Button
     Friend WithEvents BGMailProgressbar As Label
 
+    Private Const BEL = Chr(7), BSP = Chr(8), wahr = True, nein = False
     Dim blSuccess As Boolean
     Dim result As Boolean
     ''' <summary>
@@ -237,14 +238,12 @@ Partial Public Class db
     ''' one list has to be changed in the other as well. The outer blanks keep every entry enclosed
     ''' in spaces, as in Klaviertöne.
     ''' </summary>
-    Private Const MindestensZweiWorte = " Do CaseElse EinzelschrittBeginn EinzelschrittEnde else End EndIf EndSelect EndSub ExitFor ExitLoop ExitSub FeldinhalteÄndern IgnoriereDieNummernzeichenZeilen Jaws6PunkteCursor Jaws78PunkteCursor JawsSpracheAusschaltenJawsSpracheEinschalten Konvert.Alle.Felder.Linksbündig Konvert.Datensatz.Groß Konvert.Datensatz.Klein Loop Next ProgrammierlaufAbbrechen Pause PlayFehlerton PlayKontrollton PrxZeileAusschalten PrxZeileEinschalten PlayWarnton Stop Suche_freie_MGNR Zähler.hochzählen Zähler.runterzählen  Pa PaDreiklang Pais Pc PcDreiklang PcDreiklangHoch PcHoch Pcis Pd PdDreiklang Pdis Pe PeDreiklang Pf PfDreiklang Pfis Pg PgDreiklang Pgis Ph PhDreiklang PTusch PTusch1 PTusch2 PTusch3 "
 
     Private AfüAktiv As Boolean
     Private AlleFeldinhalteLöschen As Boolean
     Private Analyse As Boolean
     Private AnhängenAnDatei As Boolean
     Private BefehleFelderVariablenSammeln As Boolean                                'Felder und Variablen werden in Activate.Befehle gesammelt.
-    Private BgFrequenz As Integer
     Private BitteEinfügen As Boolean
     Private BsFelder As Array                                                       'gibt den Bildschirm mit allen Felder und Variablen in der Reihnefolge des Bildschirms aus.
 

@@ -7,14 +7,6 @@ Imports OpenPop.Mime
 Partial Public Class mails
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Renaming is blocked when this text contains the node text, ignoring case, so any folder name
-    ''' that occurs anywhere in it is refused, not only whole names.
-    ''' </summary>
-    Const ImapGesperrteOrdner As String = "Ordner für den Posteingang (Inbox)" & vbCrLf _
-        & "Ordner für Deine Entwürfe (DRAFTS)" & vbCrLf _
-        & "Ordner für die gelöschten Mails (Papierkorb, Trash, Deleted Messages)" & vbCrLf _
-        & "Ordner für deine gesendeten Mails (GesendeteMails, Sent, Gesendete Objekte"
 
     ''' <summary>
     ''' Lists the *.imap account files in PpMKonten by file name. With no account, the form closes

@@ -205,7 +205,7 @@ Doppelt:
             Using client As New ImapClient(mPop, iPort, mBenutzername, mPasswort, AuthMethod.Auto, True)
                 Prompt = ""
                 IstOkay = False
-                For a = 0 To AnlListe.Count - 1
+                For a As Integer = 0 To AnlListe.Count - 1
                     Xk()
                     AnlagenName = AnlListe(a).Name
                     AnlagenName = AnlagenName.Replace(":", ".")

@@ -187,7 +187,7 @@ lm:             EingabeES = EingabeES.Replace(vbCrLf & vbCrLf & vbCrLf, vbCrLf &
                 Dim x As String = Von.Substring(Von.IndexOf("@"))
                 x = x.Substring(0, x.IndexOf(">"))
                 Prompt = "Mails der Domäne " & x & " immer ungelesen löschen?"
-                Dim msgB As MsgBoxStyle = MessageBoxButtons.YesNo
+                Dim msgB As MessageBoxButtons = MessageBoxButtons.YesNo
                 Dim antwort As MsgBoxResult = MessageBox.Show(Prompt, "Abfrage", msgB)
                 If antwort = DialogResult.Yes Then
                     ' Appends the domain with a line feed, so the file holds one domain per line.

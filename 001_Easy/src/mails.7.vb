@@ -7,14 +7,6 @@ Imports System.ComponentModel
 Partial Public Class mails
     Inherits System.Windows.Forms.Form
 
-    Private Const hTextBody As String = "Drücke TAB zur rückkehr in die Mailliste" & vbCrLf &
-            "Die Kontext-Taste zur Auswahl weiterer Funktionen!"
-
-    Private KeineAdressenWahl As Boolean
-
-    Private KommeVonThemenWahl As Boolean
-
-    Private LBImmerOhneAnlagen As Boolean
 
     ''' <summary>
     ''' Rebuilds the mail list from Messages, reading the file name of each mail from LSVShadow at

@@ -1,8 +1,6 @@
 Partial Public Class mails
     Inherits System.Windows.Forms.Form
 
-    Private KommeVonF3 As Boolean
-    Private WartenAufLeertastendruck As Boolean
 
     ''' <summary>
     ''' Passennoch and Rr are reset on every key, so the space handling in KeyPress starts without

@@ -4,23 +4,6 @@ Imports System.Net.Mail
 Partial Public Class mails
     Inherits System.Windows.Forms.Form
 
-    Const hTextWeb As String = "Drücke ESCAPE, um zur Mailliste zurück zu kehren." & vbCrLf &
-      "Drücke die Kontexttaste für weitere Funktionen!"
-    Dim AktPfad$
-    Dim AmiDatum$
-    Dim B$
-    Dim BetreffFürDm$
-    Dim Kopfdaten$
-    Dim LBAnf$
-    Dim LsvMailIndex%
-    Dim MsgIdDerAngekommenenMail$
-    Dim RefString$
-
-    Dim SendeDatum$
-    Dim Von$
-
-    Dim ImapGesendetOrdner$
-    Dim ImapKonto$
 
     Private Sub SendeMail()
         ' Falls gerade noch eine mail von popeasy abgeholt wird - 29.5.17

@@ -52,7 +52,7 @@ Partial Public Class mails
     ''' no trailing CrLf, so the blank line that ends a MIME header is not part of this constant. It
     ''' declares UTF-8 with 8bit transfer, so the body text must not be re-encoded.
     ''' </summary>
-    Private Const GesendetesFormat As String = "Content-Type: text/plain;" & C.Tab & "charset=utf-8" & C.CrLf & "Content-Transfer-Encoding: 8bit" & C.CrLf & "MIME-Version: 1.0"
+    Private Const GesendetesFormat As String = "Content-Type: text/plain;" & vbTab & "charset=utf-8" & vbCrLf & "Content-Transfer-Encoding: 8bit" & vbCrLf & "MIME-Version: 1.0"
     Private Const GrößerRaus As String = "Größerzeichen am Zeilenanfang entfernen"
     ''' <summary>
     ''' These header labels are all padded to 13 characters, so the values after them line up in one
@@ -63,11 +63,11 @@ Partial Public Class mails
     Private Const HAntworten As String = "Antwort an:  "
     Private Const HBCC As String = "BCC:         "
     Private Const HCC As String = "CC:          "
-    Private Const hTextBody As String = "Drücke TAB zur rückkehr in die Mailliste" & C.CrLf & "Die Kontext-Taste zur Auswahl weiterer Funktionen!"
-    Private Const hTextMailliste As String = "Mail Lesen=TAB," & C.CrLf & "Themen- oder Ordneransicht=Pfeillinks!" & C.CrLf & "Mail löschen=Entf.Mail."
-    Private Const hTextThemenliste As String = "Drücke Pfeilrechts für die Mails zu diesem Thema," & C.CrLf & "Ordneransicht=Pfeillinks - Thema löschen=Entf.!"
-    Private Const hTextOrdnerebene As String = "Mail- oder Themenliste=Pfeilrechts" & C.CrLf & "Mailabruf=F9 - NeueMail=Strg+M"
-    Private Const hTextWeb As String = "Drücke ESCAPE, um zur Mailliste zurück zu kehren." & C.CrLf & "Drücke die Kontexttaste für weitere Funktionen!"
+    Private Const hTextBody As String = "Drücke TAB zur rückkehr in die Mailliste" & vbCrLf & "Die Kontext-Taste zur Auswahl weiterer Funktionen!"
+    Private Const hTextMailliste As String = "Mail Lesen=TAB," & vbCrLf & "Themen- oder Ordneransicht=Pfeillinks!" & vbCrLf & "Mail löschen=Entf.Mail."
+    Private Const hTextThemenliste As String = "Drücke Pfeilrechts für die Mails zu diesem Thema," & vbCrLf & "Ordneransicht=Pfeillinks - Thema löschen=Entf.!"
+    Private Const hTextOrdnerebene As String = "Mail- oder Themenliste=Pfeilrechts" & vbCrLf & "Mailabruf=F9 - NeueMail=Strg+M"
+    Private Const hTextWeb As String = "Drücke ESCAPE, um zur Mailliste zurück zu kehren." & vbCrLf & "Drücke die Kontexttaste für weitere Funktionen!"
     Private Const iHthmNichtVerfügbarC As String = "In HTML Mails nicht verfügbar!"
     Private Const JüngsteMail As String = "Jüngste Mail   End"
     Private Const KeinBetreffC As String = "kein Betreff"
@@ -84,7 +84,7 @@ Partial Public Class mails
     Private Const RegelnAnwenden As String = "A Regeln anwenden"
     Private Const RWA As String = "Die Regeln werden jetzt angewendet"
     Private Const SolltenLinksNichtGehnC As String = "Sollten vorhandene Links nicht funktionieren"
-    Private Const uN As String = "--- Ursprüngliche Nachricht ---" & C.CrLf
+    Private Const uN As String = "--- Ursprüngliche Nachricht ---" & vbCrLf
     Private Const VMP As String = "Verwendetes Mailprogramm: "
     Private Const WähleMailKontenC As String = "Wähle die abzurufenden Mailkonten..."
     Private Const WichtigHoch As String = "Wichtigkeit Hoch"
@@ -224,9 +224,9 @@ Partial Public Class mails
     ''' <summary>
     ''' The four lines are joined with CrLf, so they show as separate lines in a message.
     ''' </summary>
-    Private Const ImapGesperrteOrdner As String = "Ordner für den Posteingang (Inbox)" & C.CrLf &
-                "Ordner für Deine Entwürfe (DRAFTS)" & C.CrLf &
-                "Ordner für die gelöschten Mails (Papierkorb, Trash, Deleted Messages)" & C.CrLf &
+    Private Const ImapGesperrteOrdner As String = "Ordner für den Posteingang (Inbox)" & vbCrLf &
+                "Ordner für Deine Entwürfe (DRAFTS)" & vbCrLf &
+                "Ordner für die gelöschten Mails (Papierkorb, Trash, Deleted Messages)" & vbCrLf &
                 "Ordner für deine gesendeten Mails (GesendeteMails, Sent, Gesendete Objekte"
     ''' <summary>
     ''' The two trailing spaces are part of the value and separate it from text appended after it.

@@ -1,7 +1,6 @@
 Partial Public Class texte
     Inherits System.Windows.Forms.Form
 
-    Private BlockEnde As Integer
 
     Private Sub Abbruch()
         sna.DialogResult = DialogResult.None

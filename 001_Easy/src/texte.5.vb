@@ -3,10 +3,7 @@ Imports System.IO
 Partial Public Class texte
     Inherits System.Windows.Forms.Form
 
-    Const GrafikVorhandenC = "Dieses Dokument enthält eine eingebettete Grafik!" + vbNewLine + "Wechsle bitte mit ""Ktx H"" in den Browser und wiederhole den Ausdruck!" + vbNewLine + "Mit ""Escape"" kommst Du nach dem Druck wieder hier in den Text zurück!"
 
-    Dim Undo$()
-    Dim DateienOhneRsk As String
 
     Private Sub CmB_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles CmB.PreviewKeyDown
         Select Case e.KeyData
@@ -375,7 +372,7 @@ Abbruch:
                 xU = My.Computer.FileSystem.ReadAllText(TxtName, System.Text.Encoding.UTF8)
             End If
             Asc2Windowds(xU)
-            If Prompt <> "" Then Prompt = Prompt.Replace("â€“", "“") : Prompt = Prompt.Replace("â€ž", """")
+            If Prompt <> "" Then Prompt = Prompt.Replace("â€" & ChrW(8220), ChrW(8220)) : Prompt = Prompt.Replace("â€ž", """")
             xU = Prompt
             If xU.Contains(vbFormFeed) Then
                 ' Each form feed becomes a marker line, and the flag records the conversion.

@@ -3,7 +3,6 @@ Imports System.IO
 Partial Public Class texte
     Inherits System.Windows.Forms.Form
 
-	Private BlockString As String
 
     Private Sub MdSpeichern()
         If MdAktiv Then

@@ -1,0 +1,8 @@
+Namespace My
+    ' Start of Easys: the VB application framework opens the Form1 default instance as the main window.
+    Partial Friend Class MyApplication
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.Easy.Form1
+        End Sub
+    End Class
+End Namespace
