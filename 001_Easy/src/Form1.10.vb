@@ -90,10 +90,8 @@ Partial Public Class Form1
             Case Keys.W Or Keys.Shift Or Keys.Control
                 My.Forms.Wissen.Show()
             Case Keys.Down
-                ' When the index plus one equals the number of root nodes, selection jumps to the
-                ' first child of the first root node; the key is not suppressed, so the tree's own
-                ' handling still runs.
-                If tv.SelectedNode.Index + 1 = tv.Nodes.Count Then tv.SelectedNode = tv.Nodes(0).FirstNode
+                ' On the last root node, selection wraps to the first root node.
+                If tv.SelectedNode.Index + 1 = tv.Nodes.Count Then tv.SelectedNode = tv.Nodes(0) : e.SuppressKeyPress = True
             Case Keys.Up
                 If tv.SelectedNode.Index = 0 Then
                     e.SuppressKeyPress = True

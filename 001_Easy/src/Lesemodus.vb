@@ -190,7 +190,7 @@ Public Class Lesemodus
             ' whatever the input used.
             BlockInhalt = BlockInhalt.Replace(vbCr, "")
             BlockInhalt = BlockInhalt.Replace(vbLf, vbCrLf)
-            My.Computer.FileSystem.WriteAllText(TxtName, BlockInhalt, False, System.Text.Encoding.Default)
+            My.Computer.FileSystem.WriteAllText(TxtName, BlockInhalt, False, System.Text.Encoding.GetEncoding(1252))
             Xk()
         End If
     End Sub

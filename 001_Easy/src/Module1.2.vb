@@ -222,7 +222,7 @@ Partial Module Module1
 
     Public KurzHilfeDatei As String = "kurzhilfe.txt"
     Public KurzHilfeString As String = ""
-    Public LautstärkeProgramm As String = System.Environment.SystemDirectory.ToString() + "\sndvol.exe"
+    Public LautstärkeProgramm As String = IO.Path.Combine(System.Environment.SystemDirectory, "sndvol.exe")
 
 
     Public LBAnfordernI As Integer

@@ -249,6 +249,24 @@ NochmalMaxVol:
         Xk()
     End Sub
     Private Sub ÖffneOderDownload(ByVal DLFile As String)
+        Prompt = ""
+        JaNein.DialogResult = DialogResult.None
+        Dim Datei As String = Path.GetFileName(New Uri(DLFile).AbsolutePath)
+        If Path.GetExtension(Datei) = "" Or " .htm .html .php .asp .aspx ".Contains(" " & Path.GetExtension(Datei).ToLower & " ") Then Exit Sub
+        Prompt = Datei & " in den Ordner Downloads herunterladen?"
+        JaNein.ShowDialog()
+        If JaNein.DialogResult = DialogResult.Yes Then
+            Try
+                My.Computer.Network.DownloadFile(DLFile, ppDownloads & Datei, "", "", False, 30000, True)
+                Prompt = Datei & " ist im Ordner Downloads."
+            Catch
+                Prompt = ErrorToString()
+            End Try
+            mld.ShowDialog()
+        Else
+            Process.Start(DLFile)
+            Prompt = "x"
+        End If
     End Sub
     Public Sub OnlinePasswort()
         Dim NeuePW, pwtmp As String

@@ -360,7 +360,7 @@ Public Class MyApps
         Select Case e.KeyData
             Case Keys.Down
                 If (Tv.SelectedNode.Index + 1) = Tv.Nodes.Count Then
-                    Tv.SelectedNode = Tv.Nodes(0).FirstNode
+                    Tv.SelectedNode = Tv.Nodes(0) : e.SuppressKeyPress = True
                 End If
             Case Keys.Up
                 ' Up on the first node jumps to the node named "0", which is the last one. The key

@@ -146,7 +146,7 @@ Public Class notizen
                         ' "a" CR LF "b" CR LF "c".
                         BlockInhalt = BlockInhalt.Replace(vbCr, "")
                         BlockInhalt = BlockInhalt.Replace(vbLf, vbCrLf)
-                        My.Computer.FileSystem.WriteAllText(TxtName, BlockInhalt, False, Encoding.Default)
+                        My.Computer.FileSystem.WriteAllText(TxtName, BlockInhalt, False, Encoding.GetEncoding(1252))
                     End If
 
                     Xk()
@@ -966,7 +966,7 @@ x:
         Dim hatgesprungen As Boolean
         Dim akt As Integer
         If rtf.Text.Contains(vbLf + "##") Then
-            akt = rtf.Find(vbCr + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
+            akt = rtf.Find(vbLf + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
 
             If akt = -1 Then
                 rtf.SelectionStart = 0

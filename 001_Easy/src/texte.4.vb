@@ -226,7 +226,7 @@ L1:
         If EDatei <> "" Then
           ' The file is read with the system ANSI code page first. If replacement characters
           ' appear, it is read again as UTF-7.
-          Dim s As String = File.ReadAllText(EDatei, System.Text.Encoding.Default)
+          Dim s As String = File.ReadAllText(EDatei, System.Text.Encoding.GetEncoding(1252))
           If s.Contains("�") Then s = My.Computer.FileSystem.ReadAllText(EDatei, System.Text.Encoding.UTF7)
           rtf.Text = rtf.Text.Insert(RtfB, s)
           Geändert = True

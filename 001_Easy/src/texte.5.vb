@@ -365,7 +365,7 @@ Abbruch:
             End If
 
             Dim xU As String = ""
-            xU = My.Computer.FileSystem.ReadAllText(TxtName, System.Text.Encoding.Default)
+            xU = My.Computer.FileSystem.ReadAllText(TxtName, System.Text.Encoding.GetEncoding(1252))
             ' These sequences appear when UTF-8 text is read with the ANSI code page. In that
             ' case the file is read again as UTF-8.
             If xU.Contains("Ã¼") Or xU.Contains("Ã–") Or xU.Contains("Ã¤") Or xU.Contains("ÃŸ") Or xU.Contains("Ã¶") Or xU.Contains("Ãœ") Then

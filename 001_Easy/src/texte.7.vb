@@ -23,12 +23,12 @@ Navi:
                     Dim Markiert = rtf.SelectionLength
                     Dim Fundstelle As Integer
                     If Not RückwärtsAktiv Then
-                        ' The marker is prefixed with vbCr, so only matches at a line start count,
-                        ' and a heading on the very first line has no CR before it. Starting after
+                        ' The marker is prefixed with vbLf, so only matches at a line start count,
+                        ' and a heading on the very first line has no line feed before it. Starting after
                         ' the current selection skips the hit that the last press selected.
-                        Fundstelle = rtf.Find(vbCr & NaviSW, rtf.SelectionStart + Markiert, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                        Fundstelle = rtf.Find(vbLf & NaviSW, rtf.SelectionStart + Markiert, rtf.Text.Length, RichTextBoxFinds.MatchCase)
                     Else
-                        Fundstelle = rtf.Find(vbCr & NaviSW, 0, rtf.SelectionStart - Markiert, RichTextBoxFinds.Reverse)
+                        Fundstelle = rtf.Find(vbLf & NaviSW, 0, rtf.SelectionStart - Markiert, RichTextBoxFinds.Reverse)
                     End If
                     If Not Fundstelle = -1 Then
                         rtf.ScrollToCaret()

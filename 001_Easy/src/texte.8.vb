@@ -350,12 +350,8 @@ SchonWied:
                     FM = " " & FM.Substring(FM.LastIndexOf(".")) & " "
                 End If
                 If " .asc .bat .brl .htm .html .php .txt ".Contains(FM) Then
-                    ' The listed types are written with the VB file functions in the system code
-                    ' page; all others go out as UTF-8 with File.WriteAllText.
-                    Dim DateiNr As Integer = FreeFile()
-                    FileOpen(DateiNr, TxtName, OpenMode.Output)
-                    Print(DateiNr, RtfText)
-                    FileClose(DateiNr)
+                    ' The listed types are written in Windows-1252; all others go out as UTF-8.
+                    File.WriteAllText(TxtName, RtfText, System.Text.Encoding.GetEncoding(1252))
                 Else
                     File.WriteAllText(TxtName, RtfText, System.Text.Encoding.UTF8)
                     If TxtName.ToLower.EndsWith(".md") Then MdAktiv = True
@@ -453,7 +449,7 @@ SchonWied:
                 End If
             End If
             If ZeilenAnfangssucheIstAktiv Then
-                If Not EingabeES.StartsWith(vbCr) Then EingabeES = vbCr & EingabeES
+                If Not EingabeES.StartsWith(vbLf) Then EingabeES = vbLf & EingabeES
             End If
             ' A search word with no capitals uses IndexOf from the caret; any capital switches to
             ' Find with MatchCase.

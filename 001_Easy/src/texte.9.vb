@@ -103,7 +103,7 @@ Partial Public Class texte
         If rtf.Text.Contains(vbLf & Identifier) Then
             Do
                 ' Searches backwards from the caret for a line break followed by the identifier.
-                ForeverI = rtf.Find(vbCr & Identifier, 0, rtf.SelectionStart, RichTextBoxFinds.Reverse) 'Position zum Abschnittsbeginn
+                ForeverI = rtf.Find(vbLf & Identifier, 0, rtf.SelectionStart, RichTextBoxFinds.Reverse) 'Position zum Abschnittsbeginn
                 If ForeverI = -1 Then
                     rtf.ScrollToCaret() : rtf.SelectionStart = 0
                     TextEnde = True 'Textanfang erreicht
@@ -274,9 +274,8 @@ Textanfang:
 
     Private Sub Md2HtmlTabellenErkennen()
         Dim Text As String = BlockString
-        ' Splits only on Environment.NewLine, so lines joined by vbLf alone stay one line. Blank
-        ' lines are dropped.
-        Dim Lines As String() = Text.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
+        ' Splits on vbLf, the separator BlockString is joined with. Blank lines are dropped.
+        Dim Lines As String() = Text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Dim sb As New StringBuilder()
         sb.AppendLine("<table border='1'>")
 

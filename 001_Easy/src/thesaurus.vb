@@ -19,7 +19,7 @@ Public Class thesaurus
             ' On a modal form, setting DialogResult closes it; 2 is Cancel and 1 is OK.
             Case RausHier : DialogResult = 2 : Exit Sub
             Case eW : DialogResult = 1 : Exit Sub
-            Case Ne : Synonymzufügen() : Exit Sub
+            Case Ne & Lst.Items(0).ToString : Synonymzufügen() : Exit Sub
             Case eL : LöscheEintrag() : Exit Sub
         End Select
     End Sub
