@@ -12,7 +12,8 @@ MAILUSER=easystest MAILPW=easystest
 HOSTS="updates.example cloud.example cloud.web.example cloud.files.example files.example mail.example"
 # FTP users (name:password) taken from the code; all share one folder, $FTPDIR.
 FTPUSERS=("FTP_USER:FTP_PASSWORD" "ftpuser:<FTP_PASSWORD>" "cloudbenutzer:PASSWORT_PLATZHALTER"
-          "notes:FTP_PASSWORD" "<FTP_USER>:<FTP_PASSWORD>")
+          "notes:FTP_PASSWORD")
+# ("<FTP_USER>" of ListFtpFiles is not possible: vsftpd refuses user names that start with "<".)
 
 stop_all() {
     if [ -f "$FTPPID" ] && kill -0 "$(cat $FTPPID)" 2>/dev/null; then kill "$(cat $FTPPID)"; fi

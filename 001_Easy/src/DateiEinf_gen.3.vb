@@ -177,6 +177,7 @@ Partial Public Class DateiEinfügen
             CmKonv.Items.Add(MP4NachMP3C)
             CmKonv.Items.Add(OpusNachMP3C)
             CmKonv.Items.Add(PdfLesbarkeit)
+            CmKonv.Items.Add(PngNachJpgC)
             CmKonv.Items.Add(PngNachPdfC)
             CmKonv.Items.Add(TifNachJpg)
             CmKonv.Items.Add(TifNachPdf)

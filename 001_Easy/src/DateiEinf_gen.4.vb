@@ -48,8 +48,8 @@ Partial Public Class DateiEinfügen
                     ' A drive entry such as "C:\  " & Chr(7) & "  HD ..." is cut to "C:\", and
                     ' Pfad is reset so the path starts at that root.
                     If str.Length > 2 Then
-                        If str.ToString.Substring(1, 2) = ":\" Then
-                            str = str.ToString.Remove(3)
+                        If str.Contains("  " & Chr(7)) Then
+                            str = str.Remove(str.IndexOf("  " & Chr(7))).Replace("/", "")
                             Pfad = ""
                         End If
                     End If
@@ -100,10 +100,10 @@ Partial Public Class DateiEinfügen
 
 
                     ' Entries with the Chr(7) separator are drive or network rows. For a drive the
-                    ' first three characters ("C:\") are kept; a UNC entry keeps everything before
-                    ' the separator.
+                    ' text before the separator ("C:\"; Linux "/" gives the root "\") is kept; a UNC
+                    ' entry keeps everything before the separator.
                     If OhneDP.Contains("  " + Chr(7) + "  ") Then
-                        Pfad += OhneDP.Remove(3)
+                        Pfad += OhneDP.Remove(OhneDP.IndexOf("  " + Chr(7))).Replace("/", "")
                         If OhneDP.StartsWith("\\") Then
                             Pfad = OhneDP
                             If Pfad.Contains("  " + Chr(7) + "  ") Then Pfad = Pfad.Remove(Pfad.IndexOf("  " + Chr(7) + "  "))
@@ -114,7 +114,7 @@ Partial Public Class DateiEinfügen
                     If Pfad.EndsWith("\") = False Then Pfad += "\"
                     ' Lw keeps the root of the current browse and is set only while it is empty.
                     If Lw = "" Then
-                        Lw = Pfad.Substring(0, 3)
+                        Lw = Pfad.Remove(Pfad.IndexOf("\") + 1)
                         If Pfad.StartsWith("\\") Then Lw = Pfad '18.01.2024
                     End If
                     RichtigerOrdner = ""
@@ -280,7 +280,7 @@ Partial Public Class DateiEinfügen
             For Each JDatei As String In FileIO.FileSystem.GetFiles(AktPfad, FileIO.SearchOption.SearchTopLevelOnly, JokerES)
                 Dim DateiGröße As Long = FileLen(JDatei)
                 GrößeUmrechnen(DateiGröße)
-                Dim DateiName As String = JDatei.Substring(JDatei.LastIndexOf("\") + 1)
+                Dim DateiName As String = IO.Path.GetFileName(JDatei)
                 ' Each row reads "name  Chr(7)  size date". CListe keeps "OADate  name" so it can
                 ' be sorted by last write time.
                 Lsv.Items.Add(DateiName & "  " & Chr(7) & "  " & GrößeEs & " " & File.GetLastWriteTime(JDatei))

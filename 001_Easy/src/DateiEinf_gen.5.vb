@@ -164,8 +164,8 @@ Partial Public Class DateiEinfügen
                     ElseIf RichtigeEndung = ".wav" Then
                         iE = Shell(Chr(34) & "ffmpeg.exe" & Chr(34) & " " & " -i tmp.wav -ab 256k tmp.mp3", vbHide, True, 60000)
                     Else
-                        ' Any other ending is handled as a .vob input.
-                        iE = Shell(Chr(34) & "ffmpeg.exe" & Chr(34) & " " & " -i tmp.vob tmp.mp3", vbHide, True, 60000)
+                        ' Any other ending (.vob, .mov) is read from its own tmp copy.
+                        iE = Shell(Chr(34) & "ffmpeg.exe" & Chr(34) & " " & " -i tmp" & RichtigeEndung & " tmp.mp3", vbHide, True, 60000)
                     End If
 
                     ' Warten, bis die Datei tmp.mp3 erstellt wurde

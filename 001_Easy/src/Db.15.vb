@@ -312,7 +312,7 @@ Partial Public Class db
                         End If
                         mysmtp.Host = mSMTP
                         Dim Mailerstellung As New System.Net.Mail.MailMessage
-                        Mailerstellung.From = New System.Net.Mail.MailAddress(mVorZuname.ToString + " " + mEigeneMailadresse)
+                        Mailerstellung.From = New System.Net.Mail.MailAddress(mEigeneMailadresse, mVorZuname.ToString)
                         Mailerstellung.To.Add(AdressenSchwung(0)) 'Empfängermailadresse
                         Mailerstellung.IsBodyHtml = nein
                         Dim Cl As String = ""

@@ -435,6 +435,7 @@ PLauf:
         RDS.Visible = True
         ' The changed records are shown by reloading through the background worker.
         LadeVonPlatte = True
+        KeineFelderSammeln = True
         BackgroundWorker1.RunWorkerAsync(0)
         Geändert = False
         Prompt = "Der Programmierlauf ist beendet."

@@ -131,7 +131,6 @@ Partial Public Class Form1
     Private ProgIDDatei As String = ""
     Private ProgIDDemo As String = ""
     Private Const Programmliste As String = " convert.exe ds.exe dwmail.exe esupdate.exe rsk.exe scan.exe tesseract.exe "
-    Private Pp As String = Application.StartupPath
     Private PppTesseractDatei1 As String = ""
     Private PppTesseractDatei2 As String = ""
     Private PpTif As String = ""

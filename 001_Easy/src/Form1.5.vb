@@ -149,7 +149,7 @@ Partial Public Class Form1
         If Not System.IO.File.Exists(pppSecurity & KontaktDatei) Then IO.File.Copy(KontaktDB, pppSecurity & KontaktDatei)
         If Not System.IO.File.Exists(terminDatei) Then System.IO.File.WriteAllText(terminDatei, "")
 
-        If System.IO.File.Exists(Ppp & "Thesaurus.txt") Then
+        If System.IO.File.Exists(Ppp & "thesaurus.txt") Then
             If System.IO.File.Exists(ThesaurusDatei) Then
                 ' A smaller installed thesaurus is replaced by the bundled one; otherwise the
                 ' bundled copy is deleted. Either way it is gone from the program folder

@@ -61,9 +61,8 @@ Partial Public Class Form1
            Pp.ToLower = "c:\vs19\easy\bin\x86\debug" Then
             Pp = "c:\es\programmdaten"
         End If
-        ' For example, "c:\es\programmdaten" becomes "c:\es" and then "c:\es\" below. Pp must
-        ' contain a backslash, otherwise Remove throws on index -1.
-        Pp = Pp.Remove(Pp.LastIndexOf("\"))    'Letzten Ordnerteil abschneiden, falls Aufruf aus VB+Ordner z. B c:\vs19\easy\bin\debug
+        ' For example, "c:\es\programmdaten" becomes "c:\es" and then "c:\es\" below.
+        Pp = Pp.Remove(Pp.LastIndexOfAny("\/"))    'Letzten Ordnerteil abschneiden, falls Aufruf aus VB+Ordner z. B c:\vs19\easy\bin\debug
         If Not Pp.EndsWith("\") Then
             Pp &= "\"
         End If
@@ -275,7 +274,7 @@ Partial Public Class Form1
         If Not IO.File.Exists("rsk.exe") Then Tst = "rsk.exe"
         If Not IO.File.Exists("scan.exe") Then Tst = "Scan.exe"
         If Not IO.File.Exists(SpruchDatei) Then Tst = "sdt.exe"
-        If Not IO.File.Exists("Tesseract.exe") Then Tst = "Tesseract.exe"
+        If Not IO.File.Exists("tesseract.exe") Then Tst = "Tesseract.exe"
         If Tst <> "" Then
             Prompt = "Es fehlt die Programmdatei " & Tst & vbLf &
                      "Der Programmstart ist nicht möglich!"

@@ -165,6 +165,11 @@ Partial Public Class Form1
                     VideoDatei = öD
                     video.Show()
 
+                Case ".cda"
+                    DateiEinfügen.Close()
+                    CdPlayer.Close()
+                    CdPlayer.ShowDialog()
+
                 Case ".xml"
 xMl:
                     Xml2Txt(öD)

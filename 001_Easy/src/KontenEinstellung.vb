@@ -147,12 +147,13 @@ Public Class KontenEinstellung
                 Dim ZwA As UInt32 = 0
                 Prompt = ""
                 Dim uids = client.Search(S22.Imap.SearchCondition.All())
-                Dim messages = client.GetMessages(uids)
+                Dim messages = client.GetMessages(uids, False)
                 Prompt = "Die Verbindung zu diesem Imap-Konto ist in Ordnung." & vbNewLine &
                     "Aktuell befinden sich " & messages.Count.ToString & " Nachrichten im Posteingang."
                 mld.ShowDialog()
             End Using
         Catch ex As Exception
+            xf() : MessageBox.Show(ErrorToString(), "Information")
         End Try
 
     End Sub

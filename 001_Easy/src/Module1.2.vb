@@ -315,7 +315,7 @@ Partial Module Module1
     Public PpGsOrdner As String = ""
     Public PppTesseractDatei As String = ""
 
-    Public Pp As String = ""
+    Public Pp As String = Application.StartupPath
     Public PpA As String = ""
     Public PpAAnlagen As String = ""
 

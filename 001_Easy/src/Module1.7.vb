@@ -471,7 +471,7 @@ weiterBefehl:
         rString = " " & rString & " "
         rString = rString.Replace(" . ", " 0 ")
         rString = rString.Trim
-        SindEsZahlen(rString.ToString.Replace(" ", ""))
+        SindEsZahlen(rString.ToString.Replace(" * ", " ").Replace(" / ", " ").Replace(" ", ""))
         If Not ZahlenJa Then Exit Sub
         r = rString.ToString.Split(" ")
         re = r.Length

@@ -94,7 +94,7 @@ Partial Module Module1
                 If FragZur = DialogResult.Yes Then
                     NeueWorteDateiBitteLöschen = True
                     MailenAusFE = True
-                    DruckES = My.Computer.FileSystem.ReadAllText(PpVerschiedenes & "neueworte.txt")
+                    DruckES = My.Computer.FileSystem.ReadAllText(PpVerschiedenes & "NeueWorte.txt")
                     MailAdresseAusDS = "rskworte@editor-hilfe.example"
                     Gießkanne(MailAdresseAusDS)
                 End If

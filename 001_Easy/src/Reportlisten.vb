@@ -127,7 +127,7 @@ Public Class Reportlisten
                 mld.ShowDialog()
             Case Keys.L Or Keys.Shift Or Keys.Control
 
-                Process.Start(LautstärkeProgramm)
+                Try : Process.Start(LautstärkeProgramm) : Catch : End Try
 
             Case Keys.Escape
                 DialogResult = DialogResult.Abort

@@ -17,10 +17,8 @@ Public Class TabellenFelder
     End Sub
     Private Sub LstAlle_KeyPress(sender As Object, e As KeyPressEventArgs) Handles LstAlle.KeyPress
         Select Case Asc(e.KeyChar)
-            ' Setting DialogResult does not run CmdOk_Click, so Enter here appends nothing to
-            ' ssFZeile.
             Case 13
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                CmdOk.PerformClick()
             Case 27
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Case 32
@@ -52,7 +50,7 @@ Public Class TabellenFelder
     Private Sub LstGewählt_KeyPress(sender As Object, e As KeyPressEventArgs) Handles LstGewählt.KeyPress
         Select Case Asc(e.KeyChar)
             Case 13
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                CmdOk.PerformClick()
             Case 27
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Case 32
@@ -132,7 +130,7 @@ Public Class TabellenFelder
                 Prompt = "## Datenbanken Tabellenfelder"
                 mld.ShowDialog()
             Case Keys.Control Or Keys.L Or Keys.Shift
-                System.Diagnostics.Process.Start(LautstärkeProgramm)
+                Try : System.Diagnostics.Process.Start(LautstärkeProgramm) : Catch : End Try
         End Select
     End Sub
     Private Sub Tabellen_Felder_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -262,7 +262,7 @@ EinfügenWirklich:
                 If mld.DialogResult <> DialogResult.None Then mld.Close()
 
             Case Keys.L Or Keys.Control Or Keys.Shift
-                Process.Start(LautstärkeProgramm)
+                Try : Process.Start(LautstärkeProgramm) : Catch : End Try
             Case Keys.F10 Or Keys.Shift, Keys.Apps
                 e.SuppressKeyPress = True
                 CmLst.Show()

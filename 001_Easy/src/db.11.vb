@@ -76,7 +76,7 @@ Partial Public Class db
                 If hMerk = False Then Geändert = False
 
             Case Keys.L Or Keys.Control Or Keys.Shift
-                System.Diagnostics.Process.Start(LautstärkeProgramm)
+                Try : System.Diagnostics.Process.Start(LautstärkeProgramm) : Catch : End Try
 
             Case Keys.E Or Keys.Control
                 e.SuppressKeyPress = True

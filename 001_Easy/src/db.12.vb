@@ -55,7 +55,7 @@ Partial Public Class db
                 RPro.Text = RPro.Text.Remove(RPro.SelectionStart - 1, 1)
                 RPro.SelectionStart = OffsetimDS
             Case Keys.L Or Keys.Shift Or Keys.Control
-                Process.Start(LautstärkeProgramm)
+                Try : Process.Start(LautstärkeProgramm) : Catch : End Try
             Case Keys.M Or Keys.Shift Or Keys.Control
                 e.SuppressKeyPress = True
                 HolFokuswort(RPro.Text, RPro.SelectionStart)

@@ -398,7 +398,7 @@ etikettenRest:
         ' Offensichtlich wird die Funktion Speichern nicht getriggert
         Dim Vornamen As String = ""
         ' The file is overwritten with one line per item; only the item Text is saved.
-        Using writer As New StreamWriter(Ppp & "Vornamen-Anrede.txt")
+        Using writer As New StreamWriter(PpVerschiedenes & "vornamen-anrede.txt")
             For i As Integer = 0 To LSVVorname.Items.Count - 1
                 writer.Write(LSVVorname.Items(i).Text)
                 writer.WriteLine()

@@ -248,7 +248,8 @@ Partial Public Class db
             Next
             Db(R) &= Now.ToString & Chr(7) & Dsn(R).ToString
         Catch
-            MessageBox.Show(ErrorToString() & ":" & FeldErw(i).Length & ":" & i.ToString & vbNewLine & "Bitte melde mir diesen Fehler!", "Information")
+            Dim m As String = ErrorToString() & ":" & FeldErw(i).Length & ":" & i.ToString & vbNewLine & "Bitte melde mir diesen Fehler!"
+            Invoke(Sub() MessageBox.Show(m, "Information"))
         End Try
     End Sub
     Private Sub AlsMailVersenden()

@@ -163,7 +163,7 @@ Partial Public Class db
                 End If
 
             Case "Druckvorschau   Strg+Umschalt+P"
-
+                DruckvorschauSub()
 
             Case "Drucken   Strg+P"
                 AusdruckenDB()
@@ -197,7 +197,7 @@ Partial Public Class db
                 End If
 
             Case pdl
-                AlleBefehle = System.IO.File.ReadAllText(Ppp + "Befehlsliste.txt")
+                AlleBefehle = System.IO.File.ReadAllText(Ppp + "befehlsliste.txt")
                 SupressSound = False
                 Dim n As Integer
                 ' A field name that appears in the command list at a line start followed by a

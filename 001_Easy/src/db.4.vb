@@ -428,6 +428,7 @@ Partial Public Class db
             Case GZNLabel
                 LabelAnspringen()
             Case GZNSub
+                SubAnspringen()
             Case "Hilfe  Strg+Umschalt+H"
                 ' Process.Start with a file path opens it in the program associated with .htm.
                 Process.Start(Ppp & "index.htm")

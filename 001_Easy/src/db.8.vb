@@ -555,10 +555,6 @@ lk:                         Continue For
                                 GoTo fehler
                             End If
 
-                            ' End terminates the whole application at once. The .prx was
-                            ' deleted at the start, so none is left.
-                            If Linie(Z).ToString.Contains("TasteEnter") Then End 'Programm wird beendet
-
                             ' The left side of the comparison must be a field, variable or
                             ' command; the right side is not checked.
                             GibtEsFeldVariableBefehl(TA(1).ToString)

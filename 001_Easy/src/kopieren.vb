@@ -54,7 +54,7 @@ Public Class kopieren
 
 
 #Disable Warning IDE1006 ' Benennungsstile
-    Private Function TimeConsumingOperation(ByVal bw As System.ComponentModel.BackgroundWorker, ByVal sleepPeriod As Integer) As Integer
+    Friend Function TimeConsumingOperation(ByVal bw As System.ComponentModel.BackgroundWorker, ByVal sleepPeriod As Integer) As Integer
 #Enable Warning IDE1006 ' Benennungsstile
 
 
@@ -302,7 +302,7 @@ enr:
                                         CountES += 1
                                     Else
                                         If BitteRunterladen Then
-                                            My.Computer.Network.DownloadFile((EingabeES & dat.ToString), ppDownloads & dat.ToString, "<user>", "<password>", False, 30000, True)
+                                            My.Computer.Network.DownloadFile((EingabeES & dat.ToString), ppDownloads & dat.ToString, FtpCloudBN, FtpCloudPW, False, 30000, True)
                                             CountES += 1
                                         Else
                                             If BitteHochladen Then
@@ -315,7 +315,7 @@ Mächtig:
                                                     ' the upload and for the log line of name, size and
                                                     ' write time.
                                                     ListenName = ListenName.Replace(" ", "_")
-                                                    My.Computer.Network.UploadFile(dat, (EingabeES & ListenName), "<user>", "<password>")
+                                                    My.Computer.Network.UploadFile(dat, (EingabeES & ListenName), FtpCloudBN, FtpCloudPW)
                                                     ErfolgreicherMcUpload &= ListenName & "  " & FileSystem.FileLen(dat) & "  " & FileIO.FileSystem.GetFileInfo(dat).LastWriteTime & vbNewLine
                                                 End If
                                             Else

@@ -345,7 +345,7 @@ Endtry:
                 NeueMailSchreiben()
             Case Keys.F2
                 e.SuppressKeyPress = True
-                SvrOrdnerUmbenennen()
+                SvrOrdnerUmbenennen() : SvrErstelleBaumansicht()
                 Exit Sub
             Case Keys.Apps, Keys.F10 + Keys.Shift 'Menüspruch
                 e.SuppressKeyPress = True

@@ -230,9 +230,9 @@ Doppelt:
                     ' Message lI is requested from the server once for the size and again for the
                     ' bytes, for each attachment. A zero-length attachment gives an empty array
                     ' and an empty file.
-                    Dim attSize As UInt32 = client.GetMessage(lI, True).Attachments(a).ContentStream.Length
+                    Dim attSize As UInt32 = client.GetMessage(lI, True, ImapOrdnerEasy).Attachments(a).ContentStream.Length
                     Dim ByteArray(CInt(attSize) - 1) As Byte
-                    client.GetMessage(lI, True).Attachments(a).ContentStream.Read(ByteArray, 0, attSize)
+                    client.GetMessage(lI, True, ImapOrdnerEasy).Attachments(a).ContentStream.Read(ByteArray, 0, attSize)
                     My.Computer.FileSystem.WriteAllBytes(PpAAnlagen & AnlagenName, ByteArray, False)
                 Next
             End Using

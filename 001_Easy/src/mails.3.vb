@@ -202,21 +202,21 @@ Partial Public Class mails
             Case cmBodySendeMailFremd
                 SendeMailÜberFremdMailer()
 
-            Case "1. Textmarke Strg+Umschalt; Setzen mit Strg+1"
+            Case "1. Marke Strg+Umschalt+1 - Setzen mit Strg+1"
                 RtfBody.SelectionStart = Tm(1) : Xk()
-            Case "2. Textmarke Strg+Umschalt; Setzen mit Strg+2"
+            Case "2. Marke Strg+Umschalt+2 - Setzen mit Strg+2"
                 RtfBody.SelectionStart = Tm(2) : Xk()
-            Case "3. Textmarke Strg+Umschalt; Setzen mit Strg+3"
+            Case "3. Marke Strg+Umschalt+3 - Setzen mit Strg+3"
                 RtfBody.SelectionStart = Tm(3) : Xk()
-            Case "4. Textmarke Strg+Umschalt; Setzen mit Strg+4"
+            Case "4. Marke Strg+Umschalt+4 - Setzen mit Strg+4"
                 RtfBody.SelectionStart = Tm(4) : Xk()
-            Case "5. Textmarke Strg+Umschalt; Setzen mit Strg+5"
+            Case "5. Marke Strg+Umschalt+5 - Setzen mit Strg+5"
                 RtfBody.SelectionStart = Tm(5) : Xk()
-            Case "6. Textmarke Strg+Umschalt; Setzen mit Strg+6"
+            Case "6. Marke Strg+Umschalt+6 - Setzen mit Strg+6"
                 RtfBody.SelectionStart = Tm(6) : Xk()
-            Case "7. Textmarke Strg+Umschalt; Setzen mit Strg+7"
+            Case "7. Marke Strg+Umschalt+7 - Setzen mit Strg+7"
                 RtfBody.SelectionStart = Tm(7) : Xk()
-            Case "8. Textmarke Strg+Umschalt; Setzen mit Strg+8"
+            Case "8. Marke Strg+Umschalt+8 - Setzen mit Strg+8"
                 RtfBody.SelectionStart = Tm(8) : Xk()
         End Select
     End Sub

@@ -252,6 +252,7 @@ Partial Public Class mails
             CmBody.Items.Add("Speichern unter    Strg+U")
             CmBody.Items.Add(CmBodyWeiterleiten)
             CmBody.Items.Add("Drucken   Strg+P")
+            CmBody.Items.Add(YSpamC)
         End If
         If cMBBearbeiten.Items.Count = 0 Then
             cMBBearbeiten.Items.Add("Programme / FAQs")

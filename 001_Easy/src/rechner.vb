@@ -19,5 +19,22 @@ Public Class rechner
         lHilfe.Text = HText
         Me.Text = "Rechner  Easys " & ProgId.ToString
     End Sub
+    Private Sub rechner_Shown(sender As Object, e As EventArgs)
+        EingabeES = "     Rechenaufgabe? "
+        WortEingabe.ShowDialog()
+        If EingabeES.Trim <> "" Then
+            Rechne(EingabeES.Trim)
+            ' Rechne leaves Prompt empty when the check finds no numbers; it reports other errors itself.
+            If ErgebnisES <> "" Then
+                Ergebnis = ErgebnisES
+                Prompt = EingabeES.Trim & " = " & Ergebnis
+                mld.ShowDialog()
+            ElseIf Prompt = "" Then
+                Prompt = uE.ToString & vbCrLf & HText
+                mld.ShowDialog()
+            End If
+        End If
+        Close()
+    End Sub
 
 End Class

@@ -156,8 +156,14 @@ int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
         f++;
         unixpath(f);
         halt(&recorder);
-        if (*wavfile && rename(wavfile, f) == 0) return 0;
-        silentwav(f);
+        FILE *in = *wavfile ? fopen(wavfile, "rb") : NULL, *out;
+        if (in && (out = fopen(f, "wb"))) {
+            char b[65536];
+            size_t n;
+            while ((n = fread(b, 1, sizeof b, in)) > 0) fwrite(b, 1, n, out);
+            fclose(out);
+        } else silentwav(f);
+        if (in) { fclose(in); remove(wavfile); }
         return 0;
     }
     if (!strcasecmp(c, "close")) { halt(&player); halt(&recorder); *opened = 0; return 0; }
