@@ -32,6 +32,8 @@ if ! locale -a 2>/dev/null | grep -qi '^de_DE\.utf-\?8$' && [ "$(id -u)" = 0 ]; 
 fi
 export MONO_IOMAP=all LANG=de_DE.UTF-8 LC_ALL=de_DE.UTF-8
 
+[ -n "$EASYS_LAYOUT_ONLY" ] && exit 0
+
 if [ -z "$DISPLAY" ]; then
     n=99; while [ -e /tmp/.X11-unix/X$n ] || [ -e /tmp/.X$n-lock ]; do n=$((n+1)); done
     Xvfb :$n -screen 0 1280x1024x24 >/dev/null 2>&1 &

@@ -145,7 +145,7 @@ rm -f $FTPDIR/esupd92778.zip; zip -qj $FTPDIR/esupd92778.zip $T/esupdate-test.tx
 chown -R easysftp: $FTPDIR
 
 # --- start ---
-dovecot
+dovecot < /dev/null >> /var/log/dovecot.log 2>&1
 postfix start >/dev/null 2>&1
 setsid vsftpd $ETC/vsftpd.conf >> /var/log/vsftpd-easys.log 2>&1 < /dev/null &
 echo $! > $FTPPID

@@ -645,6 +645,7 @@ ho:
             sna.DialogResult = DialogResult.None
             Exit Sub
         End If
+        If Wahl = "Tabellenaufbau der markierten Datensätze   Strg+Umschalt+Z" Then If BehaltR.Count > 0 Then MachDSTabelle = True : BgStarteTabellenaufbau()
         If Wahl = WechselInTabelle Then WechselInDieTabelle() : Exit Sub
         If Wahl = "Zeilenanfänge durchsuchen" Then
             ZeilenAnfangssucheIstAktiv = True
@@ -1317,7 +1318,7 @@ ho:
                 GibtsDieDsn(i)
                 If DsnVorhanden Then
                     OffsetimDS = 0
-                    LetzteBesuchteR = R
+                    LetzteBesuchteR = Dsn(R)
                     Exit For
                 End If
             Next
@@ -2723,7 +2724,7 @@ fertig:
         ' Any capital letter in the input makes the match case-sensitive.
         If EingabeES <> EingabeES.ToLower Then GroßKleinJa = True
         Dim PlusZeichen As Array = EingabeES.Split("+"c)
-        Using sw As New IO.StreamWriter(Ppp & "dmTabelle.tmp")
+        Using sw As New IO.StreamWriter(Ppp & "dmTabelle.tmp") With {.NewLine = vbCrLf}
             For CurProgViewDsnutzend = 1 To Total
                 Feld = dm(CurProgViewDsnutzend).Split(vbBell)
                 ' With MachDSTabelle, only positions marked with Ctrl+Shift+S are listed. They are
@@ -2783,7 +2784,7 @@ tschüss:
 
     Private Sub BgTabellenAufbau_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BgTabellenAufbau.RunWorkerCompleted
         LblMoment.Visible = False
-
+        MachDSTabelle = False
         LblMoment.Visible = False
         LblTabelle.Text = ""
         LblTabelle.Visible = False

@@ -329,10 +329,9 @@ FormatierenEnde:
 
         ' Lowercasing makes the extension check ignore case. These three extensions go to their
         ' Windows handler, and anything else opens in the editor.
-        Los = Los.ToLower
-        If (Los.ToString.EndsWith(".docx")) Or
-           Los.ToString.EndsWith(".exe") Or
-           Los.ToString.EndsWith(".pdf") Then
+        If (Los.ToLower.EndsWith(".docx")) Or
+           Los.ToLower.EndsWith(".exe") Or
+           Los.ToLower.EndsWith(".pdf") Then
             System.Diagnostics.Process.Start(Los)
         Else
             SupressSound = True

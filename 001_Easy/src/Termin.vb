@@ -158,7 +158,7 @@ Public Class Termin
                 writer.Write(EingabeES)
                 writer.Close()
             End Using
-            Xk()
+            Laden() : Xk()
         Catch ex As Exception
             MsgBox(ErrorToString)
         End Try
@@ -296,7 +296,7 @@ Public Class Termin
                 Case Else
                     BiszumIndexSuchen = AktIndex + 29
             End Select
-            PlusSieben()
+            PlusSieben() : Exit Sub
         Else
 
             IgnorEnter = True
@@ -1016,7 +1016,7 @@ Public Class Termin
             mld.ShowDialog()
             Exit Sub
         End If
-        TagesAbstandJa = True
+        TagesAbstandJa = True : MÜbersicht = False : WochentagimMonat = False
         lblStatus.Text = ""
         lblStatus.Visible = False
         rtf.Text = ""
@@ -1042,6 +1042,7 @@ Public Class Termin
             mld.ShowDialog()
             Exit Sub
         End If
+        MÜbersicht = False : TagesAbstandJa = False : WochentagimMonat = False
         lblStatus.Text = ""
         lblStatus.Visible = False
         rtf.Text = ""
@@ -1404,7 +1405,7 @@ aus:
         CmdWeiter.Visible = True
         CmdAbbrechen.Visible = True
         LstEinsBisVier.Focus()
-        WochentagimMonat = True
+        WochentagimMonat = True : MÜbersicht = False
     End Sub
 
     Private Sub WochImMonatDavorsetzen(nimm As String)
@@ -1487,7 +1488,7 @@ aus:
         Rein = Rein.Replace("..", ".")
         AnZ = 0
         B = ""
-        WochImMonatDavorsetzen(Rein)
+        If Not EwigSuche Then WochImMonatDavorsetzen(Rein)
         For i = 0 To tTotal
             If tE(i).StartsWith(Rein.ToString) Then
                 AnZ += 1

@@ -51,7 +51,7 @@ Public Class ewigeTermineBearbeiten
             Case "Speichern und zurück   Strg+s"
                 Syntaxprüfung()
             Case "Abbrechen und zurück   Escape"
-                Close()
+                EingabeES = "AllesWeg" : Close()
         End Select
     End Sub
     Private Sub Syntaxprüfung()

@@ -154,6 +154,10 @@ Public Class feiertage
                 Zusammenstellen(AnzeigeJahr - 1)
             Case InTerminkalenderRein
                 InTerminKalenderEintragen()
+            Case "Drucken   Strg+P"
+                DruckES = rtf.Text
+                TauscheEasysDruckbefehle()
+                Form1.Druck()
         End Select
     End Sub
 

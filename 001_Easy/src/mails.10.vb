@@ -14,15 +14,15 @@ Partial Public Class mails
         For Each File As FileInfo In DirInfo.GetFiles("*.eml*")
             ' Mail files under 100 bytes are deleted. Files from 100 to 4999 bytes are checked for
             ' the DMARC report sender. Larger files are left alone.
-            If My.Computer.FileSystem.GetFileInfo(Inh & File.ToString).Length < 100 Then
-                My.Computer.FileSystem.DeleteFile(Inh & File.ToString)
-            ElseIf My.Computer.FileSystem.GetFileInfo(Inh & File.ToString).Length < 5000 Then
-                Dim Text As String = System.IO.File.ReadAllText(DirInfo.ToString & File.ToString)
+            If My.Computer.FileSystem.GetFileInfo(Inh & File.Name).Length < 100 Then
+                My.Computer.FileSystem.DeleteFile(Inh & File.Name)
+            ElseIf My.Computer.FileSystem.GetFileInfo(Inh & File.Name).Length < 5000 Then
+                Dim Text As String = System.IO.File.ReadAllText(DirInfo.ToString & File.Name)
                 If Text.Contains("Return-Path: <noreply-dmarc-support@google.com>") Then
                     ' File.Move fails if the target exists, so a leftover copy with the same name
                     ' is removed first.
-                    If System.IO.File.Exists(PpVSpamOrdner & File.ToString & ".txt") Then Kill(PpVSpamOrdner & File.ToString & ".txt")
-                    System.IO.File.Move(DirInfo.ToString & File.ToString, PpVSpamOrdner & File.ToString & ".txt")
+                    If System.IO.File.Exists(PpVSpamOrdner & File.Name & ".txt") Then Kill(PpVSpamOrdner & File.Name & ".txt")
+                    System.IO.File.Move(DirInfo.ToString & File.Name, PpVSpamOrdner & File.Name & ".txt")
                     MailZumSpam += 1
                 End If
             End If
@@ -33,7 +33,7 @@ Partial Public Class mails
             mld.ShowDialog()
         End If
         lsvOrdner.Items.Clear()
-        For Each Ordner As String In My.Computer.FileSystem.GetDirectories(PpM)
+        For Each Ordner As String In Unterordner(PpM)
             LeereUnterordnerLöschen(Ordner)
             ' A trailing backslash is added before the case-insensitive comparison with
             ' PpMPostEingang.
@@ -71,12 +71,12 @@ Endtry:
                 ' Messages and LSVShadow are filled together, so index n in one matches index n in
                 ' the other. A file that fails to load goes into neither.
                 Messages.Add(Nachricht)
-                LSVShadow.Items.Add(File.ToString)
+                LSVShadow.Items.Add(File.Name)
             Catch
-                Dim Text As String = My.Computer.FileSystem.ReadAllText(Inh & File.ToString)
+                Dim Text As String = My.Computer.FileSystem.ReadAllText(Inh & File.Name)
                 If Text.Contains("ISO8859-15") Then
                     Text = Text.Replace("ISO8859-15", "ISO8859-1")
-                    My.Computer.FileSystem.WriteAllText(Inh & File.ToString, Text.ToString, False)
+                    My.Computer.FileSystem.WriteAllText(Inh & File.Name, Text.ToString, False)
                     ' Once the charset label in the file has been rewritten, loading restarts at
                     ' Endtry so both lists are rebuilt from scratch without duplicates. The
                     ' rewritten file no longer contains ISO8859-15, so it cannot trigger this

@@ -59,6 +59,11 @@ Partial Public Class mails
             If(Cc = "", "", HCC & Cc & vbCrLf) & "Betreff:     " & betreff & "<br><br>"
     End Sub
 
+    ''' <summary>The sub-folders of Pfad (ending in a separator) as Pfad &amp; name, whatever separator the system returns.</summary>
+    Private Function Unterordner(Pfad As String) As IEnumerable(Of String)
+        Return My.Computer.FileSystem.GetDirectories(Pfad).Select(Function(d) Pfad & Path.GetFileName(d))
+    End Function
+
     Private Sub HolDateinamen()
         Delname = If(LsvMailIndex >= 0 And LsvMailIndex < LSVShadow.Items.Count, LSVShadow.Items(LsvMailIndex).Text, "")
     End Sub

@@ -84,7 +84,7 @@ Partial Public Class mails
             lsvOrdner.Clear()
             ' The folder list is rebuilt so the file counts after Chr(7) reflect the moved or
             ' deleted mail.
-            For Each Ordner In My.Computer.FileSystem.GetDirectories(PpM)
+            For Each Ordner In Unterordner(PpM)
                 ' GetDirectories returns paths without a trailing backslash while PpMPostEingang
                 ' has one, so "\" is added before comparing. x receives the inbox position in the
                 ' rebuilt list.

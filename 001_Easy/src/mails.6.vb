@@ -430,7 +430,7 @@ Partial Public Class mails
         lsvOrdner.Clear()
         If ImapAktiv = False Then
             lsvOrdner.Update()
-            For Each FoundDir As String In My.Computer.FileSystem.GetDirectories(PpM)
+            For Each FoundDir As String In Unterordner(PpM)
                 ' PpMPostEingang ends with a backslash, so one is added before comparing.
                 If FoundDir.ToLower & "\" = PpMPostEingang.ToLower Then x = lsvOrdner.Items.Count
                 Dim MailAnzahl As Integer = 0

@@ -120,7 +120,7 @@ WeiterGehts:
             If ThemenWahl And Not KommeVonThemenWahl Then
                 LsvThemen.Clear()
                 Dim Ordner As String
-                For Each Ordner In My.Computer.FileSystem.GetDirectories(AktPfad)
+                For Each Ordner In Unterordner(AktPfad)
                     Dim anzMails As Integer = My.Computer.FileSystem.GetDirectoryInfo(Ordner).EnumerateFiles().Count
                     Dim anzUngeles As Integer = 0
                     anzUngeles = My.Computer.FileSystem.GetDirectoryInfo(Ordner).GetFiles("*.emlu").Count

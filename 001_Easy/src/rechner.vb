@@ -34,7 +34,8 @@ Public Class rechner
                 mld.ShowDialog()
             End If
         End If
-        Close()
+        ' Closed after Shown returns: closing inside Shown keeps Mono from raising Shown again.
+        BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 
 End Class

@@ -19,6 +19,7 @@ Public Class warten
         If KopierFehler Then Prompt = EingabeES
         If Abbruch Or KopierFehler Then EingabeES = Alt
         If Not Abbruch Then mld.ShowDialog()
-        Close()
+        ' Closed after Shown returns: closing inside Shown keeps Mono from raising Shown again.
+        BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 End Class

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.IO
 
 Public Class Form1
-    Const c = "\"
+    ReadOnly c As String = Path.DirectorySeparatorChar
 
     Private Const FtpCloudBN As String = "FTP_USER"
     Private Const FtpCloudC As String = "ftp://FTP_USER@updates.example/"
@@ -15,7 +15,7 @@ Public Class Form1
     Dim PpP As String = Application.StartupPath
     Private Sub BWDownload_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BWDownload.DoWork
         Try
-            My.Computer.Network.DownloadFile(FtpCloudC + "esupd92778.zip", PpP & "Esupdate.zip", FtpCloudBN, FtpCloudPW, _
+            My.Computer.Network.DownloadFile(FtpCloudC + "esupd92778.zip", PpP & "esupdate.zip", FtpCloudBN, FtpCloudPW, _
                                              False, 30000, True)
         Catch ex As Exception
             Fehler = "Der Download war nicht erfolgreich!" + vbLf + ErrorToString()
@@ -66,7 +66,7 @@ Public Class Form1
             fStream.Close()
         Loop
 
-        fStream.Close()
+        fStream?.Close()
         sStream.Close()
     End Sub
 

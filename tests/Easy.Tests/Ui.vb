@@ -1,0 +1,60 @@
+Imports System.Threading
+
+' Test helper: runs the program's forms on one UI thread (My.Forms default instances are per thread)
+' and answers every modal dialog (mld, JaNein, WortEingabe, MessageBox) the moment it shows.
+Public Module Ui
+    Private UiThread As Thread
+    Private Bote As Control
+    Private WithEvents Antworter As Windows.Forms.Timer
+    ''' <summary>Result given to the next modal dialogs; Eingabe is typed into WortEingabe.</summary>
+    Public Antwort As DialogResult = DialogResult.OK
+    Public Eingabe As String = Nothing
+    ''' <summary>Every Prompt a modal dialog showed, in order.</summary>
+    Public Gezeigt As New List(Of String)
+
+    Public Sub Run(a As Action)
+        If UiThread Is Nothing Then
+            Dim bereit As New ManualResetEvent(False)
+            UiThread = New Thread(Sub()
+                                      Bote = New Control()
+                                      Bote.CreateControl()
+                                      Antworter = New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+                                      bereit.Set()
+                                      Application.Run()
+                                  End Sub)
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.IsBackground = True
+            UiThread.Start()
+            bereit.WaitOne()
+        End If
+        Dim fehler As Exception = Nothing
+        Bote.Invoke(Sub()
+                        Try
+                            a()
+                        Catch ex As Exception
+                            fehler = ex
+                        End Try
+                    End Sub)
+        If fehler IsNot Nothing Then Throw New Exception(fehler.ToString(), fehler)
+    End Sub
+
+    Public Sub Warte(ms As Integer)
+        Dim ende = Now.AddMilliseconds(ms)
+        While Now < ende
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+    End Sub
+
+    Private Sub Antworter_Tick(sender As Object, e As EventArgs) Handles Antworter.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.Modal AndAlso f.Visible Then
+                Gezeigt.Add(Easy.Module1.Prompt)
+                If Eingabe IsNot Nothing AndAlso TypeOf f Is Easy.WortEingabe Then
+                    Easy.Module1.EingabeES = Eingabe
+                End If
+                f.DialogResult = Antwort
+            End If
+        Next
+    End Sub
+End Module

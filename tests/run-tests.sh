@@ -1,0 +1,17 @@
+#!/bin/bash
+# Builds everything, lays out a run folder for the tests (start-easys.sh) and runs the VB xunit tests
+# with xunit.console.exe under Mono inside xvfb-run, from the run folder's Programmdaten
+# (Application.StartupPath is where the program expects its data).
+set -e
+here=$(cd "$(dirname "$0")/.." && pwd)
+export EASYS_RUN=${EASYS_TEST_RUN:-/tmp/easys-test-run}
+dotnet build "$here/Easys.slnx" -v q -nologo | grep -E ' error |Build succeeded|Warn.*[1-9] Error' || true
+dotnet build "$here/tests/Easy.Tests/Easy.Tests.vbproj" -v q -nologo | grep -qE '^\s+0 Error' || { echo "build failed"; exit 1; }
+rm -rf "$EASYS_RUN"
+EASYS_LAYOUT_ONLY=1 "$here/start-easys.sh"
+pd=$EASYS_RUN/Programmdaten
+cp -an "$here/tests/Easy.Tests/bin/Debug/net48/." "$pd/"
+cp -a ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. "$pd/"
+cd "$pd"
+export MONO_IOMAP=all LANG=de_DE.UTF-8 LC_ALL=de_DE.UTF-8
+xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@" | tee /tmp/easys-tests.log
