@@ -13,15 +13,12 @@ upd=$here/002_eSUpdate/src/bin/Debug/net48
 
 stale() { [ ! -f "$1" ] || [ -n "$(find "$2" "$here/stubs" -name '*.vb' -newer "$1" | head -1)" ]; }
 stale "$easy/Easy.exe" "$here/001_Easy/src" && flock /tmp/easybuild.lock dotnet build "$here/001_Easy/src/Easy.vbproj" -v q -nologo
-stale "$upd/eSUpdate.exe" "$here/002_eSUpdate/src" && { flock /tmp/easybuild.lock dotnet build "$here/002_eSUpdate/src/eSUpdate.vbproj" -v q -nologo || true; }
+stale "$upd/esupdate.exe" "$here/002_eSUpdate/src" && { flock /tmp/easybuild.lock dotnet build "$here/002_eSUpdate/src/eSUpdate.vbproj" -v q -nologo; }
 
 mkdir -p "$pd/iview438g" "$pd/gs/bin"
 cp -a "$easy/." "$pd/"
-if [ -f "$upd/eSUpdate.exe" ]; then
-    cp -a "$upd/eSUpdate.exe" "$pd/esupdate.exe"
-    [ -f "$upd/eSUpdate.exe.config" ] && cp -a "$upd/eSUpdate.exe.config" "$pd/esupdate.exe.config"
-    cp -an "$upd/"*.dll "$pd/" 2>/dev/null || true
-fi
+cp -a "$upd/esupdate.exe" "$upd/esupdate.exe.config" "$pd/"
+cp -an "$upd/"*.dll "$pd/"
 [ -x "$here/stubs/programs/place.sh" ] && "$here/stubs/programs/place.sh" "$pd"
 # data: copied once, so what the program changes (Easys.ini, progid.id, ...) is kept
 cp -an "$here/001_Easy/Programmdaten/." "$pd/"

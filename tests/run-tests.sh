@@ -5,8 +5,8 @@
 set -e
 here=$(cd "$(dirname "$0")/.." && pwd)
 export EASYS_RUN=${EASYS_TEST_RUN:-/tmp/easys-test-run}
-dotnet build "$here/Easys.slnx" -v q -nologo | grep -E ' error |Build succeeded|Warn.*[1-9] Error' || true
-dotnet build "$here/tests/Easy.Tests/Easy.Tests.vbproj" -v q -nologo | grep -qE '^\s+0 Error' || { echo "build failed"; exit 1; }
+flock /tmp/easybuild.lock dotnet build "$here/Easys.slnx" -v q -nologo | grep -E ' error |Build succeeded|Warn.*[1-9] Error' || true
+flock /tmp/easybuild.lock dotnet build "$here/tests/Easy.Tests/Easy.Tests.vbproj" -v q -nologo | grep -qE '^\s+0 Error' || { echo "build failed"; exit 1; }
 rm -rf "$EASYS_RUN"
 EASYS_LAYOUT_ONLY=1 "$here/start-easys.sh"
 pd=$EASYS_RUN/Programmdaten

@@ -5,8 +5,7 @@ Public Class StartTests
     <Fact>
     Public Sub Form1StartetMitBaumImDemomodus()
         Ui.Run(Sub()
-                   Global.Easy.My.MyProject.Forms.Form1.Show()
-                   Ui.Warte(1500)
+                   Ui.Starte()
                    Dim f = Global.Easy.My.MyProject.Forms.Form1
                    Assert.StartsWith("Startmenü  Easys ", f.Text)
                    Assert.Equal("Programme / FAQs", f.tv.Nodes(0).Text)

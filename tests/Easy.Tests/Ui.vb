@@ -6,7 +6,7 @@ Public Module Ui
     Private UiThread As Thread
     Private Bote As Control
     Private WithEvents Antworter As Windows.Forms.Timer
-    ''' <summary>Result given to the next modal dialogs; Eingabe is typed into WortEingabe.</summary>
+    ''' <summary>Result given to the modal dialogs; Eingabe is what WortEingabe returns (Nothing: its preset).</summary>
     Public Antwort As DialogResult = DialogResult.OK
     Public Eingabe As String = Nothing
     ''' <summary>Every Prompt a modal dialog showed, in order.</summary>
@@ -35,7 +35,15 @@ Public Module Ui
                             fehler = ex
                         End Try
                     End Sub)
+        Antwort = DialogResult.OK : Eingabe = Nothing
         If fehler IsNot Nothing Then Throw New Exception(fehler.ToString(), fehler)
+    End Sub
+
+    ''' <summary>Starts the program's main window once, as the program does, and waits for Shown.</summary>
+    Public Sub Starte()
+        If Global.Easy.My.MyProject.Forms.Form1.Visible Then Exit Sub
+        Global.Easy.My.MyProject.Forms.Form1.Show()
+        Warte(1500)
     End Sub
 
     Public Sub Warte(ms As Integer)
@@ -50,8 +58,8 @@ Public Module Ui
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible Then
                 Gezeigt.Add(Easy.Module1.Prompt)
-                If Eingabe IsNot Nothing AndAlso TypeOf f Is Easy.WortEingabe Then
-                    Easy.Module1.EingabeES = Eingabe
+                If TypeOf f Is Easy.WortEingabe Then
+                    Easy.Module1.EingabeES = If(Antwort <> DialogResult.OK, "", If(Eingabe, CType(f, Easy.WortEingabe).Txt.Text))
                 End If
                 f.DialogResult = Antwort
             End If
