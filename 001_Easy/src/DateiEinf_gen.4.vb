@@ -114,7 +114,7 @@ Partial Public Class DateiEinfügen
                     If Pfad.EndsWith("\") = False Then Pfad += "\"
                     ' Lw keeps the root of the current browse and is set only while it is empty.
                     If Lw = "" Then
-                        Lw = Pfad.Remove(Pfad.IndexOf("\") + 1)
+                        Lw = Pfad.Substring(0, Pfad.IndexOf("\") + 1)
                         If Pfad.StartsWith("\\") Then Lw = Pfad '18.01.2024
                     End If
                     RichtigerOrdner = ""

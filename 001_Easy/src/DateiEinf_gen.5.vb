@@ -186,17 +186,17 @@ Partial Public Class DateiEinfügen
                     Dim DateiDatum As String = DateiDatumI.ToString
                     BgTotalI += 1
 
-                    Delname = Datei.ToString.ToLower
-                    Dim befehl As String = " /convert=" & Delname & ZielTyp
+                    Delname = Datei.ToString
+                    Dim befehl As String = " /convert=""" & Delname & ZielTyp & """"
                     Prompt = Delname
-                    Process.Start(i_ViewProg, Delname & befehl & "")
+                    Process.Start(i_ViewProg, """" & Delname & """" & befehl)
 
                     ' The converted image is expected at the full old name plus ZielTyp, e.g.
                     ' "bild.bmp.jpg".
                     Dim NeueDatei As String = Datei.ToString + ZielTyp.ToString
-                    ' Process.Start does not wait, so this loop spins until the output exists,
-                    ' without a cancel check.
-                    While IO.File.Exists(NeueDatei) = False
+                    ' Process.Start does not wait, so this loop spins until the output exists or
+                    ' BgDosCancel is pressed.
+                    While IO.File.Exists(NeueDatei) = False And Not BgD1WorkerI.CancellationPending
                     End While
                     IO.File.SetLastWriteTime(NeueDatei.ToString, DateiDatum.ToString)
 

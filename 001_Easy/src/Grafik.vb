@@ -38,7 +38,7 @@ Public Class grafik
                 Module1.KopierDatei = Module1.GDateien(AktElement).ToString
 
             End If
-            MyImage = New Bitmap(Module1.KopierDatei)
+            MyImage = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Module1.KopierDatei)))
             PictureBox1.Image = MyImage
 
             Dim Verhältnis As Single = 0

@@ -418,6 +418,7 @@ weiterBefehl:
         Dim JfwID As Integer
         JfwID = 0
         For Each ip In liste
+            Try
             Prompt += ip.ProcessName & Lzz & ip.Id & " " & vbCrLf
             If ip.ProcessName.ToLower = "easys" Then
                 ProgStarts += 1
@@ -426,6 +427,8 @@ weiterBefehl:
                 JfwID = ip.Id
                 Jaws = True
             End If
+            Catch
+            End Try
         Next ip
 
     End Sub

@@ -564,7 +564,7 @@ Partial Public Class db
     ''' there becomes the selection length.
     ''' </summary>
     Private Sub RDS_SelectionChanged(sender As Object, e As EventArgs) Handles RDS.SelectionChanged
-        If RDS.SelectionStart - RDS.GetFirstCharIndexOfCurrentLine() < 20 Then
+        If RDS.SelectionStart - RDS.GetFirstCharIndexOfCurrentLine() < 20 And RDS.TextLength >= RDS.GetFirstCharIndexOfCurrentLine() + 20 Then
             If ShiftPress = True Then
                 RDS.SelectionLength = CType(OffsetimDS, Integer)
             End If

@@ -1,0 +1,283 @@
+Imports System.Reflection
+Imports MailKit
+Imports MailKit.Net.Imap
+Imports MailKit.Search
+Imports MimeKit
+Imports Easy
+
+' J25 accounts (KontenEinstellung), J26 POP3 fetch, J27 local folders, J28 write/reply/send/drafts, J29 IMAP,
+' against the local servers of stubs/servers.sh (user easystest; every recipient lands in its mailbox).
+' The mailbox is shared: each test works with mails of its own unique subject and removes them.
+Public Class MailTests
+    Const Adr = "easystest@mail.example"
+
+    Private Shared Function F() As Global.Easy.My.MyProject.MyForms
+        Return Global.Easy.My.MyProject.Forms
+    End Function
+
+    ''' <summary>Raises the control's KeyDown as a key press does.</summary>
+    Private Shared Sub Taste(c As Control, k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+        Ui.Warte(200)
+    End Sub
+
+    Private Shared Function Feld(Of T)(o As Object, name As String) As T
+        Return CType(o.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o), T)
+    End Function
+
+    ''' <summary>An account file in the GUIDE §4 format.</summary>
+    Private Shared Function Konto(name As String, Optional pw As String = "easystest", Optional behalten As String = "1") As String
+        Dim imap = name.EndsWith(".imap")
+        Dim p = Module1.PpMKonten & name
+        File.WriteAllText(p, String.Join(vbTab, {name, Adr, "easystest", pw, "Easys Test", "mail.example", "587", "1", "TLS",
+                                                  "mail.example", If(imap, "993", "995"), behalten}))
+        Return p
+    End Function
+
+    Private Shared Function Imap() As ImapClient
+        Dim c As New ImapClient
+        c.Connect("mail.example", 993, Security.SecureSocketOptions.SslOnConnect)
+        c.Authenticate("easystest", "easystest")
+        Return c
+    End Function
+
+    ''' <summary>Subjects of the mails in a server folder that contain tag.</summary>
+    Private Shared Function AufServer(tag As String, Optional ordner As String = "INBOX", Optional sekunden As Integer = 0) As List(Of MimeMessage)
+        Dim ende = Now.AddSeconds(sekunden)
+        Do
+            Using c = Imap()
+                Dim f = c.GetFolder(ordner) : f.Open(FolderAccess.ReadOnly)
+                Dim l = f.Search(SearchQuery.SubjectContains(tag)).Select(Function(u) f.GetMessage(u)).ToList
+                If l.Count > 0 Or Now > ende Then Return l
+            End Using
+            Threading.Thread.Sleep(500)
+        Loop
+    End Function
+
+    ''' <summary>A mail from absender@mail.example with subject tag, a text body and anlage.txt.</summary>
+    Private Shared Function Mail(tag As String) As MimeMessage
+        Dim m As New MimeMessage
+        m.From.Add(New MailboxAddress("Absender Test", "absender@mail.example")) : m.To.Add(MailboxAddress.Parse(Adr))
+        m.Subject = tag : m.MessageId = tag & "@mail.example" : m.Date = Now
+        Dim b As New BodyBuilder With {.TextBody = "Hallo aus " & tag}
+        b.Attachments.Add("anlage.txt", System.Text.Encoding.UTF8.GetBytes("Inhalt " & tag))
+        m.Body = b.ToMessageBody
+        Return m
+    End Function
+
+    Private Shared Sub Senden(tag As String, Optional ordner As String = Nothing)
+        Dim m = Mail(tag)
+        If ordner IsNot Nothing Then
+            Using c = Imap() : c.GetFolder(ordner).Append(m) : End Using
+            Return
+        End If
+        Using s As New MailKit.Net.Smtp.SmtpClient
+            s.Connect("mail.example", 25, Security.SecureSocketOptions.None) : s.Send(m) : s.Disconnect(True)
+        End Using
+        Assert.NotEmpty(AufServer(tag, , 20))
+    End Sub
+
+    Private Shared Sub Aufräumen(tag As String)
+        Using c = Imap()
+            For Each n In {"INBOX", "Sent", "Drafts", "Trash"}
+                Dim f = c.GetFolder(n) : f.Open(FolderAccess.ReadWrite)
+                Dim u = f.Search(SearchQuery.SubjectContains(tag))
+                If u.Count > 0 Then f.AddFlags(u, MessageFlags.Deleted, True) : f.Expunge()
+            Next
+        End Using
+    End Sub
+
+    Private Shared Function Eml(tag As String) As String
+        Dim m = Mail(tag)
+        Dim p = Module1.PpMPostEingang & tag & ".emlu"
+        m.WriteTo(p)
+        Return p
+    End Function
+
+    Private Shared Function Tag(job As String) As String
+        Return job & "-" & Guid.NewGuid.ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>Opens the mail window from the main tree (M, or J for IMAP) as the program does.</summary>
+    Private Shared Function MailsÖffnen(Optional imap As Boolean = False) As mails
+        Ui.Starte()
+        Taste(F.Form1.tv, If(imap, Keys.J, Keys.M))
+        Ui.Warte(500)
+        Return F.mails
+    End Function
+
+    ''' <summary>Enter on the named local folder; the mail list shows.</summary>
+    Private Shared Sub OrdnerÖffnen(m As mails, name As String)
+        Dim it = m.lsvOrdner.Items.Cast(Of ListViewItem).First(Function(i) i.Text.StartsWith(name & ChrW(7)))
+        it.Focused = True : it.Selected = True
+        Taste(m.lsvOrdner, Keys.Enter)
+    End Sub
+
+    Private Shared Sub MailWählen(m As mails, tag As String)
+        Dim it = m.LsvMails.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = tag)
+        it.Focused = True : it.Selected = True
+        Ui.Warte(200)
+    End Sub
+
+    Private Shared Sub Schließen(ParamArray dateien As String())
+        For Each fo In {"mails", "KontenEinstellung"}
+            Dim x = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Name = fo)
+            If x IsNot Nothing Then x.Close() : Ui.Warte(100)
+        Next
+        For Each d In dateien
+            If File.Exists(d) Then File.Delete(d)
+        Next
+        Module1.ImapAktiv = False
+    End Sub
+
+    <Fact>
+    Public Sub J25_KontoAnlegenMitEmpfangsUndSendetest()
+        Dim p = Module1.PpMKonten & "j25test.konto"
+        Ui.Run(Sub()
+                   Try
+                       Ui.Starte()
+                       Dim k = F.KontenEinstellung
+                       k.Show() : Ui.Warte(300)
+                       Ui.Eingabe = "j25test.konto"
+                       Taste(k.CmdNeuesKonto, Keys.Space)
+                       Assert.True(File.Exists(p))
+                       Dim it = k.LsvKonten.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "j25test.konto")
+                       it.Focused = True : it.Selected = True : Ui.Warte(200)
+                       k.RtfEigeneMailadresse.Text = Adr : k.RtfUsername.Text = "easystest" : k.RtfPasswort.Text = "easystest"
+                       k.RtfSmtp.Text = "mail.example" : k.RtfSmtpPort.Text = "587" : k.RtfPop.Text = "mail.example" : k.RtfPopPort.Text = "995"
+                       k.CmdSpeichern.PerformClick() : Ui.Warte(200)
+                       Assert.Equal(String.Join(vbTab, {"j25test.konto", Adr, "easystest", "easystest", "Peter Mustermann", "mail.example", "587", "1", "TLS", "mail.example", "995", "0"}), File.ReadAllText(p))
+                       k = F.KontenEinstellung
+                       k.Show() : Ui.Warte(300)
+                       it = k.LsvKonten.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "j25test.konto")
+                       it.Focused = True : it.Selected = True : Ui.Warte(200)
+                       Ui.Gezeigt.Clear()
+                       Taste(k.CmdPopT, Keys.Enter)
+                       Assert.StartsWith("Die Verbindung zum Mailserver für den Mailabruf ist in Ordnung.", Ui.Gezeigt.Last)
+                       Taste(k.CmdSmtpT, Keys.Enter)
+                       Assert.Equal("Eine Testmail wurde erfolgreich über dieses Konto versendet.", Ui.Gezeigt.Last)
+                   Finally
+                       Schließen(p)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J26_F9HoltZweiMailsInDenPosteingang()
+        Dim t = Tag("J26"), p = ""
+        Ui.Run(Sub()
+                   Try
+                       Ui.Starte()
+                       Senden(t & " eins") : Senden(t & " zwei")
+                       Dim n As Integer
+                       Using c As New MailKit.Net.Pop3.Pop3Client
+                           c.Connect("mail.example", 995, True) : c.Authenticate("easystest", "easystest") : n = c.Count
+                       End Using
+                       p = Konto("j26test.konto", , (n - 1).ToString)
+                       Dim m = MailsÖffnen()
+                       Ui.Gezeigt.Clear()
+                       Taste(m.lsvOrdner, Keys.F9)
+                       Assert.Matches("Auf dem j26test.konto sind \d+ neue Nachrichten.", Ui.Gezeigt.Last)
+                       Dim neu = Directory.GetFiles(Module1.PpMPostEingang, "*.emlu").Where(Function(d) File.ReadAllText(d).Contains(t)).ToList
+                       Assert.Equal(2, neu.Count)
+                       OrdnerÖffnen(m, "Posteingang")
+                       Assert.Contains(m.LsvMails.Items.Cast(Of ListViewItem), Function(i) i.SubItems(1).Text = t & " zwei" And i.Text.StartsWith("Neu "))
+                       neu.ForEach(Sub(d) File.Delete(d))
+                   Finally
+                       Schließen(p)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J27_LokaleMailLesenAnlageSpeichernUndLöschen()
+        Dim t = Tag("J27"), p = ""
+        Ui.Run(Sub()
+                   Try
+                       p = Eml(t)
+                       Dim m = MailsÖffnen()
+                       OrdnerÖffnen(m, "Posteingang")
+                       MailWählen(m, t)
+                       Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
+                       Assert.Equal({"anlage.txt"}, m.LstAnlagen.Items.Cast(Of String).ToArray)
+                       Assert.Contains("Absender Test <absender@mail.example>", Feld(Of String)(m, "Kopfdaten"))
+                       m.LstAnlagen.SelectedIndex = 0
+                       Taste(m.LstAnlagen, Keys.Control Or Keys.S)
+                       Dim gespeichert = Directory.GetFiles(Module1.PpAAnlagen, "anlage*.txt").Where(Function(d) File.ReadAllText(d) = "Inhalt " & t).ToList
+                       Assert.Single(gespeichert)
+                       File.Delete(gespeichert(0))
+                       MailWählen(m, t)
+                       Taste(m.LsvMails, Keys.Delete)
+                       Assert.False(File.Exists(p))
+                       Assert.True(File.Exists(Module1.PpmGelöscht & Path.GetFileName(p)))
+                       p = Module1.PpmGelöscht & Path.GetFileName(p)
+                   Finally
+                       Schließen(p)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J28_AntwortMitAnlageWirdGesendetUndKommtAn()
+        Dim t = Tag("J28"), p = "", k = ""
+        Dim anl = Path.Combine(Path.GetTempPath, t & ".txt")
+        Ui.Run(Sub()
+                   Try
+                       File.WriteAllText(anl, "Anlage " & t)
+                       p = Eml(t) : k = Konto("j28test.konto")
+                       Dim m = MailsÖffnen()
+                       OrdnerÖffnen(m, "Posteingang")
+                       MailWählen(m, t)
+                       Ui.Antwort = DialogResult.No     ' the received attachment is not sent back
+                       Taste(m.RtfBody, Keys.Control Or Keys.B)
+                       Assert.Equal("absender@mail.example", m.RtfAn.Text)
+                       Assert.Equal("Re: " & t, m.RtfBetreff.Text)
+                       Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
+                       m.RtfAn.Text = Adr
+                       m.LstAnlagen.Items.Add(anl)
+                       Taste(m, Keys.Control Or Keys.Enter)
+                       Dim an = AufServer("Re: " & t, , 20)
+                       Assert.Single(an)
+                       Assert.Equal("<" & t & "@mail.example>", an(0).Headers("In-Reply-To"))
+                       Assert.Equal(t & ".txt", an(0).Attachments.Single.ContentDisposition.FileName)
+                       Assert.Contains(Directory.GetFiles(Module1.PpmGesendet), Function(d) File.ReadAllText(d).Contains("Subject: Re: " & t))
+                   Finally
+                       Schließen(p, k, anl)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J29_ImapBaumLesenUndLöschenInDenPapierkorb()
+        Dim t = Tag("J29"), k = ""
+        Ui.Run(Sub()
+                   Try
+                       Senden(t, "INBOX")
+                       k = Konto("j29test.imap")
+                       Dim m = MailsÖffnen(True)
+                       m.LstKonten.SelectedIndex = m.LstKonten.Items.IndexOf("j29test.imap")
+                       Taste(m.LstKonten, Keys.Enter)
+                       Dim namen = m.tv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToList
+                       Assert.Subset(namen.ToHashSet, {"INBOX", "Drafts", "Sent", "Trash"}.ToHashSet)
+                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Taste(m.tv, Keys.Right)
+                       Dim i = m.LstImap.Items.Cast(Of String).ToList.FindIndex(Function(s) s.Contains(t))
+                       m.LstImap.SelectedIndex = i
+                       Taste(m.LstImap, Keys.Enter)
+                       Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
+                       Assert.Equal({"anlage.txt"}, m.LstAnlagen.Items.Cast(Of String).ToArray)
+                       Taste(m.RtfBody, Keys.Escape)
+                       Assert.True(m.LstImap.Visible)
+                       Taste(m.LstImap, Keys.Delete)
+                       If m.LstImap.Visible Then Taste(m.LstImap, Keys.Escape)
+                       Assert.Empty(AufServer(t))
+                       Assert.Single(AufServer(t, "Trash"))
+                   Finally
+                       Schließen(k)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+End Class
