@@ -1,4 +1,4 @@
-Partial Public Class DateiEinfügen
+﻿Partial Public Class DateiEinfügen
     Inherits System.Windows.Forms.Form
 
     Private Const BildEndungen As String = " .bmp .gif .jpeg .jpg .png .tif "
@@ -251,6 +251,8 @@ Partial Public Class DateiEinfügen
                     DiaSchau = False
                     grafik.Close()
                     grafik.ShowDialog()
+                ElseIf Delname.ToLower.EndsWith(".zip") Then
+                    EntzippeArchiv()
                 Else
                     Form1.ÖffneDatei(Delname)
                 End If

@@ -330,9 +330,8 @@ Partial Public Class Form1
             ' With Wait True and a 30000 ms timeout, Shell returns 0 when ffmpeg finished in time
             ' and its process ID otherwise. Ok is not read afterwards.
             Ok = Shell("""ffmpeg.exe""  -i tmp.wav tmp.mp3", AppWinStyle.Hide, True, 30000)
-            ' The whole path is lower-cased before the extension swap, e.g. ...\n1000.wav becomes
-            ' ...\n1000.mp3.
-            Dim NeueSoundDatei As String = SoundDateiES.ToLower.Replace(".wav", ".mp3")
+            ' The extension is swapped, e.g. ...\n1000.wav becomes ...\n1000.mp3.
+            Dim NeueSoundDatei As String = SoundDateiES.Replace(".wav", ".mp3")
             ' This spins without a timeout or sleep until ffmpeg has written tmp.mp3. If ffmpeg
             ' never creates it, the loop does not end.
             Do While Not System.IO.File.Exists("tmp.mp3") = True

@@ -105,8 +105,8 @@ Public Class grafik
 
     Private Sub CmdVor_Click(sender As Object, e As EventArgs) Handles CmdVor.Click
         If Module1.DiaSchau Then
-            ' Moves on only while the next index stays below GDateienMax; otherwise Xf is called.
-            If AktElement + 1 < Module1.GDateienMax Then
+            ' Moves on only while the next index stays within GDateienMax; otherwise Xf is called.
+            If AktElement + 1 <= Module1.GDateienMax Then
                 Module1.Xk()
                 AktElement += 1
                 BerechneGröße()

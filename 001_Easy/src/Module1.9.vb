@@ -341,10 +341,10 @@ Partial Module Module1
             If SuffixI = 2 Then If Not TxtName.ToLower.EndsWith(".txt") Then TxtName = TxtName & ".txt"
             If SuffixI = 3 Then If Not TxtName.ToLower.EndsWith(".md") Then TxtName = TxtName & ".md"
         End If
-        ' Names without a drive and not starting with C2 are placed under ppEditor, and the whole
-        ' path is then lowercased.
-        If Not TxtName.Contains(":\") And Not TxtName.StartsWith(C2) Then TxtName = ppEditor & TxtName
-        TxtName = TxtName.ToLower
+        ' Names without a drive or root and not starting with C2 are placed under ppEditor, and on
+        ' Windows the whole path is then lowercased.
+        If Not TxtName.Contains(":\") And Not TxtName.StartsWith(C2) And Not TxtName.StartsWith("/") Then TxtName = ppEditor & TxtName
+        If IO.Path.DirectorySeparatorChar = C Then TxtName = TxtName.ToLower
     End Sub
 
 

@@ -10,7 +10,7 @@ Public Class openquick
 
     Private Sub Drehrum()
         Dim s As String = eD(EdAktuell).ToString
-        Dim p As Integer = s.LastIndexOf("\")
+        Dim p As Integer = s.LastIndexOfAny("\/")
         If p = -1 Then
             Exit Sub
         End If

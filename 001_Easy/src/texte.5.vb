@@ -379,7 +379,7 @@ Abbruch:
                 xU = xU.Replace(vbFormFeed, vbLf & "*NeueSeite*" & vbLf)
                 FormFeedKonvertNötig = True
             End If
-            rtf.Text = RTrim(xU)
+            rtf.Text = RTrim(xU).Replace(vbCrLf, vbLf)
             If TxtName = Abbild Then DoppelleerzeilenEntfernen()
 
         Else

@@ -50,6 +50,7 @@ Partial Public Class texte
                 ' was when the space was typed.
                 Undo(UndoCount) = rtf.Text
                 UndoOffset(UndoCount) = rtf.SelectionStart
+                If KeineRsk Then Exit Select
 
                 ZeilenPos = rtf.SelectionStart - rtf.GetFirstCharIndexOfCurrentLine
                 TA = rtf.Text.Substring(0, rtf.SelectionStart).ToString.Replace(vbLf, " ")
@@ -295,7 +296,7 @@ SchonWied:
         ' and the save goes ahead.
         JaNein.DialogResult = DialogResult.None
         ' Overwriting the file that was loaded is never asked about.
-        If File.Exists(TxtName) And TxtName <> GeladeneDatei Then
+        If File.Exists(TxtName) And TxtName.ToLower <> GeladeneDatei.ToLower Then
             Prompt = " Datei existiert schon! Überschreiben?"
             JaNein.ShowDialog()
         End If

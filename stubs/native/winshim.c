@@ -2,7 +2,7 @@
    Mapped by the <dllmap> entries of 001_Easy/src/app.config (Easy.exe.config) under Mono.
    Exports: Beep, GetShortPathNameA, GetDriveTypeA, GetDiskFreeSpaceEx(A/W), mciSendStringA,
    waveOutGetNumDevs, SHFormatDrive. MCI: open/status/play/stop/close/record/save, played with
-   ffplay and recorded with arecord where present, otherwise a silent WAV is saved.
+   ffplay and recorded with arecord where present, otherwise a (near) silent WAV is saved.
    Build: gcc -shared -fPIC -o libwinshim.so winshim.c */
 #include <stdio.h>
 #include <stdlib.h>
@@ -90,9 +90,9 @@ static long wavinfo(const char *f, const char *what)
 
 static void silentwav(const char *f)
 {
-    unsigned char h[44] = "RIFF\x24\0\0\0WAVEfmt \x10\0\0\0\x01\0\x01\0\x22\x56\0\0\x44\xac\0\0\x02\0\x10\0data\0\0\0\0";
+    unsigned char h[44] = "RIFF\x68\xac\0\0WAVEfmt \x10\0\0\0\x01\0\x01\0\x22\x56\0\0\x44\xac\0\0\x02\0\x10\0data\x44\xac\0\0";
     FILE *fp = fopen(f, "wb");
-    if (fp) { fwrite(h, 1, 44, fp); fclose(fp); }
+    if (fp) { fwrite(h, 1, 44, fp); fseek(fp, 44142, SEEK_SET); fwrite("\1", 1, 2, fp); fclose(fp); } /* 1 s of silence but a last sample of 1: Maxvol divides by the peak */
 }
 
 static pid_t run(char *const argv[])

@@ -114,7 +114,8 @@ Public Class MailTests
     End Sub
 
     Private Shared Sub MailWählen(m As mails, tag As String)
-        Dim it = m.LsvMails.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = tag)
+        Dim it = m.LsvMails.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.SubItems(1).Text = tag)
+        Assert.True(it IsNot Nothing, tag & " fehlt in: " & String.Join(" | ", m.LsvMails.Items.Cast(Of ListViewItem).Select(Function(i) String.Join(",", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text)))) & " sichtbar " & m.LsvMails.Visible & " Themen " & m.LsvThemen.Items.Count)
         it.Focused = True : it.Selected = True
         Ui.Warte(200)
     End Sub
@@ -231,7 +232,7 @@ Public Class MailTests
                        MailWählen(m, t)
                        Ui.Antwort = DialogResult.No     ' the received attachment is not sent back
                        Taste(m.RtfBody, Keys.Control Or Keys.B)
-                       Assert.Equal("absender@mail.example", m.RtfAn.Text)
+                       Assert.Equal("Absender Test <absender@mail.example>", m.RtfAn.Text)
                        Assert.Equal("Re: " & t, m.RtfBetreff.Text)
                        Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
                        m.RtfAn.Text = Adr

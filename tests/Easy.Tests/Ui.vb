@@ -11,6 +11,8 @@ Public Module Ui
     Public Eingabe As String = Nothing
     ''' <summary>Every Prompt a modal dialog showed, in order.</summary>
     Public Gezeigt As New List(Of String)
+    ''' <summary>Called with each modal dialog before it is answered (reset after each Run); True: it answered the dialog itself.</summary>
+    Public Vorher As Func(Of Form, Boolean)
 
     Public Sub Run(a As Action)
         If UiThread Is Nothing Then
@@ -35,7 +37,7 @@ Public Module Ui
                             fehler = ex
                         End Try
                     End Sub)
-        Antwort = DialogResult.OK : Eingabe = Nothing
+        Antwort = DialogResult.OK : Eingabe = Nothing : Vorher = Nothing
         If fehler IsNot Nothing Then Throw New Exception(fehler.ToString(), fehler)
     End Sub
 
@@ -58,6 +60,7 @@ Public Module Ui
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible Then
                 Gezeigt.Add(Easy.Module1.Prompt)
+                If Vorher IsNot Nothing AndAlso Vorher(f) Then Continue For
                 If TypeOf f Is Easy.WortEingabe Then
                     Easy.Module1.EingabeES = If(Antwort <> DialogResult.OK, "", If(Eingabe, CType(f, Easy.WortEingabe).Txt.Text))
                 End If

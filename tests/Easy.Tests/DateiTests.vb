@@ -1,0 +1,323 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports Easy
+
+' J24 picture viewer and slide show, J31 new database, J38 file manager (folders, files, properties, open),
+' J39 zip and unzip, J40 converters (PNG->PDF, WAV->MP3), J41 my cloud over the local FTP server, J43 MP3 in the
+' video form. J42 (burning) is not reachable here: Mono reports no CD drive, so the file manager offers no "Brennen".
+' Each test works in a folder of its own under Anwenderdaten and closes the forms it opened.
+Public Class DateiTests
+
+    Private Shared Function F() As Global.Easy.My.MyProject.MyForms
+        Return Global.Easy.My.MyProject.Forms
+    End Function
+
+    Private Shared Sub Taste(c As Control, k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+        Ui.Warte(200)
+    End Sub
+
+    ''' <summary>A menu text the file manager keeps in a private constant.</summary>
+    Private Shared Function K(name As String) As String
+        Return CStr(GetType(DateiEinfügen).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
+    End Function
+
+    Private Shared Sub Menü(m As ContextMenuStrip, text As String)
+        m.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text).PerformClick()
+        Ui.Warte(300)
+    End Sub
+
+    Private Shared Function Ordner(ParamArray dateien() As String) As String
+        Ui.Run(Sub() Ui.Starte())
+        Dim o = Module1.PpA & "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & "\"
+        IO.Directory.CreateDirectory(o)
+        For Each d In dateien
+            IO.File.WriteAllText(o & d, "Inhalt " & d)
+        Next
+        Return o
+    End Function
+
+    ''' <summary>The file list of a folder, opened as the tree's Editor entry does; sel is selected.</summary>
+    Private Shared Function Liste(o As String, Optional sel As String = "") As DateiEinfügen
+        Module1.DirektOrdner = o : Module1.Explorer = True : Module1.JokerES = "*.*"
+        F.DateiEinfügen.Show()
+        Ui.Warte(500)
+        Module1.Puste = sel & "  "
+        F.DateiEinfügen.BittePusten()
+        Return F.DateiEinfügen
+    End Function
+
+    Private Shared Sub Warten(bis As Func(Of Boolean), Optional sek As Integer = 30)
+        Dim ende = Now.AddSeconds(sek)
+        While Not bis() AndAlso Now < ende
+            Ui.Warte(100)
+        End While
+    End Sub
+
+    Private Shared Sub Ton(datei As String)
+        Process.Start("ffmpeg", "-loglevel error -y -f lavfi -i sine=duration=2 """ & datei.Replace("\", "/") & """").WaitForExit()
+    End Sub
+
+    Private Shared Sub Bild(datei As String, farbe As Color)
+        Using b As New Bitmap(40, 30)
+            Graphics.FromImage(b).Clear(farbe)
+            b.Save(datei, Imaging.ImageFormat.Png)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J38_Ordner_anlegen_umbenennen_kopieren_zippen_löschen()
+        Dim o = Ordner()
+        IO.Directory.CreateDirectory(o & "a")
+        IO.File.WriteAllText(o & "a\x.txt", "x")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Module1.DirektOrdner = o & "a\" : Module1.NurOrdnerZeigen = True
+                   F.DateiEinfügen.Show()
+                   Ui.Warte(500)
+                   Dim d = F.DateiEinfügen
+                   Ui.Eingabe = "b" : Taste(d.Tv, Keys.Control Or Keys.N)
+                   Assert.True(IO.Directory.Exists(o & "b"))
+                   Ui.Eingabe = "c" : Taste(d.Tv, Keys.F2)
+                   Assert.True(IO.Directory.Exists(o & "c") And Not IO.Directory.Exists(o & "b"))
+                   d.Tv.SelectedNode = d.Tv.Nodes.Find("a", False)(0)
+                   Taste(d.Tv, Keys.Control Or Keys.K)
+                   Assert.True(IO.File.Exists(o & "Kopie von a\x.txt"))
+                   d.Tv.SelectedNode = d.Tv.Nodes.Find("a", False)(0)
+                   Ui.Eingabe = o & "a" : Taste(d.Tv, Keys.Control Or Keys.Z)
+                   Using z = Ionic.Zip.ZipFile.Read(o & "a.zip")
+                       Assert.Contains(z.EntryFileNames, Function(n) n.EndsWith("x.txt"))
+                   End Using
+                   d.Tv.SelectedNode = d.Tv.Nodes.Find("Kopie von a", False)(0)
+                   Ui.Antwort = DialogResult.Yes : Taste(d.Tv, Keys.Delete)
+                   Assert.False(IO.Directory.Exists(o & "Kopie von a"))
+                   Ui.Antwort = DialogResult.OK : Ui.Eingabe = "" : Taste(d.Tv, Keys.Control Or Keys.N)
+                   Assert.Equal("Der Datei- oder Ordnername wurde nicht angegeben!", Ui.Gezeigt.Last)
+                   d.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J38_Dateien_öffnen_markieren_einfügen_umbenennen_Eigenschaften_Papierkorb()
+        Dim o = Ordner("a.txt")
+        Dim z = Ordner()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o, "a.txt")
+                   Taste(d.Lsv, Keys.Enter)
+                   Assert.True(F.texte.Visible)
+                   Assert.Equal(o & "a.txt", Module1.TxtName)
+                   F.texte.Close()
+                   d = Liste(o, "a.txt")
+                   Taste(d.Lsv, Keys.Space)
+                   d.Close()
+                   d = Liste(z)
+                   Taste(d.Lsv, Keys.Control Or Keys.V)
+                   Assert.Equal("Inhalt a.txt", IO.File.ReadAllText(z & "a.txt"))
+                   Assert.True(IO.File.Exists(o & "a.txt"))
+                   Module1.Puste = "a.txt  " : d.BittePusten()
+                   Ui.Eingabe = "b.txt" : Taste(d.Lsv, Keys.F2)
+                   Assert.True(IO.File.Exists(z & "b.txt") And Not IO.File.Exists(z & "a.txt"))
+                   Dim eig = ""
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 Is EigDialog Then eig = CType(f2, EigDialog).rtf.Text
+                                   Return False
+                               End Function
+                   Taste(d.Lsv, Keys.Alt Or Keys.Enter)
+                   Assert.Contains("b.txt", eig)
+                   Assert.Contains("12 Bytes", eig)
+                   Assert.Contains(IO.File.GetCreationTime(z & "b.txt").ToString("dd.MM.yyyy"), eig)
+                   Ui.Antwort = DialogResult.Yes : Taste(d.Lsv, Keys.Delete)
+                   Assert.False(IO.File.Exists(z & "b.txt"))
+                   Assert.True(IO.File.Exists(Module1.PppPapierkorb & "b.txt"))
+                   d.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J39_Dateien_zippen_und_Archiv_entpacken()
+        Dim o = Ordner("a.txt", "b.txt")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o)
+                   Taste(d.Lsv, Keys.Control Or Keys.A)
+                   Ui.Eingabe = o & "arch" : Taste(d.Lsv, Keys.Control Or Keys.Z)
+                   Assert.True(IO.File.Exists(o & "arch.zip"))
+                   d.Close()
+                   d = Liste(o, "arch.zip")
+                   Ui.Eingabe = o & "aus" : Taste(d.Lsv, Keys.Enter)
+                   Assert.Equal("Inhalt b.txt", IO.File.ReadAllText(o & "aus\b.txt"))
+                   Assert.Contains("entpackt", Ui.Gezeigt.Last)
+                   d.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J40_Konverter_PNG_nach_PDF_und_WAV_nach_MP3()
+        Dim o = Ordner()
+        Bild(o & "bild.png", Color.Red)
+        Ton(o & "ton.wav")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   For Each t In {{"bild.png", "PngNachPdfC", "bild.png.pdf"}, {"ton.wav", "WavNachMp3", "ton.mp3"}}
+                       Dim d = Liste(o, t(0))
+                       Taste(d.Lsv, Keys.Alt Or Keys.K)
+                       Menü(d.CmKonv, CStr(GetType(DateiEinfügen).GetField(t(1), BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)))
+                       Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
+                       Ui.Warte(500)
+                       Assert.True(IO.File.Exists(o & t(2)), t(2))
+                       d.Close()
+                   Next
+               End Sub)
+        Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(o & "bild.png.pdf"), 0, 4))
+        Dim p = Process.Start(New ProcessStartInfo("ffprobe", "-v error -show_entries format=format_name -of csv=p=0 """ & (o & "ton.mp3").Replace("\", "/") & """") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+        Assert.Equal("mp3", p.StandardOutput.ReadToEnd.Trim)
+    End Sub
+
+    <Fact>
+    Public Sub J41_Meine_Cloud_hochladen_auflisten_herunterladen_löschen()
+        Dim o = Ordner("wolke.txt")
+        Dim alt = Module1.McOrdner
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Module1.McOrdner = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & "/"
+                   Dim d = Liste(o, "wolke.txt")
+                   Taste(d.Lsv, Keys.Control Or Keys.Shift Or Keys.S)
+                   Assert.Contains("wolke.txt", Ui.Gezeigt.Last)
+                   d.Close()
+                   Module1.DirektOrdner = ""
+                   d = F.DateiEinfügen
+                   d.Show()
+                   Ui.Warte(500)
+                   d.TVLW.SelectedNode = d.TVLW.Nodes.Cast(Of TreeNode).Last
+                   Taste(d.TVLW, Keys.Enter)
+                   Assert.StartsWith("wolke.txt  16  ", d.LsvMc.Items(0).Text)
+                   If IO.File.Exists(Module1.ppDownloads & "wolke.txt") Then IO.File.Delete(Module1.ppDownloads & "wolke.txt")
+                   Taste(d.LsvMc, Keys.Control Or Keys.H)
+                   Assert.Equal("Inhalt wolke.txt", IO.File.ReadAllText(Module1.ppDownloads & "wolke.txt"))
+                   Ui.Antwort = DialogResult.Yes : Taste(d.LsvMc, Keys.Delete)
+                   Assert.Equal(K("McIstLeer"), d.LsvMc.Items(0).Text)
+                   d.Close()
+                   Module1.McOrdner = alt
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J31_Neue_Datenbank_aus_dem_Dateimanager()
+        Dim n = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Module1.NDBAnlegen = True : Module1.DirektOrdner = Module1.PpDaten : Module1.Explorer = False : Module1.JokerES = "*.daten"
+                   F.DateiEinfügen.Show()
+                   Dim d = F.DateiEinfügen
+                   Warten(Function() d.Rtf.Visible, 5)
+                   Assert.Equal(K("DbNeueDBInfo"), d.Rtf.Text)
+                   d.Rtf.Text = "Name" & vbLf & "Ort"
+                   Ui.Eingabe = n
+                   d.CmdOk.PerformClick()
+                   Ui.Warte(300)
+                   If F.DateiEinfügen.Visible Then F.DateiEinfügen.Close()
+               End Sub)
+        Dim z = IO.File.ReadAllLines(Module1.PpDaten & n & ".daten")
+        IO.File.Delete(Module1.PpDaten & n & ".daten")
+        Assert.StartsWith(ChrW(6) & ChrW(7) & "Name" & ChrW(7) & "Ort" & ChrW(7) & "Letzte Änderung:", z(0))
+        Assert.Equal("1" & ChrW(7), z(2))
+    End Sub
+
+    <Fact>
+    Public Sub J43_MP3_spielt_im_Videofenster_und_stoppt()
+        Dim o = Ordner()
+        Ton(o & "lied.mp3")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o, "lied.mp3")
+                   Taste(d.Lsv, Keys.Enter)
+                   Dim v = F.video
+                   Warten(Function() v.AxWindowsMediaPlayer1.playState = WMPLib.WMPPlayState.wmppsPlaying, 5)
+                   Assert.Equal(o & "lied.mp3", v.AxWindowsMediaPlayer1.URL)
+                   Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, v.AxWindowsMediaPlayer1.playState)
+                   Dim p = v.AxWindowsMediaPlayer1
+                   v.ButStop.PerformClick()
+                   Ui.Warte(300)
+                   Assert.False(v.Visible)
+                   Assert.NotEqual(WMPLib.WMPPlayState.wmppsPlaying, p.playState)
+               End Sub)
+    End Sub
+
+    ''' <summary>Slide show from the file menu: the two pictures of the folder, one after the other, by its timer.</summary>
+    <Fact>
+    Public Sub J24_Diaschau_zeigt_alle_Bilder_des_Ordners()
+        Dim o = Ordner("c.txt")
+        Bild(o & "a.png", Color.Red) : Bild(o & "b.png", Color.Blue)
+        Dim gesehen As New List(Of String)
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o)
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 IsNot grafik Then Return False
+                                   Dim g = CType(f2, grafik)
+                                   If gesehen.Count = 0 Then g.LstP.SelectedIndex = 0 : g.CmdOK.PerformClick()
+                                   If g.PictureBox1.Image IsNot Nothing And Not gesehen.Contains(Module1.KopierDatei) Then gesehen.Add(Module1.KopierDatei)
+                                   Return True
+                               End Function
+                   Menü(d.cmLstBox, K("DiaSchauC"))
+                   d.Close()
+               End Sub)
+        Assert.Equal({o & "a.png", o & "b.png"}, gesehen)
+        Assert.Contains("Alle 2 Dias wurden gezeigt.", Ui.Gezeigt.Last)
+    End Sub
+
+    ''' <summary>The slide show's "next" button reaches the last picture (GDateienMax is the last index).</summary>
+    <Fact>
+    Public Sub Diaschau_Weiter_erreicht_das_letzte_Bild()
+        Dim o = Ordner()
+        Bild(o & "a.png", Color.Red) : Bild(o & "b.png", Color.Blue)
+        Dim letztes = ""
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o)
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 IsNot grafik OrElse letztes <> "" Then Return False
+                                   CType(f2, grafik).CmdVor.PerformClick()
+                                   letztes = Module1.KopierDatei
+                                   Return False
+                               End Function
+                   Menü(d.cmLstBox, K("DiaSchauC"))
+                   d.Close()
+               End Sub)
+        Assert.Equal(o & "b.png", letztes)
+    End Sub
+
+    ''' <summary>Renaming onto an existing name and answering No keeps both files as they were.</summary>
+    <Fact>
+    Public Sub Umbenennen_auf_vorhandenen_Namen_mit_Nein_lässt_beide_Dateien()
+        Dim o = Ordner("a.txt", "b.txt")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o, "a.txt")
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 Is JaNein Then f2.DialogResult = DialogResult.No : Return True
+                                   Return False
+                               End Function
+                   Ui.Eingabe = "b.txt" : Taste(d.Lsv, Keys.F2)
+                   d.Close()
+               End Sub)
+        Assert.Equal("Inhalt a.txt", IO.File.ReadAllText(o & "a.txt"))
+        Assert.Equal("Inhalt b.txt", IO.File.ReadAllText(o & "b.txt"))
+    End Sub
+
+    ''' <summary>Deleting a file that is already in the bin removes it for good instead of moving it onto itself.</summary>
+    <Fact>
+    Public Sub Löschen_im_Papierkorb_löscht_endgültig()
+        Dim n = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & ".txt"
+        Ui.Run(Sub() Ui.Starte())
+        IO.File.WriteAllText(Module1.PppPapierkorb & n, "x")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(Module1.PppPapierkorb, n)
+                   Ui.Antwort = DialogResult.Yes : Taste(d.Lsv, Keys.Delete)
+                   d.Close()
+               End Sub)
+        Assert.False(IO.File.Exists(Module1.PppPapierkorb & n))
+    End Sub
+End Class

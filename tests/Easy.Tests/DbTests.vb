@@ -1,0 +1,229 @@
+Imports System.IO
+Imports System.Reflection
+Imports Easy
+
+' J30 records, J32 tables and filter table, J33 programming, J34 serial mails, J35 new field:
+' the db form for a copy of kontakte.daten, opened as the file manager opens a .daten file.
+Public Class DbTests
+    Private Const Bf As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
+
+    Private Shared Function Öffne(Optional pro As String = Nothing) As db
+        Ui.Starte()
+        Dim d As String = Module1.PpDaten & "dbtest.daten"
+        File.Copy(Module1.Ppp & "kontakte.daten", d, True)
+        File.Delete(d & ".prx")
+        Global.Easy.My.MyProject.Forms.Form1.ÖffneDatei(d)
+        Ui.Warte(300)
+        Dim f = Global.Easy.My.MyProject.Forms.db
+        If pro IsNot Nothing Then
+            f.RPro.Text = pro
+            Rufe(f, "Kompilieren")
+        End If
+        Return f
+    End Function
+
+    Private Shared Function Rufe(f As Object, n As String, ParamArray a() As Object) As Object
+        Return GetType(db).GetMethod(n, Bf).Invoke(f, a)
+    End Function
+
+    Private Shared Function Wert(f As Object, n As String) As Object
+        Return GetType(db).GetField(n, Bf).GetValue(f)
+    End Function
+
+    Private Shared Sub Taste(f As db, k As Keys)
+        Rufe(f, "RDS_KeyDown", f.RDS, New KeyEventArgs(k))
+        Ui.Warte(50)
+    End Sub
+
+    Private Shared Sub Menü(f As db, n As String, c As String)
+        Rufe(f, n, Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem(CStr(Wert(f, c)))))
+    End Sub
+
+    Private Shared Sub Warte(f As db)
+        Do
+            Ui.Warte(100)
+        Loop While f.BackgroundWorker1.IsBusy Or f.BGMail.IsBusy
+        Ui.Warte(200)
+    End Sub
+
+    Private Shared Function Datei() As String
+        Return File.ReadAllText(Module1.PpDaten & "dbtest.daten")
+    End Function
+
+    Private Shared Sub Zu(f As db)
+        GetType(db).GetField("ZeigeNichtDateieinfügenDialog", Bf).SetValue(f, True)
+        f.Close()
+        Ui.Warte(200)
+    End Sub
+
+    Private Shared Function Text(m As String) As String
+        m = m.Replace(vbCr, "")
+        Dim k As Integer = m.IndexOf(vbLf & vbLf)
+        If Not m.Substring(0, k).Contains("base64") Then Return m
+        Return System.Text.Encoding.GetEncoding(28591).GetString(Convert.FromBase64String(m.Substring(k + 2)))
+    End Function
+
+    Private Shared Sub SetzeZeile(f As db, i As Integer, t As String)
+        Dim z As String() = f.RDS.Text.Split(ControlChars.Lf)
+        z(i) = z(i).Substring(0, 20) & t
+        f.RDS.Text = String.Join(ControlChars.Lf, z)
+    End Sub
+
+    <Fact>
+    Public Sub J30_BlätternÄndernNeuLöschenSuchen()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Assert.StartsWith("Musterm", f.RDS.Text.Split(ControlChars.Lf)(0).Substring(20))
+                   Taste(f, Keys.F10)
+                   Assert.Contains("Musterfrau", f.RDS.Text)
+                   Taste(f, Keys.F11)
+                   Assert.Contains("Mustermann", f.RDS.Text)
+                   Dim sk As Integer = Directory.GetFiles(Module1.pppSecurity, "dbtest.daten sk*").Length
+                   SetzeZeile(f, 14, "Testnotiz")
+                   Taste(f, Keys.Control Or Keys.S)
+                   Warte(f)
+                   Assert.Contains("Testnotiz", Datei())
+                   Assert.Equal(sk + 1, Directory.GetFiles(Module1.pppSecurity, "dbtest.daten sk*").Length)
+                   Taste(f, Keys.Control Or Keys.N)
+                   SetzeZeile(f, 0, "Beispiel")
+                   Taste(f, Keys.Control Or Keys.S)
+                   Warte(f)
+                   Assert.Contains("Beispiel", Datei())
+                   Assert.Equal(3L, Wert(f, "Total"))
+                   Ui.Antwort = DialogResult.Yes
+                   Taste(f, Keys.Control Or Keys.Shift Or Keys.Delete)
+                   Warte(f)
+                   Assert.DoesNotContain("Beispiel", Datei())
+                   Ui.Eingabe = "erika"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Assert.Contains("Musterfrau", f.RDS.Text)
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J32_TabelleUndFiltertabelle()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Ui.Eingabe = ""
+                   Taste(f, Keys.F1)
+                   Assert.Equal(3, f.LsvTab.Items.Count)
+                   f.LsvTab.Visible = False
+                   Taste(f, Keys.Shift Or Keys.Delete)
+                   SetzeZeile(f, 5, "*münch")
+                   Taste(f, Keys.Shift Or Keys.F1)
+                   Assert.Equal(2, f.LsvTab.Items.Count)
+                   Assert.Contains("Musterfrau", f.LsvTab.Items(0).Text & f.LsvTab.Items(1).Text)
+                   Assert.Contains("Mustermann", f.RDS.Text)
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J33_ProgrammBeimSpeichernUndÜberDieGanzeDb()
+        Ui.Run(Sub()
+                   Dim f = Öffne("If Ort = ""10115 Berlin"" then" & vbLf & "Bemerkung = ""Hauptstadt""" & vbLf & "MsgBox = Zuname" & vbLf & "else" & vbLf & "Bemerkung = Vorname" & vbLf & "EndIf" & vbLf & "*** ENDE ***")
+                   Assert.True(File.Exists(Module1.PpDaten & "dbtest.daten.prx"))
+                   Ui.Gezeigt.Clear()
+                   SetzeZeile(f, 1, "x")
+                   Taste(f, Keys.Control Or Keys.S)
+                   Warte(f)
+                   Assert.Contains("Mustermann", Ui.Gezeigt)
+                   Assert.Contains("Hauptstadt", f.RDS.Text)
+                   Ui.Antwort = DialogResult.Yes
+                   Menü(f, "CMX_ItemClicked", "PLaufFürDieDB")
+                   Warte(f)
+                   Dim erika = Datei().Split(ControlChars.Lf).First(Function(x) x.StartsWith("Musterfrau")).Split(ChrW(7))
+                   Assert.Equal("Erika" & ChrW(8), erika(14))
+                   Ui.Gezeigt.Clear()
+                   Menü(f, "CMX_ItemClicked", "FeldAnalyseC")
+                   Assert.Contains("Feldanalyse für das Feld Zuname", Ui.Gezeigt.Last)
+                   Assert.Contains("verschiedene Einträge: 2", Ui.Gezeigt.Last)
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J34_SerienmailsErreichenDenMailserver()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Dim brief As String = Module1.ppEditor & "serienbrief.txt", marke As String = "T" & Now.Ticks
+                   File.WriteAllText(brief, "Hallo *Vorname* *Zuname* " & marke)
+                   File.WriteAllText(Module1.PpMKonten & "dbtest.konto", String.Join(vbTab, {"dbtest", "easystest@mail.example", "easystest", "easystest", "Easys Test", "mail.example", "587", "1", "TLS", "mail.example", "995", "0"}))
+                   Ui.Eingabe = ""
+                   Taste(f, Keys.F1)
+                   Dim wähler As New Timer With {.Interval = 10, .Enabled = True}
+                   AddHandler wähler.Tick, Sub()
+                                               Dim p = Application.OpenForms.OfType(Of DateiEinfügen).FirstOrDefault
+                                               If p IsNot Nothing AndAlso p.Visible Then Module1.EDatei = brief : p.DialogResult = DialogResult.OK
+                                           End Sub
+                   Ui.Eingabe = "Serienbetreff"
+                   Rufe(f, "SerienMailsZusammenstellen")
+                   wähler.Dispose()
+                   f.LstKonten.SelectedIndex = f.LstKonten.Items.IndexOf("Über das dbtest.konto")
+                   Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Enter))
+                   Warte(f)
+                   File.Delete(Module1.PpMKonten & "dbtest.konto")
+                   Ui.Warte(2000)
+                   Dim da = Directory.GetFiles("/home/easystest/Maildir/new").Select(Function(x) Text(File.ReadAllText(x))).Where(Function(x) x.Contains(marke)).ToList
+                   Assert.Equal(2, da.Count)
+                   Assert.Contains(da, Function(x) x.Contains("Hallo Erika Musterfrau"))
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J35_NeuesFeld()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Ui.Eingabe = "Kundennr"
+                   Menü(f, "CMX_ItemClicked", "NeuesFeldzufügen")
+                   f.LstAlleFeldnamen.SelectedIndex = 3
+                   Rufe(f, "LstAlleFeldnamen_KeyDown", f.LstAlleFeldnamen, New KeyEventArgs(Keys.Enter))
+                   Warte(f)
+                   Assert.Contains(ChrW(7) & "Anrede" & ChrW(7) & "Kundennr" & ChrW(7) & "Straße", Datei())
+                   Assert.Contains("Kundennr", f.RDS.Text)
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    ' The interpreter: If with else, assignment of a text, of a field and of joined values, Rechne.
+    <Fact>
+    Public Sub Interpreter_IfElseUndZuweisungen()
+        Ui.Run(Sub()
+                   Dim f = Öffne("If Zuname = ""Niemand"" then" & vbLf & "Fax = ""falsch""" & vbLf & "else" & vbLf & "Fax = Vorname Anrede" & vbLf & "EndIf" & vbLf & "If Geburtstag < ""01.01.1970"" then" & vbLf & "Mobil = ""alt""" & vbLf & "EndIf" & vbLf & "*** ENDE ***")
+                   SetzeZeile(f, 1, "y")
+                   Taste(f, Keys.Control Or Keys.S)
+                   Warte(f)
+                   Dim z As String() = f.RDS.Text.Split(ControlChars.Lf)
+                   Assert.Equal("Max Herr", z(8).Substring(20))
+                   Assert.Equal("alt", z(9).Substring(20))
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    ' The filter words of FilterC: begins, contains, not, any, empty, length, smaller, dates.
+    <Fact>
+    Public Sub FilterTabelle_Filterformen()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   For Each t In {"Mei*|Meier|Bremer", "*eie|Meier|Mai", ")eie|Mai|Meier", "?|x|", "#||x", "___|abc|abcd", "<5|3|7", "bisDatum 01.01.1970|24.12.1960|01.05.1970", "vomDatum 01.01.1970|01.05.1970|24.12.1960", "v-bDatum 01.01.1960 31.12.1965|24.12.1960|01.05.1970", "meier|MEIER|Meierei"}
+                       Dim w = t.Split("|"c)
+                       Assert.True(CBool(Rufe(f, "FilterPasst", w(1), w(0))), t)
+                       Assert.False(CBool(Rufe(f, "FilterPasst", w(2), w(0))), t)
+                   Next
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Kompilieren_LehntUnbekanntenBefehlAb()
+        Ui.Run(Sub()
+                   Ui.Gezeigt.Clear()
+                   Dim f = Öffne("Quatschbefehl Zuname" & vbLf & "*** ENDE ***")
+                   Assert.False(File.Exists(Module1.PpDaten & "dbtest.daten.prx"))
+                   Assert.DoesNotContain("Kompilierung erfolgreich.", Ui.Gezeigt)
+                   Zu(f)
+               End Sub)
+    End Sub
+End Class
