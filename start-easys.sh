@@ -18,6 +18,7 @@ stale "$upd/esupdate.exe" "$here/002_eSUpdate/src" && { flock /tmp/easybuild.loc
 mkdir -p "$pd/iview438g" "$pd/gs/bin"
 cp -a "$easy/." "$pd/"
 cp -a "$upd/esupdate.exe" "$upd/esupdate.exe.config" "$pd/"
+chmod +x "$pd/esupdate.exe"  # Easy starts it with Shell("esupdate.exe"): Mono runs it only when executable
 cp -an "$upd/"*.dll "$pd/"
 [ -x "$here/stubs/programs/place.sh" ] && "$here/stubs/programs/place.sh" "$pd"
 # data: copied once, so what the program changes (Easys.ini, progid.id, ...) is kept

@@ -205,7 +205,7 @@ Restart:
         If MakroStr.StartsWith("Msg:") Then
             TimerMakro.Enabled = False
             Dim posI = InStr(MakroStr, Chr(7))
-            MsgBox(MakroStr.Substring(4, posI - 4))
+            MsgBox(MakroStr.Substring(4, posI - 5))
             MakroStr = MakroStr.Substring(posI)
             TimerMakro.Enabled = True
             GoTo Restart

@@ -31,8 +31,8 @@ Public Class MakroausListeStarten
         LblStatus.Text = Lst.Items.Count.ToString & Prompt & " vorhanden"
     End Sub
 
-    Private Sub MakroausListeStarten_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-        Lst.SelectedIndex = 0
+    Private Sub MakroausListeStarten_Shown(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+        If Lst.Items.Count > 0 Then Lst.SelectedIndex = 0
     End Sub
 
     Private Sub Lst_KeyDown(sender As Object, e As KeyEventArgs) Handles Lst.KeyDown

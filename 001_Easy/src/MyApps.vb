@@ -631,7 +631,7 @@ Laute10:
         GibMyAppsVarAus = False
         Close()
         Dim SM As New System.IO.DirectoryInfo(Environment.ExpandEnvironmentVariables("%windir%\system32"))
-        Process.Start(SM.ToString & "\mmc.exe", "devmgmt.msc")
+        Try : Process.Start(SM.ToString & "\mmc.exe", "devmgmt.msc") : Catch : End Try
         GoTo LT9999
 helpen:
 Lauthelpen0:
@@ -883,7 +883,7 @@ Suche000:
             If x = 35 Then x = 65
             For anf = x To 90
                 Dim hdd As String = Chr(anf) & ":\"
-                If My.Computer.FileSystem.GetDriveInfo(hdd).IsReady Then
+                If IO.Directory.Exists(hdd) Then
                     LstSwd.Items(0) = " Die Suche läuft"
                     LstSwd.SelectedIndex = 0
                     LstSwd.Enabled = True

@@ -27,6 +27,7 @@ Public Class MailTests
 
     ''' <summary>An account file in the GUIDE §4 format.</summary>
     Private Shared Function Konto(name As String, Optional pw As String = "easystest", Optional behalten As String = "1") As String
+        Ui.Starte()
         Dim imap = name.EndsWith(".imap")
         Dim p = Module1.PpMKonten & name
         File.WriteAllText(p, String.Join(vbTab, {name, Adr, "easystest", pw, "Easys Test", "mail.example", "587", "1", "TLS",
@@ -88,6 +89,7 @@ Public Class MailTests
     End Sub
 
     Private Shared Function Eml(tag As String) As String
+        Ui.Starte()
         Dim m = Mail(tag)
         Dim p = Module1.PpMPostEingang & tag & ".emlu"
         m.WriteTo(p)
@@ -130,6 +132,14 @@ Public Class MailTests
         Next
         Module1.ImapAktiv = False
     End Sub
+
+    ''' <summary>Opens the mail window in IMAP mode and logs in to the account (Enter in LstKonten): the folder tree shows.</summary>
+    Private Shared Function ImapÖffnen(konto As String) As mails
+        Dim m = MailsÖffnen(True)
+        m.LstKonten.SelectedIndex = m.LstKonten.Items.IndexOf(konto)
+        Taste(m.LstKonten, Keys.Enter)
+        Return m
+    End Function
 
     <Fact>
     Public Sub J25_KontoAnlegenMitEmpfangsUndSendetest()
@@ -222,9 +232,10 @@ Public Class MailTests
     <Fact>
     Public Sub J28_AntwortMitAnlageWirdGesendetUndKommtAn()
         Dim t = Tag("J28"), p = "", k = ""
-        Dim anl = Path.Combine(Path.GetTempPath, t & ".txt")
+        Dim anl = ""
         Ui.Run(Sub()
                    Try
+                       Ui.Starte() : anl = Module1.PppTmp & t & ".txt"
                        File.WriteAllText(anl, "Anlage " & t)
                        p = Eml(t) : k = Konto("j28test.konto")
                        Dim m = MailsÖffnen()
@@ -239,7 +250,7 @@ Public Class MailTests
                        m.LstAnlagen.Items.Add(anl)
                        Taste(m, Keys.Control Or Keys.Enter)
                        Dim an = AufServer("Re: " & t, , 20)
-                       Assert.Single(an)
+                       Assert.True(an.Count = 1, String.Join(vbLf, Ui.Gezeigt))
                        Assert.Equal("<" & t & "@mail.example>", an(0).Headers("In-Reply-To"))
                        Assert.Equal(t & ".txt", an(0).Attachments.Single.ContentDisposition.FileName)
                        Assert.Contains(Directory.GetFiles(Module1.PpmGesendet), Function(d) File.ReadAllText(d).Contains("Subject: Re: " & t))
@@ -257,9 +268,7 @@ Public Class MailTests
                    Try
                        Senden(t, "INBOX")
                        k = Konto("j29test.imap")
-                       Dim m = MailsÖffnen(True)
-                       m.LstKonten.SelectedIndex = m.LstKonten.Items.IndexOf("j29test.imap")
-                       Taste(m.LstKonten, Keys.Enter)
+                       Dim m = ImapÖffnen("j29test.imap")
                        Dim namen = m.tv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToList
                        Assert.Subset(namen.ToHashSet, {"INBOX", "Drafts", "Sent", "Trash"}.ToHashSet)
                        m.tv.SelectedNode = m.tv.Nodes("INBOX")
@@ -275,6 +284,110 @@ Public Class MailTests
                        If m.LstImap.Visible Then Taste(m.LstImap, Keys.Escape)
                        Assert.Empty(AufServer(t))
                        Assert.Single(AufServer(t, "Trash"))
+                   Finally
+                       Schließen(k)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FalschesPasswortGibtDieMeldungDesProgramms()
+        Dim p = "", k = ""
+        Ui.Run(Sub()
+                   Try
+                       p = Konto("j00falsch.konto", "falsch") : k = Konto("j00falsch.imap", "falsch")
+                       Dim m = MailsÖffnen()
+                       Taste(m.lsvOrdner, Keys.F9)
+                       Assert.Equal("Die Anmeldung an mail.example ist fehlgeschlagen!", Ui.Gezeigt.Last)
+                       Schließen()
+                       m = ImapÖffnen("j00falsch.imap")
+                       Assert.Equal("Der Server ist unbekannt oder keine Internetverbindung da!", Ui.Gezeigt.Last)
+                       Assert.False(m.Visible)
+                   Finally
+                       Schließen(p, k)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EntwurfWirdGespeichertUndWiederGeöffnet()
+        Dim t = Tag("Entwurf"), k = ""
+        Ui.Run(Sub()
+                   Try
+                       k = Konto("j28entwurf.konto")
+                       Dim m = MailsÖffnen()
+                       Taste(m.lsvOrdner, Keys.Control Or Keys.M)
+                       m.RtfAn.Text = Adr : m.RtfBetreff.Text = t : m.RtfBody.Text = "Entwurfstext " & t
+                       Taste(m.RtfBody, Keys.Control Or Keys.S)
+                       Dim d = Directory.GetFiles(Module1.PpmEntwürfe).Single(Function(x) File.ReadAllText(x).Contains(t))
+                       OrdnerÖffnen(m, "entwürfe")
+                       MailWählen(m, t)
+                       Taste(m.LsvMails, Keys.Enter)
+                       Assert.False(m.RtfBody.ReadOnly)
+                       Assert.Equal(Adr, m.RtfAn.Text.Trim)
+                       Assert.Equal(t, m.RtfBetreff.Text)
+                       Assert.Contains("Entwurfstext " & t, m.RtfBody.Text)
+                       Assert.False(File.Exists(d))
+                       Ui.Antwort = DialogResult.No      ' sna: leave the draft without saving
+                       Taste(m.RtfBody, Keys.Escape)
+                   Finally
+                       Schließen(k)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImapOrdnerAnlegenMailHineinkopierenUndLöschen()
+        Dim t = Tag("J29o"), k = "", o = "J29o" & t.Substring(5)
+        Ui.Run(Sub()
+                   Try
+                       Senden(t, "INBOX")
+                       k = Konto("j29ordner.imap")
+                       Dim m = ImapÖffnen("j29ordner.imap")
+                       Ui.Eingabe = o
+                       Taste(m.tv, Keys.Control Or Keys.N)
+                       Assert.NotNull(m.tv.Nodes(o))
+                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Taste(m.tv, Keys.Right)
+                       m.LstImap.SelectedIndex = m.LstImap.Items.Cast(Of String).ToList.FindIndex(Function(x) x.Contains(t))
+                       Taste(m.LstImap, Keys.Space)
+                       Taste(m.LstImap, Keys.Escape)
+                       m.tv.SelectedNode = m.tv.Nodes(o)
+                       Taste(m.tv, Keys.Control Or Keys.V)
+                       Assert.Single(AufServer(t, o))
+                       Assert.Single(AufServer(t))
+                       Ui.Antwort = DialogResult.Yes
+                       Taste(m.tv, Keys.Delete)
+                       Assert.Null(m.tv.Nodes(o))
+                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Taste(m.tv, Keys.Delete)
+                       Assert.StartsWith("Folgende Ordner können nicht gelöscht werden:", Ui.Gezeigt.Last)
+                       Assert.NotNull(m.tv.Nodes("INBOX"))
+                   Finally
+                       Schließen(k)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImapGesendeteMailUndEntwurfLiegenAufDemServer()
+        Dim t = Tag("J29s"), k = ""
+        Ui.Run(Sub()
+                   Try
+                       k = Konto("j29senden.imap")
+                       Dim m = ImapÖffnen("j29senden.imap")
+                       Taste(m.tv, Keys.Control Or Keys.M)
+                       m.RtfAn.Text = Adr : m.RtfBetreff.Text = t & " Entwurf" : m.RtfBody.Text = "Text " & t
+                       Taste(m.RtfBody, Keys.Control Or Keys.S)
+                       Assert.Single(AufServer(t & " Entwurf", "Drafts"))
+                       m.tv.Focus()
+                       Taste(m.tv, Keys.Control Or Keys.M)
+                       m.RtfAn.Text = Adr : m.RtfBetreff.Text = t : m.RtfBody.Text = "Text " & t
+                       Taste(m, Keys.Control Or Keys.Enter)
+                       Assert.Single(AufServer(t, "Sent"))
+                       Assert.Single(AufServer(t, , 20))
                    Finally
                        Schließen(k)
                        Aufräumen(t)
