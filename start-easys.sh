@@ -40,6 +40,8 @@ if [ -z "$DISPLAY" ]; then
     trap 'kill $xvfb 2>/dev/null' EXIT
     export DISPLAY=:$n
     sleep 1
+    # a window manager gives the windows keyboard focus (Debian openbox)
+    command -v openbox >/dev/null && { openbox >/dev/null 2>&1 & }
 fi
 
 cd "$pd"

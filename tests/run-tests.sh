@@ -14,4 +14,5 @@ cp -an "$here/tests/Easy.Tests/bin/Debug/net48/." "$pd/"
 cp -a ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. "$pd/"
 cd "$pd"
 export MONO_IOMAP=all LANG=de_DE.UTF-8 LC_ALL=de_DE.UTF-8
-xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@" | tee /tmp/easys-tests.log
+[ -e /dev/snd ] || export ALSA_CONFIG_PATH="$here/stubs/sound/asound.conf"
+xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@" | tee "${EASYS_TEST_LOG:-/tmp/easys-tests.log}"

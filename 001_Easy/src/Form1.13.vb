@@ -1,7 +1,7 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub CmExtras_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
+    Private Sub CmExtras_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles CmExtras.ItemClicked
         CmExtras.Close()
         Select Case e.ClickedItem.Text
             Case "Einstellungsverwaltung"

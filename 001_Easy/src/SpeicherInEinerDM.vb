@@ -42,7 +42,7 @@ Public Class SpeicherInEinerDM
             ' alle dms laden
             For Each SFileDM As String In .GetFiles(PpDokumente, FileIO.SearchOption.SearchTopLevelOnly, "*.esd")
                 ' die Datei selbst nicht anzeigen
-                If SFileDM.ToLower <> dMName.ToLower Then
+                If SFileDM.ToLower.Replace("/", "\") <> dMName.ToLower.Replace("/", "\") Then
                     ' Keep this separator format, since CmdOK_Click cuts the name at it.
                     LsvDm.Items.Add(.GetFileInfo(SFileDM).Name & "  " & Chr(7) & "  Enter oder ESC für Abbruch")
                 End If

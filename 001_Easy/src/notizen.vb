@@ -899,16 +899,16 @@ x:
         If EingabeES.Length > 0 Then
             SuchWort = EingabeES
             If ZeilenAnfangssucheIstAktiv Then
-                If Not SuchWort.StartsWith(vbCr) Then SuchWort = vbCr + SuchWort
+                If Not SuchWort.StartsWith(vbLf) Then SuchWort = vbLf + SuchWort
             End If
             ' A search term with no capital letters is searched without regard to case. Any
             ' capital letter makes the search case-sensitive.
             If SuchWort = SuchWort.ToLower Then
                 ' The search starts one character after the caret, so F3 does not find the match
                 ' it is already on.
-                ab = rtf.Find(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.None)
+                ab = Finde(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.None)
             Else
-                ab = rtf.Find(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                ab = Finde(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
             End If
             If ab = -1 Then
                 xf()
@@ -966,7 +966,7 @@ x:
         Dim hatgesprungen As Boolean
         Dim akt As Integer
         If rtf.Text.Contains(vbLf + "##") Then
-            akt = rtf.Find(vbLf + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
+            akt = Finde(vbLf + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
 
             If akt = -1 Then
                 rtf.SelectionStart = 0

@@ -35,7 +35,7 @@ Partial Public Class texte
                         BlockString = BlockString.Replace("|<br />", "|")
                         BlockString = BlockString.Replace("|</p>", "|")
                         Call Md2HtmlTabellenErkennen()
-                        abschnitt += BlockString
+                        abschnitt += BlockString & jZ(i).ToString & vbLf
                         BlockString = ""
                     Else
                         abschnitt += jZ(i).ToString & vbLf

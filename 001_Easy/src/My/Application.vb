@@ -3,6 +3,7 @@ Namespace My
     Partial Friend Class MyApplication
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.Easy.Form1
+            AddHandler System.Windows.Forms.Application.Idle, AddressOf MenüsAnschließen
         End Sub
     End Class
 End Namespace
