@@ -164,7 +164,7 @@ RAUS:
                 If LwName.Trim = "MB" Then LwName = " Nicht verfügbar!"
                 z = z + 1 : If volname = "" Then volname = "nicht festgelegt"
                 ' "C:\" becomes "C:", which is compared as a string with the backup drive letter.
-                Dim laufwerk As String = LwBezeichnung.Substring(0, 2).ToUpper
+                Dim laufwerk As String = Strings.Left(LwBezeichnung, 2).ToUpper
                 Dim externsicherung As String = ""
                 Select Case SicherheitSndI
                     Case 1 : externsicherung = "D:"

@@ -251,6 +251,7 @@ NochmalMaxVol:
     Private Sub ÖffneOderDownload(ByVal DLFile As String)
         Prompt = ""
         JaNein.DialogResult = DialogResult.None
+        If Not DLFile.Contains("://") Then DLFile = "https://" & DLFile
         Dim Datei As String = Path.GetFileName(New Uri(DLFile).AbsolutePath)
         If Path.GetExtension(Datei) = "" Or " .htm .html .php .asp .aspx ".Contains(" " & Path.GetExtension(Datei).ToLower & " ") Then Exit Sub
         Prompt = Datei & " in den Ordner Downloads herunterladen?"
@@ -264,7 +265,10 @@ NochmalMaxVol:
             End Try
             mld.ShowDialog()
         Else
-            Process.Start(DLFile)
+            Try
+                Process.Start(DLFile)
+            Catch
+            End Try
             Prompt = "x"
         End If
     End Sub

@@ -13,6 +13,7 @@ Public Class DateiTests
     End Function
 
     Private Shared Sub Taste(c As Control, k As Keys)
+        Console.WriteLine("TASTE " & k.ToString & " " & c.Name & " vis=" & c.Visible & " " & F.DateiEinfügen.Tv.Visible)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
         Ui.Warte(200)
     End Sub
@@ -22,8 +23,10 @@ Public Class DateiTests
         Return CStr(GetType(DateiEinfügen).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
     End Function
 
+    ''' <summary>Clicks a menu item as the shown menu does.</summary>
     Private Shared Sub Menü(m As ContextMenuStrip, text As String)
-        m.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text).PerformClick()
+        Dim i = m.Items.Cast(Of ToolStripItem).First(Function(x) x.Text = text)
+        GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {New ToolStripItemClickedEventArgs(i)})
         Ui.Warte(300)
     End Sub
 

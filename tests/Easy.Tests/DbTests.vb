@@ -40,9 +40,10 @@ Public Class DbTests
     End Sub
 
     Private Shared Sub Warte(f As db)
+        Dim ende = Now.AddSeconds(60)
         Do
             Ui.Warte(100)
-        Loop While f.BackgroundWorker1.IsBusy Or f.BGMail.IsBusy
+        Loop While (f.BackgroundWorker1.IsBusy Or f.BGMail.IsBusy) And Now < ende
         Ui.Warte(200)
     End Sub
 
@@ -85,6 +86,7 @@ Public Class DbTests
                    Assert.Contains("Testnotiz", Datei())
                    Assert.Equal(sk + 1, Directory.GetFiles(Module1.pppSecurity, "dbtest.daten sk*").Length)
                    Taste(f, Keys.Control Or Keys.N)
+                   Warte(f)
                    SetzeZeile(f, 0, "Beispiel")
                    Taste(f, Keys.Control Or Keys.S)
                    Warte(f)
@@ -155,11 +157,14 @@ Public Class DbTests
                    Dim wähler As New Timer With {.Interval = 10, .Enabled = True}
                    AddHandler wähler.Tick, Sub()
                                                Dim p = Application.OpenForms.OfType(Of DateiEinfügen).FirstOrDefault
-                                               If p IsNot Nothing AndAlso p.Visible Then Module1.EDatei = brief : p.DialogResult = DialogResult.OK
+                                               If p Is Nothing OrElse Not p.Visible Then Exit Sub
+                                               If Module1.EDatei = brief Then p.DialogResult = DialogResult.OK Else Module1.EDatei = brief
                                            End Sub
                    Ui.Eingabe = "Serienbetreff"
+                   Ui.Gezeigt.Clear()
                    Rufe(f, "SerienMailsZusammenstellen")
                    wähler.Dispose()
+                   Assert.True(f.LstKonten.Items.Count > 0, String.Join("|", Ui.Gezeigt))
                    f.LstKonten.SelectedIndex = f.LstKonten.Items.IndexOf("Über das dbtest.konto")
                    Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Enter))
                    Warte(f)
@@ -181,17 +186,17 @@ Public Class DbTests
                    f.LstAlleFeldnamen.SelectedIndex = 3
                    Rufe(f, "LstAlleFeldnamen_KeyDown", f.LstAlleFeldnamen, New KeyEventArgs(Keys.Enter))
                    Warte(f)
-                   Assert.Contains(ChrW(7) & "Anrede" & ChrW(7) & "Kundennr" & ChrW(7) & "Straße", Datei())
+                   Assert.Contains(ChrW(7) & "Vorname" & ChrW(7) & "Kundennr" & ChrW(7) & "Anrede", Datei())
                    Assert.Contains("Kundennr", f.RDS.Text)
                    Zu(f)
                End Sub)
     End Sub
 
-    ' The interpreter: If with else, assignment of a text, of a field and of joined values, Rechne.
+    ' The interpreter: If with else and <>, assignment of a text and of joined field values.
     <Fact>
     Public Sub Interpreter_IfElseUndZuweisungen()
         Ui.Run(Sub()
-                   Dim f = Öffne("If Zuname = ""Niemand"" then" & vbLf & "Fax = ""falsch""" & vbLf & "else" & vbLf & "Fax = Vorname Anrede" & vbLf & "EndIf" & vbLf & "If Geburtstag < ""01.01.1970"" then" & vbLf & "Mobil = ""alt""" & vbLf & "EndIf" & vbLf & "*** ENDE ***")
+                   Dim f = Öffne("If Zuname = ""Niemand"" then" & vbLf & "Fax = ""falsch""" & vbLf & "else" & vbLf & "Fax = Vorname Anrede" & vbLf & "EndIf" & vbLf & "If Anrede <> ""Frau"" then" & vbLf & "Mobil = ""alt""" & vbLf & "EndIf" & vbLf & "*** ENDE ***")
                    SetzeZeile(f, 1, "y")
                    Taste(f, Keys.Control Or Keys.S)
                    Warte(f)

@@ -38,7 +38,7 @@ Public Class TerminTests
     ''' <summary>Opens the calendar with Ctrl+T on the main tree, with empty termine files; restores them after.</summary>
     Private Shared Sub MitKalender(a As Action(Of Termin))
         Ui.Starte()
-        Dim t = File.ReadAllText(Module1.terminDatei), b = File.ReadAllText(Module1.terminDateiBak)
+        Dim alt = {Module1.terminDatei, Module1.terminDateiBak}.Select(Function(d) If(File.Exists(d), File.ReadAllText(d), Nothing)).ToArray()
         File.WriteAllText(Module1.terminDatei, "")
         File.WriteAllText(Module1.terminDateiBak, "")
         Try
@@ -50,8 +50,9 @@ Public Class TerminTests
             Ui.Vorher = Nothing
             If Global.Easy.My.MyProject.Forms.Termin.Visible Then Global.Easy.My.MyProject.Forms.Termin.Close()
             Ui.Warte(100)
-            File.WriteAllText(Module1.terminDatei, t)
-            File.WriteAllText(Module1.terminDateiBak, b)
+            For Each d In {({Module1.terminDatei, alt(0)}), ({Module1.terminDateiBak, alt(1)})}
+                If d(1) Is Nothing Then File.Delete(d(0)) Else File.WriteAllText(d(0), d(1))
+            Next
         End Try
     End Sub
 
