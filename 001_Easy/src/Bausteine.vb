@@ -1,5 +1,5 @@
 Public Class Bausteine
-  Private Const DemoBaustein As String = "TBS:Musterbaustein" & vbCrLf & "Ich danke für die Nachricht" & vbCrLf & "und verbleibe mit freundlichen Grüßen.TBS:" & vbCrLf
+  Private Const DemoBaustein As String = "TBS:Musterbaustein" & vbCrLf & "Ich danke für die Nachricht" & vbCrLf & "und verbleibe mit freundlichen Grüßen." & vbCrLf & "TBS:" & vbCrLf
   Private Const TbsAbbruch As String = " Abbrechen   Escape"
   Private Const TbsBearb As String = "Bearbeite Textbaustein   Strg+B"
   Private Const CopierInZWA As String = "Kopiere Texbaustein für andere APPS   Strg+C"

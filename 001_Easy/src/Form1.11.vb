@@ -151,7 +151,7 @@ EINLESEN:
         If NachPdfScannen Then WievieleBlätter += 1
         If JaNein.DialogResult = DialogResult.Yes Then
             If NachPdfScannen = False Then SendKeys.Send("fn") Else SendKeys.Send("q")
-        Else
+        ElseIf NachPdfScannen Then
             ' PdfDateikette begins with a space, so each name is a separate argument. Ghostscript
             ' merges the files in scan order.
             Dim pdfPara As String = "-dBATCH -dNOPAUSE -sDEVICE=pdfwrite -sOutputFile=ausgabe.pdf" & PdfDateikette

@@ -26,7 +26,7 @@ Partial Public Class Form1
         ZuletztBesuchteDatei = öD
         ' The earlier entry is removed before appending, so each path appears once and the most
         ' recent one is last; the comparison ignores case.
-        AltStringES = Replace(AltStringES, Chr(7) & öD & Chr(7), Chr(7), Compare:=CompareMethod.Text)
+        AltStringES = Mid(Replace(Chr(7) & AltStringES, Chr(7) & öD & Chr(7), Chr(7), Compare:=CompareMethod.Text), 2)
         AltStringES = AltStringES & öD & Chr(7)
         File.WriteAllText(AltDatei, AltStringES)
         TimerWartenBeep.Enabled = False

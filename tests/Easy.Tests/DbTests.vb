@@ -154,16 +154,16 @@ Public Class DbTests
                    File.WriteAllText(Module1.PpMKonten & "dbtest.konto", String.Join(vbTab, {"dbtest", "easystest@mail.example", "easystest", "easystest", "Easys Test", "mail.example", "587", "1", "TLS", "mail.example", "995", "0"}))
                    Ui.Eingabe = ""
                    Taste(f, Keys.F1)
-                   Dim wähler As New Timer With {.Interval = 10, .Enabled = True}
-                   AddHandler wähler.Tick, Sub()
-                                               Dim p = Application.OpenForms.OfType(Of DateiEinfügen).FirstOrDefault
-                                               If p Is Nothing OrElse Not p.Visible Then Exit Sub
-                                               If Module1.EDatei = brief Then p.DialogResult = DialogResult.OK Else Module1.EDatei = brief
-                                           End Sub
+                   ' The file picker (DateiEinfügen, modal) hands the letter back as the user's Enter does.
+                   Ui.Vorher = Function(p)
+                                   If Not TypeOf p Is DateiEinfügen Then Return False
+                                   Module1.EDatei = brief
+                                   p.Close()
+                                   Return True
+                               End Function
                    Ui.Eingabe = "Serienbetreff"
                    Ui.Gezeigt.Clear()
                    Rufe(f, "SerienMailsZusammenstellen")
-                   wähler.Dispose()
                    Assert.True(f.LstKonten.Items.Count > 0, String.Join("|", Ui.Gezeigt))
                    f.LstKonten.SelectedIndex = f.LstKonten.Items.IndexOf("Über das dbtest.konto")
                    Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Enter))

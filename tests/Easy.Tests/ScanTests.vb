@@ -98,7 +98,7 @@ Public Class ScanTests
                        Warten(Function() fertig)
                        Ui.Warte(1000)
                        Dim neu = Directory.GetFiles(jpg).Except(vorher).Single()
-                       Assert.Equal(1700, Drawing.Image.FromFile(neu).Width)
+                       Assert.Equal(1700, New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(neu))).Width)
                        Assert.Equal("alt", File.ReadAllText(aus))
                    Finally
                        For Each d In Directory.GetFiles(jpg).Except(vorher) : File.Delete(d) : Next
