@@ -176,7 +176,7 @@ Partial Module Module1
 
     Public Sub LadeAutoText()
         ' A missing file is created with one entry, so the split below always has input.
-        If Not IO.File.Exists(AutoTextDatei) Then IO.File.WriteAllText(AutoTextDatei, "mfg mit freundlichen Grüßen")
+        If Not IO.File.Exists(AutoTextDatei) Then IO.File.WriteAllText(AutoTextDatei, "mfg mit freundlichen Grüßen" & vbLf)
         Dim lastAutoText As String = My.Computer.FileSystem.ReadAllText(AutoTextDatei)
         ' Only LF splits, so with a CRLF file each entry keeps a trailing CR.
         ATB = lastAutoText.ToString.Split(vbLf)

@@ -997,7 +997,7 @@ Wbs0:
         Tv.Visible = False
         ' Read-only is reset in Abbruch when leaving the table.
         rtf.ReadOnly = True
-        rtf.Text = BdsEs
+        rtf.Text = BdsEs : LocalGeändert = False
         rtf.Visible = True
         rtf.Focus()
         GoTo LT9999

@@ -48,8 +48,8 @@ Public Class openquick
         EdMax = eD.Length - 1
         If EdMax > 0 Then
             EdAktuell = EdMax - 1
-            Drehrum()
             Liste = True
+            Drehrum()
         End If
         If SprechblasenI = 1 Then
             lblHilfe.Text = "Pfeilhoch = zeigt die zuletzt geöffnete Datei an." & vbCrLf _

@@ -174,6 +174,7 @@ Public Class DateiTests
                        Menü(d, "CmKonv_ItemClicked", d.CmKonv, K(t(1)))
                        Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
                        Ui.Warte(500)
+                       Console.WriteLine("KONV " & String.Join("#", Ui.Gezeigt.Skip(Ui.Gezeigt.Count - 3)) & "|" & String.Join(",", IO.Directory.GetFiles(o)))
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next

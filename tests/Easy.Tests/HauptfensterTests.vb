@@ -251,6 +251,7 @@ Public Class HauptfensterTests
                            Taste(F.tv, Keys.Q Or Keys.Control)
                            Try
                                Dim d = Global.Easy.My.MyProject.Forms.DateiEinfügen
+                               Ui.Warte(300)
                                Assert.True(d.Visible)
                                Assert.Equal("Verschiedenes", Feld(d, "RichtigerOrdner").GetValue(d))
                            Finally
@@ -388,7 +389,8 @@ Public Class HauptfensterTests
                        Assert.EndsWith("321=" & ChrW(321) & "  ", m.rtf.Text)
                        Assert.True(m.rtf.ReadOnly)
                        Ui.Eingabe = "32"
-                       Rufe(m, "Abbruch")
+                       Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.Escape))
+                       Assert.True(m.Tv.Visible)
                        m.Tv.SelectedNode = Knoten(m.Tv.Nodes, " Unicode ab dem Wert")
                        Rufe(m, "Tv_KeyDown", m.Tv, New KeyEventArgs(Keys.Enter))
                        Assert.Equal("Der wert muss zwischen 33 und 99999 liegen!", Module1.Prompt)
@@ -487,6 +489,7 @@ Public Class HauptfensterTests
                            TerminTick({Feld(F, "TagesIndex").GetValue(F).ToString & "24:00 MLD:nie", Jetzt() & " QS:Testordner", Jetzt(1) & " QS:Testordner"})
                            Try
                                Dim d = Global.Easy.My.MyProject.Forms.DateiEinfügen
+                               Ui.Warte(300)
                                Assert.True(d.Visible)
                                Assert.Equal("Verschiedenes", Feld(d, "RichtigerOrdner").GetValue(d))
                            Finally
