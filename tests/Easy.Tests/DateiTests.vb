@@ -67,9 +67,9 @@ Public Class DateiTests
     End Sub
 
     Private Shared Sub Bild(datei As String, farbe As Color)
-        Using b As New Bitmap(40, 30)
+        Using b As New Bitmap(40, 30), s As IO.Stream = IO.File.Create(datei)
             Graphics.FromImage(b).Clear(farbe)
-            b.Save(datei, Imaging.ImageFormat.Png)
+            b.Save(s, Imaging.ImageFormat.Png)
         End Using
     End Sub
 
@@ -132,7 +132,6 @@ Public Class DateiTests
                                    Return False
                                End Function
                    Taste(d.Lsv, Keys.Alt Or Keys.Enter)
-                   Console.WriteLine("EIG " & Module1.Delname & "|" & Module1.LBoxIndex & "|" & d.Lsv.Items.Count & "|" & String.Join("#", Ui.Gezeigt.Skip(Ui.Gezeigt.Count - 3)))
                    Assert.Contains("b.txt", eig)
                    Assert.Contains("12 Bytes", eig)
                    Assert.Contains(IO.File.GetCreationTime(z & "b.txt").ToString("dd.MM.yyyy"), eig)
@@ -174,7 +173,6 @@ Public Class DateiTests
                        Menü(d, "CmKonv_ItemClicked", d.CmKonv, K(t(1)))
                        Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
                        Ui.Warte(500)
-                       Console.WriteLine("KONV " & String.Join("#", Ui.Gezeigt.Skip(Ui.Gezeigt.Count - 3)) & "|" & String.Join(",", IO.Directory.GetFiles(o)))
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next
@@ -190,10 +188,12 @@ Public Class DateiTests
         Dim alt = Module1.McOrdner
         Ui.Run(Sub()
                    Ui.Starte()
-                   Module1.McOrdner = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & "/"
+                   ' A user's own folder and quota (the test server's sizecloud.txt gives 0 bytes, which refuses every upload).
+                   Module1.McOrdner = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & "/" : Module1.CloudGröße = 2000000000
                    Dim d = Liste(o, "wolke.txt")
+                   Console.WriteLine("MC0 " & Module1.Dateiliste.Count & "|" & Clipboard.ContainsFileDropList & "|" & Module1.Delname)
                    Taste(d.Lsv, Keys.Control Or Keys.Shift Or Keys.S)
-                   Console.WriteLine("MC " & Module1.Delname & "|" & Module1.ErfolgreicherMcUpload & "|" & Module1.KopierFehler & "|" & Module1.EingabeES & "|" & String.Join("#", Ui.Gezeigt.Skip(Ui.Gezeigt.Count - 3)))
+                   Console.WriteLine("MC " & String.Join("#", Ui.Gezeigt.Skip(5)).Replace(vbCrLf, "/") & "|" & Module1.ErfolgreicherMcUpload & "|" & Module1.McOrdner)
                    Assert.Contains("wolke.txt", Ui.Gezeigt.Last)
                    d.Close()
                    Module1.DirektOrdner = ""

@@ -83,7 +83,7 @@ Public Class HauptfensterTests
                        Feld(F, "FUndAImportnachES").SetValue(F, False)
                    End Try
                End Sub)
-        Assert.Equal("einstellungen:", gezeigt(0).Substring(0, 14))
+        Assert.StartsWith("einstellungen:", gezeigt(0))
         Assert.StartsWith("KontenEinstellung:", gezeigt(1))
         Assert.StartsWith("mld:Easys Version ", gezeigt(2))
         Assert.StartsWith("mld:Aktivierungsinformationen:" & vbCrLf & "Programm-ID ", gezeigt(3))
@@ -253,7 +253,7 @@ Public Class HauptfensterTests
                                Dim d = Global.Easy.My.MyProject.Forms.DateiEinfügen
                                Ui.Warte(300)
                                Assert.True(d.Visible)
-                               Assert.Equal("Verschiedenes", Feld(d, "RichtigerOrdner").GetValue(d))
+                               Assert.Equal("Verschiedenes", d.Tv.SelectedNode.Name)
                            Finally
                                Global.Easy.My.MyProject.Forms.DateiEinfügen.Close()
                            End Try
@@ -491,7 +491,7 @@ Public Class HauptfensterTests
                                Dim d = Global.Easy.My.MyProject.Forms.DateiEinfügen
                                Ui.Warte(300)
                                Assert.True(d.Visible)
-                               Assert.Equal("Verschiedenes", Feld(d, "RichtigerOrdner").GetValue(d))
+                               Assert.Equal("Verschiedenes", d.Tv.SelectedNode.Name)
                            Finally
                                Global.Easy.My.MyProject.Forms.DateiEinfügen.Close()
                            End Try
