@@ -128,7 +128,9 @@ Public Class DateiTests
                    Assert.True(IO.File.Exists(z & "b.txt") And Not IO.File.Exists(z & "a.txt"))
                    Dim eig = ""
                    Ui.Vorher = Function(f2)
-                                   If TypeOf f2 Is EigDialog Then eig = CType(f2, EigDialog).rtf.Text
+                                   If TypeOf f2 IsNot EigDialog Then Return False
+                                   If Not CType(f2, EigDialog).rtf.Visible Then Return True
+                                   eig = CType(f2, EigDialog).rtf.Text
                                    Return False
                                End Function
                    Taste(d.Lsv, Keys.Alt Or Keys.Enter)
@@ -173,6 +175,7 @@ Public Class DateiTests
                        Menü(d, "CmKonv_ItemClicked", d.CmKonv, K(t(1)))
                        Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
                        Ui.Warte(500)
+                       Console.WriteLine("KONV " & String.Join("#", Ui.Gezeigt.Skip(3)).Replace(vbCrLf, "/") & "|" & String.Join(",", IO.Directory.GetFiles(o)))
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next
@@ -191,9 +194,8 @@ Public Class DateiTests
                    ' A user's own folder and quota (the test server's sizecloud.txt gives 0 bytes, which refuses every upload).
                    Module1.McOrdner = "dt" & Guid.NewGuid.ToString("N").Substring(0, 8) & "/" : Module1.CloudGröße = 2000000000
                    Dim d = Liste(o, "wolke.txt")
-                   Console.WriteLine("MC0 " & Module1.Dateiliste.Count & "|" & Clipboard.ContainsFileDropList & "|" & Module1.Delname)
+                   Ui.Vorher = Function(f2) TypeOf f2 Is kopieren
                    Taste(d.Lsv, Keys.Control Or Keys.Shift Or Keys.S)
-                   Console.WriteLine("MC " & String.Join("#", Ui.Gezeigt.Skip(5)).Replace(vbCrLf, "/") & "|" & Module1.ErfolgreicherMcUpload & "|" & Module1.McOrdner)
                    Assert.Contains("wolke.txt", Ui.Gezeigt.Last)
                    d.Close()
                    Module1.DirektOrdner = ""

@@ -20,11 +20,13 @@ Public Class ScanTests
         End While
     End Sub
 
-    ''' <summary>Lays a page image (ImageMagick) with the given text into the run folder and names it as the scanner's image.</summary>
+    ''' <summary>Lays a page image (ImageMagick) with the given text into the run folder and names it as the scanner's image.
+    ''' One OpenMP thread for tesseract: on a busy machine its threads wait on each other for many seconds.</summary>
     Private Shared Function Seite(text As String) As String
         Dim bild = Module1.PpA & "scanseite.png"
-        Process.Start("convert", "-size 1700x500 xc:white -fill black -pointsize 64 -annotate +60+200 """ & text & """ " & bild.Replace("\", "/")).WaitForExit()
+        Process.Start("convert", "-size 1000x120 xc:white -fill black -pointsize 40 -annotate +20+70 """ & text & """ " & bild.Replace("\", "/")).WaitForExit()
         Environment.SetEnvironmentVariable("EASYS_SCANNER_IMAGE", bild.Replace("\", "/"))
+        Environment.SetEnvironmentVariable("OMP_THREAD_LIMIT", "1")
         Return bild
     End Function
 
@@ -98,7 +100,7 @@ Public Class ScanTests
                        Warten(Function() fertig)
                        Ui.Warte(1000)
                        Dim neu = Directory.GetFiles(jpg).Except(vorher).Single()
-                       Assert.Equal(1700, New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(neu))).Width)
+                       Assert.Equal(1000, New Drawing.Bitmap(New MemoryStream(File.ReadAllBytes(neu))).Width)
                        Assert.Equal("alt", File.ReadAllText(aus))
                    Finally
                        For Each d In Directory.GetFiles(jpg).Except(vorher) : File.Delete(d) : Next
