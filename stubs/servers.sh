@@ -137,7 +137,7 @@ echo "99.9.9 Easys Version 99.9.9 ist verfügbar (Testserver)." > $FTPDIR/ab2017
 if [ -f "$ROOT/001_Easy/Programmdaten/rsk.exe" ]; then cp "$ROOT/001_Easy/Programmdaten/rsk.exe" $FTPDIR/rsk.exe
 else printf 'haus 1\nhäuser 1\nstraße 1\n' > $FTPDIR/rsk.exe; fi
 echo "öffne notizen" > $FTPDIR/befehl.txt
-echo "0" > $FTPDIR/sizecloud.txt
+echo "2000000000" > $FTPDIR/sizecloud.txt
 : > $FTPDIR/ilmesnew.txt   # cloud activation list: left empty (no keys are made)
 echo "Easys Testserver" > $FTPDIR/html/index.html
 T=$(mktemp -d); echo "Update-Testdatei vom Easys-Testserver" > $T/esupdate-test.txt

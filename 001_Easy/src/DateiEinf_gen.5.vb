@@ -125,9 +125,7 @@ Partial Public Class DateiEinfügen
                     Prozess = Process.Start("ffmpeg.exe", "-i tmp.mp3 tmp.wav")
                     Prozess.WaitForExit()
 
-                    ' Replace lowercases the whole path and swaps every occurrence of the ending
-                    ' in it.
-                    Dim ZielDatei = Datei.ToLower().Replace(RichtigeEndung, ".wav")
+                    Dim ZielDatei = IO.Path.ChangeExtension(Datei, ".wav")
                     FileCopy("tmp.wav", ZielDatei)
                     BgTotalI += 1
                 End If
@@ -173,7 +171,7 @@ Partial Public Class DateiEinfügen
                         Thread.Sleep(5000)
                     End While
 
-                    Dim zielDateiname = Datei.ToLower().Replace(RichtigeEndung, ".mp3")
+                    Dim zielDateiname = IO.Path.ChangeExtension(Datei, ".mp3")
                     FileCopy("tmp.mp3", zielDateiname)
                     BgTotalI += 1
                 End If

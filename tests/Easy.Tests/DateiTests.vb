@@ -175,7 +175,6 @@ Public Class DateiTests
                        Menü(d, "CmKonv_ItemClicked", d.CmKonv, K(t(1)))
                        Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
                        Ui.Warte(500)
-                       Console.WriteLine("KONV " & String.Join("#", Ui.Gezeigt.Skip(3)).Replace(vbCrLf, "/") & "|" & String.Join(",", IO.Directory.GetFiles(o)))
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next
@@ -209,7 +208,7 @@ Public Class DateiTests
                    Taste(d.LsvMc, Keys.Control Or Keys.H)
                    Assert.Equal("Inhalt wolke.txt", IO.File.ReadAllText(Module1.ppDownloads & "wolke.txt"))
                    Ui.Antwort = DialogResult.Yes : Taste(d.LsvMc, Keys.Delete)
-                   Assert.Equal(K("McIstLeer"), d.LsvMc.Items(0).Text)
+                   Assert.Equal("Deine Cloud ist leer!", d.LsvMc.Items(0).Text)
                    d.Close()
                    Module1.McOrdner = alt
                End Sub)
