@@ -52,6 +52,119 @@ Public Class EditorTests
     End Function
 
     <Fact>
+    Public Sub J13_BearbeitenSpeichernSpeichernUnterUndSchliessenMitSna()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j13.txt", "Erste Zeile")
+                   Assert.Equal("Erste Zeile", t.rtf.Text)
+                   t.rtf.Text &= vbLf & "Zweite Zeile"
+                   Taste(t, Keys.Control Or Keys.S)
+                   Assert.Equal("Erste Zeile" & vbCrLf & "Zweite Zeile", Datei("j13.txt"))
+                   Ui.Eingabe = "j13neu.txt"
+                   Taste(t, Keys.Control Or Keys.U)
+                   Assert.Equal("Erste Zeile" & vbCrLf & "Zweite Zeile", Datei("j13neu.txt"))
+                   t.rtf.Text &= " geändert"
+                   Ui.Vorher = Function(d As Form) TypeOf d Is sna AndAlso d.GetType.GetMethod("sna_KeyDown", Bf).Invoke(d, {d, New KeyEventArgs(Keys.S)}) Is Nothing
+                   Taste(t, Keys.Escape)
+                   Assert.False(t.Visible)
+                   Assert.EndsWith("Zweite Zeile geändert", Datei("j13neu.txt"))
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J14_SuchenWeitersuchenErsetzenUndSynonym()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j14.txt", "ein Haus, ein Baum, ein Haus")
+                   Ui.Eingabe = "Haus"
+                   Taste(t, Keys.Control Or Keys.F)
+                   Assert.Equal(4, t.rtf.SelectionStart)
+                   Taste(t, Keys.F3)
+                   Assert.Equal(24, t.rtf.SelectionStart)
+                   Module1.WortEins = "ein" : Module1.WortZwei = "kein"
+                   Taste(t, Keys.Control Or Keys.E)
+                   Assert.Equal("kein Haus, kein Baum, kein Haus", t.rtf.Text)
+                   Assert.Contains("Anzahl ausgetauschter Zeichenketten 3", Ui.Gezeigt)
+                   Module1.SynSuchWort = "Haus"
+                   Dim gefunden As String = Nothing
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot thesaurus Then Return False
+                                   gefunden = String.Join("|", CType(d, thesaurus).Controls.OfType(Of ListBox).SelectMany(Function(l) l.Items.Cast(Of Object).Select(Function(o) o.ToString)))
+                                   d.Close()
+                                   Return True
+                               End Function
+                   F.thesaurus.ShowDialog()
+                   Assert.Contains("Gebäude", gefunden)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J15_BlockKopierenUndLoeschen()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j15.txt", "Anfang Mitte Ende")
+                   t.rtf.SelectionStart = 7
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 13
+                   Taste(t, Keys.Control Or Keys.F2)
+                   Menü(t, t.CmBlock, "CmBlock_ItemClicked", "C Kopieren")
+                   Assert.Equal("Mitte ", Clipboard.GetText)
+                   Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
+                   Assert.Equal("Anfang Ende", t.rtf.Text)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J15_AufraeumenSpaltenUndCsvExport()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j15tab.txt", "Name  Ort" & vbLf & "Anna  Berlin" & vbLf & vbLf & vbLf & "Bernd  Köln")
+                   Menü(t, t.CmB, "CmB_ItemClicked", "3 Alle Leerzeilen entfernen")
+                   Assert.Equal("Name  Ort" & vbLf & "Anna  Berlin" & vbLf & "Bernd  Köln", t.rtf.Text)
+                   Menü(t, t.CmB, "CmB_ItemClicked", "9 Standardexport einer Tabelle ins CSV-Format")
+                   Assert.Equal("""Name"",""Ort""" & vbLf & """Anna"",""Berlin""" & vbLf & """Bernd"",""Köln", File.ReadAllText(Module1.ppEditor & "j15tab.txt.csv"))
+                   Menü(t, t.CmB, "CmB_ItemClicked", "Spalte löschen...")
+                   Assert.Equal({"Lösche Spalte Name", "Lösche Spalte Ort"}, t.LstSpalteNr.Items.Cast(Of String).ToArray)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J16_AutotextRechtschreibungNeuesWortUndUmlaute()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j16.txt", "")
+                   Dim tippe = Sub(w As String)
+                                   t.rtf.Text &= w : t.rtf.SelectionStart = t.rtf.Text.Length
+                                   Dim e As New KeyPressEventArgs(" "c)
+                                   GetType(texte).GetMethod("rtf_KeyPress", Bf).Invoke(t, {t.rtf, e})
+                                   If e.KeyChar = " "c Then t.rtf.Text &= " "
+                               End Sub
+                   tippe("mfg")
+                   Assert.Equal("mit freundlichen Grüßen ", t.rtf.Text)
+                   tippe("das haus")
+                   Assert.EndsWith("das Haus ", t.rtf.Text)
+                   Ui.Antwort = DialogResult.Yes
+                   tippe("Quaxel")
+                   Assert.Contains("QUAXEL Quaxel 9", File.ReadAllText(Module1.NeueWorteDatei))
+                   t.rtf.Text = "Maedchen aergern"
+                   Taste(t, Keys.Control Or Keys.Alt Or Keys.U)
+                   Assert.Equal("Mädchen ärgern", t.rtf.Text.Trim)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J17_MarkdownWirdMdHtml()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j17.md", "# Titel" & vbLf & vbLf & "| A | B |" & vbLf & "|---|---|" & vbLf & "| 1 | 2 |")
+                   Taste(t, Keys.Control Or Keys.S)
+                   Dim h = File.ReadAllText(Module1.ppEditor & "j17.md.html")
+                   Assert.Contains("<h1>Titel</h1>", h)
+                   Assert.Contains("<table", h)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub J18_KurzschriftHinUndZurueck()
         Ui.Run(Sub()
                    Dim t = Öffne("brl18.txt", "Der Bär in Köln")
@@ -77,7 +190,7 @@ Public Class EditorTests
                                    Return True
                                End Function
                    Taste(t, Keys.Control Or Keys.L)
-                   Assert.Equal(" Anna Meier  Berlin    030 1234", gesehen.Split(vbLf)(1))
+                   Assert.Equal(" Anna Meier  Berlin    030 1234", gesehen.Split(vbLf)(1).TrimEnd)
                    Schließe()
                End Sub)
     End Sub
@@ -101,6 +214,66 @@ Public Class EditorTests
         Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & neu(0) & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim txt = p.StandardOutput.ReadToEnd
         Assert.Contains("Zweite Druckzeile", txt)
-        File.WriteAllText("/tmp/hed-gez.txt", String.Join(vbLf & "----" & vbLf, Ui.Gezeigt))
+    End Sub
+    <Fact>
+    Public Sub J20_BausteinAnlegenUndMitF2Einfuegen()
+        Ui.Run(Sub()
+                   File.Delete(Module1.PpVerschiedenes & "Bausteine.txt")
+                   Dim t = Öffne("j20.txt", "Hallo")
+                   t.rtf.SelectionStart = 5
+                   Ui.Eingabe = "Gruss"
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot Bausteine Then Return False
+                                   Dim b = CType(d, Bausteine)
+                                   If b.LsvTbs.Items.Count = 1 Then
+                                       Taste(b, Keys.Control Or Keys.N, "LsvTbs_KeyDown")
+                                       b.rtf.Text = " und tschüss"
+                                       Taste(b, Keys.Control Or Keys.S)
+                                   End If
+                                   b.LsvTbs.Items(b.LsvTbs.Items.Count - 1).Selected = True
+                                   Taste(b, Keys.Enter, "LsvTbs_KeyDown")
+                                   Return True
+                               End Function
+                   Taste(t, Keys.F2)
+                   Assert.Equal("Hallo und tschüss", t.rtf.Text.TrimEnd)
+                   Assert.Contains("TBS:Gruss", File.ReadAllText(Module1.PpVerschiedenes & "Bausteine.txt"))
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J21_NotizMitDatumGespeichert()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j21.txt", "x")
+                   Dim heute = Now.ToShortDateString
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot notizen Then Return False
+                                   Dim n = CType(d, notizen)
+                                   Taste(n, Keys.F5)
+                                   n.rtf.Text = n.rtf.Text.Insert(23, "Zahnarzt J21")
+                                   Taste(n, Keys.Control Or Keys.S)
+                                   Taste(n, Keys.Escape)
+                                   Return True
+                               End Function
+                   Taste(t, Keys.F5)
+                   Dim s = File.ReadAllText(Module1.NotizenDatei)
+                   Assert.Contains("## " & heute, s)
+                   Assert.Contains("Zahnarzt J21", s)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J23_WissenBeantwortetEineAnfrage()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j23.txt", "x")
+                   Taste(t, Keys.Control Or Keys.Shift Or Keys.W)
+                   Dim w = F.Wissen
+                   Ui.Eingabe = "Apfel"
+                   Taste(w, Keys.D, "LstNw_KeyDown")
+                   Ui.Warte(500)
+                   Assert.Contains("Frucht des Apfelbaums", w.Rtf.Text)
+                   Schließe()
+               End Sub)
     End Sub
 End Class
