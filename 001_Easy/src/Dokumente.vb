@@ -2726,7 +2726,7 @@ fertig:
         Dim PlusZeichen As Array = EingabeES.Split("+"c)
         Using sw As New IO.StreamWriter(Ppp & "dmTabelle.tmp") With {.NewLine = vbCrLf}
             For CurProgViewDsnutzend = 1 To Total
-                Feld = dm(CurProgViewDsnutzend).Split(vbBell)
+                Feld = dm(CurProgViewDsnutzend).Split(vbBell, Chr(6))
                 ' With MachDSTabelle, only positions marked with Ctrl+Shift+S are listed. They are
                 ' compared as strings, matching how BehaltRFürTabelle stores them. Marked
                 ' documents jump to HM and bypass the text filters.

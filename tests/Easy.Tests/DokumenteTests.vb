@@ -91,6 +91,7 @@ Public Class DokumenteTests
     <Fact>
     Public Sub J37_ExportUndSpeichernInAndererMappe()
         Ui.Run(Sub()
+                   Ui.Starte()
                    File.WriteAllText(Pfad("ziel.esd"), "1" & Chr(6) & "0" & Chr(6) & "0" & vbLf & "Alt" & Chr(6) & "1" & vbLf)
                    Dim f = Öffne("j37b.esd", "Erster Brief" & Chr(7) & "Zeile zwei" & Chr(6) & "1", "Zweiter Brief" & Chr(6) & "2")
                    Try

@@ -5,6 +5,7 @@ Imports System.Threading
 Public Module Ui
     Private UiThread As Thread
     Private Bote As Control
+    Private Hängt As Boolean
     Private WithEvents Antworter As Windows.Forms.Timer
     ''' <summary>Result given to the modal dialogs; Eingabe is what WortEingabe returns (Nothing: its preset).</summary>
     Public Antwort As DialogResult = DialogResult.OK
@@ -30,13 +31,17 @@ Public Module Ui
             bereit.WaitOne()
         End If
         Dim fehler As Exception = Nothing
-        Bote.Invoke(Sub()
-                        Try
-                            a()
-                        Catch ex As Exception
-                            fehler = ex
-                        End Try
-                    End Sub)
+        ' A test that hangs the UI thread fails after three minutes, and so do all after it.
+        If Hängt Then Throw New TimeoutException("Ein früherer Test hängt den UI-Thread.")
+        Dim fertig = Bote.BeginInvoke(Sub()
+                                          Try
+                                              a()
+                                          Catch ex As Exception
+                                              fehler = ex
+                                          End Try
+                                      End Sub)
+        Hängt = Not fertig.AsyncWaitHandle.WaitOne(180000)
+        If Hängt Then Throw New TimeoutException("Der Test hängt.")
         Antwort = DialogResult.OK : Eingabe = Nothing : Vorher = Nothing
         If fehler IsNot Nothing Then Throw New Exception(fehler.ToString(), fehler)
     End Sub
