@@ -218,19 +218,22 @@ Public Class TerminTests
                                                    If drin Then Return True
                                                    drin = True
                                                    Dim e = CType(d, ewigeTermineBearbeiten)
-                                                   Assert.Equal("UW Mo. Tonne" & vbLf, e.rtf.Text)
-                                                   For Each z In {"6. Mo. Sport", "2.Mi. Sport", "2. Xy. Sport", "GW Fr"}
-                                                       e.rtf.Text = z
-                                                       Rufe(e, "rtf_KeyDown", e.rtf, New KeyEventArgs(Keys.S Or Keys.Control))
-                                                       fehler.Add(Module1.Prompt)
-                                                   Next
-                                                   e.rtf.Text = "GW Fr. Sport"
-                                                   Rufe(e, "cm_ItemClicked", e.cm, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Abbrechen und zurück   Escape")))
+                                                   fehler.Add(e.rtf.Text)
+                                                   e.BeginInvoke(Sub()
+                                                                     For Each z In {"6. Mo. Sport", "2.Mi. Sport", "2. Xy. Sport", "GW Fr"}
+                                                                         e.rtf.Text = z
+                                                                         Rufe(e, "rtf_KeyDown", e.rtf, New KeyEventArgs(Keys.S Or Keys.Control))
+                                                                         fehler.Add(Module1.Prompt)
+                                                                     Next
+                                                                     e.rtf.Text = "GW Fr. Sport"
+                                                                     Rufe(e, "cm_ItemClicked", e.cm, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Abbrechen und zurück   Escape")))
+                                                                 End Sub)
                                                    Return True
                                                End Function
                                    Taste(f, Keys.E)
-                                   Assert.Equal(4, fehler.Count)
-                                   Assert.All(fehler, Sub(p) Assert.StartsWith("Syntaxfehler in Zeile 1!", p))
+                                   Assert.Equal("UW Mo. Tonne" & vbLf, fehler(0))
+                                   Assert.Equal(5, fehler.Count)
+                                   Assert.All(fehler.Skip(1), Sub(p) Assert.StartsWith("Syntaxfehler in Zeile 1!", p))
                                    Assert.Equal(Oa(#1/22/2030#) & "Zahnarzt" & vbLf & "65555UW Mo. Tonne" & vbLf, Termine)
                                End Sub)
                End Sub)
