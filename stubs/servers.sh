@@ -1,6 +1,6 @@
 #!/bin/bash
 # Stand-in for the outside servers Easys talks to (its mail provider and its FTP cloud/update hosts):
-# Debian's dovecot (IMAP/POP3), postfix (SMTP) and vsftpd (FTP), all on loopback, with the users and
+# Debian's dovecot (IMAP/POP3), postfix (SMTP) and vsftpd (FTP), all on loopback, and a PDF printer (CUPS), with the users and
 # files the code names. Run as root on Debian:  stubs/servers.sh [start|stop]   (start is the default;
 # running it again restarts the servers with the same users and refreshes the served files).
 set -e
@@ -25,7 +25,7 @@ stop_all() {
 if [ "$1" = stop ]; then stop_all; echo "Servers stopped."; exit 0; fi
 
 # --- packages ---
-PKGS="dovecot-imapd dovecot-pop3d postfix vsftpd db-util openssl ca-certificates ca-certificates-mono zip"
+PKGS="dovecot-imapd dovecot-pop3d postfix vsftpd db-util openssl ca-certificates ca-certificates-mono zip cups printer-driver-cups-pdf"
 if ! dpkg -s $PKGS >/dev/null 2>&1; then
     echo "postfix postfix/main_mailer_type select Local only" | debconf-set-selections
     echo "postfix postfix/mailname string mail.example" | debconf-set-selections
@@ -149,6 +149,11 @@ dovecot < /dev/null >> /var/log/dovecot.log 2>&1
 postfix start >/dev/null 2>&1
 setsid vsftpd $ETC/vsftpd.conf >> /var/log/vsftpd-easys.log 2>&1 < /dev/null &
 echo $! > $FTPPID
+# the printer: CUPS with the PDF queue of cups-pdf (writes to ~/PDF), the default destination
+pgrep -x cupsd >/dev/null || cupsd
+sleep 1
+lpstat -v PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
+lpadmin -d PDF
 sleep 1
 
 cat <<EOF
@@ -161,4 +166,5 @@ Easys test servers on 127.0.0.1 (stop: $0 stop; logs /var/log/{dovecot,postfix,v
   FTP localhost:21 (passive 40000-40100), folder $FTPDIR, users (name / password):
 $(for u in "${FTPUSERS[@]}"; do echo "    ${u%%:*} / ${u#*:}"; done)
   Files: $(cd $FTPDIR && ls | tr '\n' ' ')
+  Printer: PDF (CUPS, cups-pdf), the default; PDFs in ~/PDF
 EOF

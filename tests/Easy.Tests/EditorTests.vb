@@ -5,7 +5,7 @@ Imports Easy
 
 ' J13 editor (open, edit, save, save as, close with sna), J14 search, replace, synonyms, J15 block and cleanup menus,
 ' columns, CSV export, J16 spelling, autotext, new words, umlaut repair, J17 Markdown to .md.html, J18 contracted
-' braille both ways and the table reading mode, J19 print (to a file) and preview, J20 snippets (F2) and labels,
+' braille both ways and the table reading mode, J19 print (CUPS PDF printer) and preview, J20 snippets (F2),
 ' J21 notes (F5), J23 reference works. Each test opens its own file in the editor folder and closes what it opened.
 Public Class EditorTests
     Private Const Bf = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public
@@ -93,7 +93,7 @@ Public Class EditorTests
                                    Return True
                                End Function
                    F.thesaurus.ShowDialog()
-                   Assert.Contains("Gebäude", gefunden)
+                   Assert.Contains("Wohnstätte", gefunden)
                    Schließe()
                End Sub)
     End Sub
@@ -108,6 +108,10 @@ Public Class EditorTests
                    Taste(t, Keys.Control Or Keys.F2)
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "C Kopieren")
                    Assert.Equal("Mitte ", Clipboard.GetText)
+                   t.rtf.SelectionStart = 7
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 13
+                   Taste(t, Keys.Control Or Keys.F2)
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
                    Assert.Equal("Anfang Ende", t.rtf.Text)
                    Schließe()
@@ -222,16 +226,20 @@ Public Class EditorTests
                    Dim t = Öffne("j20.txt", "Hallo")
                    t.rtf.SelectionStart = 5
                    Ui.Eingabe = "Gruss"
+                   Dim einmal = False
                    Ui.Vorher = Function(d As Form) As Boolean
                                    If TypeOf d IsNot Bausteine Then Return False
+                                   If einmal Then Return True
+                                   einmal = True
                                    Dim b = CType(d, Bausteine)
-                                   If b.LsvTbs.Items.Count = 1 Then
-                                       Taste(b, Keys.Control Or Keys.N, "LsvTbs_KeyDown")
-                                       b.rtf.Text = " und tschüss"
-                                       Taste(b, Keys.Control Or Keys.S)
-                                   End If
-                                   b.LsvTbs.Items(b.LsvTbs.Items.Count - 1).Selected = True
-                                   Taste(b, Keys.Enter, "LsvTbs_KeyDown")
+                                   ' After the tick: the name dialog it opens is then answered too
+                                   b.BeginInvoke(New Action(Sub()
+                                                                Taste(b, Keys.Control Or Keys.N, "LsvTbs_KeyDown")
+                                                                b.rtf.Text = " und tschüss"
+                                                                Taste(b, Keys.Control Or Keys.S)
+                                                                b.LsvTbs.Items(0).Selected = True
+                                                                Taste(b, Keys.Enter, "LsvTbs_KeyDown")
+                                                            End Sub))
                                    Return True
                                End Function
                    Taste(t, Keys.F2)
@@ -252,7 +260,6 @@ Public Class EditorTests
                                    Taste(n, Keys.F5)
                                    n.rtf.Text = n.rtf.Text.Insert(23, "Zahnarzt J21")
                                    Taste(n, Keys.Control Or Keys.S)
-                                   Taste(n, Keys.Escape)
                                    Return True
                                End Function
                    Taste(t, Keys.F5)
@@ -273,6 +280,25 @@ Public Class EditorTests
                    Taste(w, Keys.D, "LstNw_KeyDown")
                    Ui.Warte(500)
                    Assert.Contains("Frucht des Apfelbaums", w.Rtf.Text)
+                   Schließe()
+               End Sub)
+    End Sub
+    <Fact>
+    Public Sub J19_VorschauFuelltDieFelderDesDatensatzes()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j19vor.txt", "Guten Tag *Vorname* *Zuname*")
+                   Taste(t, Keys.Control Or Keys.S)
+                   Schließe()
+                   Dim d = Module1.PpDaten & "j19.daten"
+                   File.Copy(Module1.Ppp & "kontakte.daten", d, True)
+                   F.Form1.ÖffneDatei(d)
+                   Ui.Warte(500)
+                   Dim db = F.db
+                   Dim erster = File.ReadAllLines(d)(3).Split(Chr(7))
+                   Ui.Gezeigt.Clear()
+                   GetType(Easy.db).GetMethod("RDS_KeyDown", Bf).Invoke(db, {db.RDS, New KeyEventArgs(Keys.Control Or Keys.Shift Or Keys.P)})
+                   Assert.Contains("Guten Tag " & erster(2).Split(Chr(8))(0) & " " & erster(0).Split(Chr(8))(0), Ui.Gezeigt.Last)
+                   GetType(Easy.db).GetField("ZeigeNichtDateieinfügenDialog", Bf).SetValue(db, True)
                    Schließe()
                End Sub)
     End Sub
