@@ -50,6 +50,8 @@ Public Class DokumenteTests
     ''' <summary>Writes a folder (header, then one document a line: text with Chr(7) line breaks, Chr(6), DSN) and opens it.</summary>
     Private Shared Function Öffne(n As String, ParamArray zeilen() As String) As Dokumente
         Ui.Starte()
+        ' The editor's tests leave the shared save question (sna) answered; a fresh start has none.
+        Global.Easy.My.MyProject.Forms.sna.DialogResult = DialogResult.None
         File.WriteAllText(Pfad(n), "1" & Chr(6) & "0" & Chr(6) & "0" & vbLf & String.Join(vbLf, zeilen) & vbLf)
         Global.Easy.My.MyProject.Forms.Form1.ÖffneDatei(Pfad(n))
         Dim f = Global.Easy.My.MyProject.Forms.Dokumente
