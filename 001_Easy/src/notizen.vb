@@ -906,9 +906,9 @@ x:
             If SuchWort = SuchWort.ToLower Then
                 ' The search starts one character after the caret, so F3 does not find the match
                 ' it is already on.
-                ab = Finde(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.None)
+                ab = Finde(rtf, SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.None)
             Else
-                ab = Finde(SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                ab = Finde(rtf, SuchWort, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
             End If
             If ab = -1 Then
                 xf()
@@ -966,7 +966,7 @@ x:
         Dim hatgesprungen As Boolean
         Dim akt As Integer
         If rtf.Text.Contains(vbLf + "##") Then
-            akt = Finde(vbLf + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
+            akt = Finde(rtf, vbLf + "##", 0, rtf.SelectionStart, RichTextBoxFinds.Reverse)
 
             If akt = -1 Then
                 rtf.SelectionStart = 0

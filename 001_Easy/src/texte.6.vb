@@ -55,7 +55,7 @@ Partial Public Class texte
         If MdAktiv Then s = "#"
         If rtf.Text.Contains(vbLf + s) Then
             Do
-                k = Finde(vbLf + s, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                k = Finde(rtf, vbLf + s, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
                 ' With no later marker, the caret wraps to the start, and the search repeats from
                 ' there unless the text itself opens with the marker.
                 If k = -1 Then

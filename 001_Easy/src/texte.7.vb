@@ -26,9 +26,9 @@ Navi:
                         ' The marker is prefixed with vbLf, so only matches at a line start count,
                         ' and a heading on the very first line has no line feed before it. Starting after
                         ' the current selection skips the hit that the last press selected.
-                        Fundstelle = Finde(vbLf & NaviSW, rtf.SelectionStart + Markiert, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                        Fundstelle = Finde(rtf, vbLf & NaviSW, rtf.SelectionStart + Markiert, rtf.Text.Length, RichTextBoxFinds.MatchCase)
                     Else
-                        Fundstelle = Finde(vbLf & NaviSW, 0, rtf.SelectionStart - Markiert, RichTextBoxFinds.Reverse)
+                        Fundstelle = Finde(rtf, vbLf & NaviSW, 0, rtf.SelectionStart - Markiert, RichTextBoxFinds.Reverse)
                     End If
                     If Not Fundstelle = -1 Then
                         rtf.ScrollToCaret()

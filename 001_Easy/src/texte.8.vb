@@ -466,7 +466,7 @@ SucheAbFokus:
                 i = rtf.Text.IndexOf(EingabeES, Offset)
                 If i <> -1 Then rtf.SelectionStart = i
             Else
-                i = Finde(EingabeES, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
+                i = Finde(rtf, EingabeES, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)
                 rtf.ScrollToCaret()
             End If
             If i = -1 Then

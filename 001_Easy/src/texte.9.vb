@@ -103,7 +103,7 @@ Partial Public Class texte
         If rtf.Text.Contains(vbLf & Identifier) Then
             Do
                 ' Searches backwards from the caret for a line break followed by the identifier.
-                ForeverI = Finde(vbLf & Identifier, 0, rtf.SelectionStart, RichTextBoxFinds.Reverse) 'Position zum Abschnittsbeginn
+                ForeverI = Finde(rtf, vbLf & Identifier, 0, rtf.SelectionStart, RichTextBoxFinds.Reverse) 'Position zum Abschnittsbeginn
                 If ForeverI = -1 Then
                     rtf.ScrollToCaret() : rtf.SelectionStart = 0
                     TextEnde = True 'Textanfang erreicht
