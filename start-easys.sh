@@ -31,6 +31,12 @@ fi
 export MONO_IOMAP=all LANG=de_DE.UTF-8 LC_ALL=de_DE.UTF-8
 [ -e /dev/snd ] || export ALSA_CONFIG_PATH="$here/stubs/sound/asound.conf"
 
+# the CD/DVD drive (a device): the folder EASYS_BURNER_DIR, bound onto itself as a mount point (needs root),
+# is the disc; libwinshim.so, preloaded into mono, reports it as a CD drive
+if [ -n "$EASYS_BURNER_DIR" ]; then
+    mkdir -p "$EASYS_BURNER_DIR"
+    mountpoint -q "$EASYS_BURNER_DIR" || mount --bind "$EASYS_BURNER_DIR" "$EASYS_BURNER_DIR" || true
+fi
 [ -n "$EASYS_LAYOUT_ONLY" ] && exit 0
 
 if [ -z "$DISPLAY" ]; then
@@ -45,4 +51,4 @@ if [ -z "$DISPLAY" ]; then
 fi
 
 cd "$pd"
-if [ "$1" = esupdate ]; then mono esupdate.exe; else mono Easy.exe "$@"; fi
+if [ "$1" = esupdate ]; then mono esupdate.exe; else LD_PRELOAD=$pd/libwinshim.so mono Easy.exe "$@"; fi

@@ -5,7 +5,7 @@
 # of the program; arguments (e.g. -class Easy.Tests.DbTests) run just that in one process.
 set -e
 here=$(cd "$(dirname "$0")/.." && pwd)
-export EASYS_RUN=${EASYS_TEST_RUN:-/tmp/easys-test-run}
+export EASYS_RUN=${EASYS_TEST_RUN:-/tmp/easys-test-run} EASYS_BURNER_DIR=${EASYS_BURNER_DIR:-/tmp/easys-cd}
 log=${EASYS_TEST_LOG:-/tmp/easys-tests.log}
 flock /tmp/easybuild.lock dotnet build "$here/Easys.slnx" -v q -nologo | grep -E ' error |Build succeeded|Warn.*[1-9] Error' || true
 flock /tmp/easybuild.lock dotnet build "$here/tests/Easy.Tests/Easy.Tests.vbproj" -v q -nologo | grep -qE '^\s+0 Error' || { echo "build failed"; exit 1; }
@@ -18,7 +18,7 @@ lauf() {
     pd=$EASYS_RUN/Programmdaten
     cp -an "$here/tests/Easy.Tests/bin/Debug/net48/." "$pd/"
     cp -a ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. "$pd/"
-    (cd "$pd" && xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
+    (cd "$pd" && xvfb-run -a -s "-screen 0 1280x1024x24" env LD_PRELOAD="$pd/libwinshim.so" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
 }
 
 : > "$log"

@@ -121,7 +121,7 @@
         If e.KeyData = Keys.Enter And LstBrenner.SelectedIndex < 3 Then
             Dim Art As String = Choose(LstBrenner.SelectedIndex + 1, "--burn-audio -close", "--burn-data", "--burn-data -close").ToString
             Try
-                Process.Start(BKommando, Art & " -folder:""" & pppBrenner & """").WaitForExit()
+                Process.Start(BKommando, Art & " -folder:""" & pppBrenner.TrimEnd("\"c) & """").WaitForExit()
                 Prompt = "Der Brennvorgang ist beendet."
             Catch
                 Prompt = ErrorToString()

@@ -3,7 +3,12 @@
    Exports: Beep, GetShortPathNameA, GetDriveTypeA, GetDiskFreeSpaceEx(A/W), mciSendStringA,
    waveOutGetNumDevs, SHFormatDrive. MCI: open/status/play/stop/close/record/save, played with
    ffplay and recorded with arecord where present, otherwise a (near) silent WAV is saved.
+   The CD/DVD drive (a device): preloaded (LD_PRELOAD), statfs reports the folder EASYS_BURNER_DIR, a
+   mount point, as an ISO 9660 disc, so Mono lists it as DriveType.CDRom; GetDriveTypeA says 5 for it.
    Build: gcc -shared -fPIC -o libwinshim.so winshim.c */
+#define _GNU_SOURCE
+#include <dlfcn.h>
+#include <limits.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -13,6 +18,7 @@
 #include <signal.h>
 #include <sys/stat.h>
 #include <sys/statvfs.h>
+#include <sys/vfs.h>
 #include <sys/wait.h>
 
 static char wavfile[64];
@@ -30,13 +36,30 @@ int GetShortPathNameA(const char *lng, char *shrt, int len)
     return n;
 }
 
+static int isdisc(const char *p)
+{
+    const char *d = getenv("EASYS_BURNER_DIR");
+    char a[PATH_MAX], b[PATH_MAX];
+    return d && *d && realpath(d, a) && realpath(p, b) && strcmp(a, b) == 0;
+}
+
+int statfs(const char *p, struct statfs *s)
+{
+    static int (*real)(const char *, struct statfs *);
+    if (!real) real = (int (*)(const char *, struct statfs *))dlsym(RTLD_NEXT, "statfs");
+    int r = real(p, s);
+    if (r == 0 && isdisc(p)) s->f_type = 0x9660; /* ISOFS_SUPER_MAGIC */
+    return r;
+}
+
 int GetDriveTypeA(char *root)
 {
     struct stat st;
     char p[4096];
     snprintf(p, sizeof p, "%s", root);
     unixpath(p);
-    return stat(p, &st) == 0 ? 3 : 1; /* DRIVE_FIXED : DRIVE_NO_ROOT_DIR */
+    if (stat(p, &st) != 0) return 1; /* DRIVE_NO_ROOT_DIR */
+    return isdisc(p) ? 5 : 3;        /* DRIVE_CDROM : DRIVE_FIXED */
 }
 
 static int freespace(const char *dir, uint64_t *avail, uint64_t *total, uint64_t *fre)

@@ -3,8 +3,8 @@ Imports System.Reflection
 Imports Easy
 
 ' J24 picture viewer and slide show, J31 new database, J38 file manager (folders, files, properties, open),
-' J39 zip and unzip, J40 converters (PNG->PDF, WAV->MP3), J41 my cloud over the local FTP server, J43 MP3 in the
-' video form. J42 (burning) is not reachable here: Mono reports no CD drive, so the file manager offers no "Brennen".
+' J39 zip and unzip, J40 converters (PNG->PDF, WAV->MP3), J41 my cloud over the local FTP server, J42 burning onto the
+' CD drive stand-in (EASYS_BURNER_DIR, set by run-tests.sh), J43 MP3 in the video form.
 ' Each test works in a folder of its own under Anwenderdaten and closes the forms it opened.
 Public Class DateiTests
 
@@ -211,6 +211,26 @@ Public Class DateiTests
                    Assert.Equal("Deine Cloud ist leer!", d.LsvMc.Items(0).Text)
                    d.Close()
                    Module1.McOrdner = alt
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J42_Brennerordner_auf_CD_brennen()
+        Dim o = Ordner("a.txt")
+        Dim cd = Environ("EASYS_BURNER_DIR") & "/brenner/cd.txt"
+        If IO.File.Exists(cd) Then IO.File.Delete(cd)
+        IO.File.WriteAllText(Module1.pppBrenner & "cd.txt", "auf CD")
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim d = Liste(o, "a.txt")
+                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, K("Brennen"))
+                   Assert.True(d.LstBrenner.Visible)
+                   d.LstBrenner.SelectedIndex = 1
+                   Taste(d.LstBrenner, Keys.Enter)
+                   Assert.Equal("Der Brennvorgang ist beendet.", Ui.Gezeigt.Last)
+                   Assert.Equal("auf CD", IO.File.ReadAllText(cd))
+                   Assert.True(d.Lsv.Visible)
+                   d.Close()
                End Sub)
     End Sub
 
