@@ -13,7 +13,7 @@ Public Class DateiTests
     End Function
 
     Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+        Ui.Taste(c, k)
         Ui.Warte(200)
     End Sub
 

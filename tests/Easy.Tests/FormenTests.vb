@@ -5,10 +5,6 @@ Imports Easy
 ' J22 memos (Ctrl+Shift+M: memo form with the memos of FokusWort, kept in MemoDatei) and
 ' WortEingabe (Escape: Cancel with EingabeES ""), with the rules they rest on.
 Public Class FormenTests
-    Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
-    End Sub
-
     Private Shared Function F() As Form1
         Return Global.Easy.My.MyProject.Forms.Form1
     End Function

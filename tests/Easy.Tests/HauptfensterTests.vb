@@ -20,10 +20,6 @@ Public Class HauptfensterTests
         Return o.GetType.GetField(n, Bf)
     End Function
 
-    Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Bf).Invoke(c, {New KeyEventArgs(k)})
-    End Sub
-
     ' Picks an Extras menu item as Enter or a click does (an item the menu lacks is made up).
     Private Shared Sub Menü(text As String)
         Dim it = F.CmExtras.Items.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = text)

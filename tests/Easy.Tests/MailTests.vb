@@ -17,7 +17,7 @@ Public Class MailTests
 
     ''' <summary>Raises the control's KeyDown as a key press does.</summary>
     Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+        Ui.Taste(c, k)
         Ui.Warte(200)
     End Sub
 

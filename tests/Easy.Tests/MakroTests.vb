@@ -6,10 +6,6 @@ Imports Easy
 ' A replayed key goes to the active window. On a desktop the window manager gives the focus back to Form1 when
 ' the list closes; bare Xvfb has none, so the replay test runs openbox and leaves no window active afterwards.
 Public Class MakroTests
-    Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
-    End Sub
-
     Private Shared Function F() As Form1
         Return Global.Easy.My.MyProject.Forms.Form1
     End Function

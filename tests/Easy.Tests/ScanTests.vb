@@ -5,10 +5,6 @@ Imports Easy
 ' the text lands in the OCR view, Ctrl+S saves it into the Ocr folder), J05 searchable PDF (Q, two pages merged
 ' into Pdf\ausgabe.pdf) and photocopy to JPG (F), with the rules they rest on.
 Public Class ScanTests
-    Private Shared Sub Taste(c As Control, k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
-    End Sub
-
     Private Shared Function F() As Form1
         Return Global.Easy.My.MyProject.Forms.Form1
     End Function

@@ -53,6 +53,11 @@ Public Module Ui
         Warte(1500)
     End Sub
 
+    ''' <summary>A key pressed on a control: its OnKeyDown raises KeyDown for the form's own handlers.</summary>
+    Public Sub Taste(c As Control, k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+    End Sub
+
     Public Sub Warte(ms As Integer)
         Dim ende = Now.AddMilliseconds(ms)
         While Now < ende
