@@ -374,7 +374,8 @@
                 Dateiliste.Clear()
             Case KonvMarkEleC
                 If Dateiliste.Count = 0 Then DateiMarkieren()
-                CmKonv.Show(Lsv, 20, 20)
+                ' Shown after the key's WM_SYSCHAR: Mono's ProcessMenuKey fails on a menu opened while Alt+K is pending.
+                BeginInvoke(New MethodInvoker(Sub() CmKonv.Show(Lsv, 20, 20)))
             Case MP3VerbindenC
                 If Dateiliste.Count = 0 Then
                     Prompt = "Dateien mit Leertaste markieren, dann verbinden!"
