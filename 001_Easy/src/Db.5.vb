@@ -282,6 +282,7 @@ Fehler:             Prompt = "Syntaxfehler bei der Eingabe." & vbCrLf
                 MMailZufügen = True
                 DateiEinfügen.ShowDialog()
                 MMailZufügen = False
+                Dateiliste.Clear() : Clipboard.Clear()
                 Prompt = ""
                 If EDatei <> "" And EDatei.ToString.ToLower.EndsWith(".daten") Then
                     Using SR As New System.IO.StreamReader(EDatei)

@@ -512,6 +512,7 @@ ho:
             DateiEinfügen.ShowDialog()
             MMailZufügen = False
             DateiEinfügen.Close()
+            Dateiliste.Clear() : Clipboard.Clear()
             Form1.Visible = False
             Dim EDat As String = ""
             If EDatei <> "" Then

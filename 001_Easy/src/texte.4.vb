@@ -223,6 +223,7 @@ L1:
         DateiEinfügen.ShowDialog()
         MMailZufügen = False
         DateiEinfügen.Close()
+        Dateiliste.Clear() : Clipboard.Clear()
         If EDatei <> "" Then
           ' The file is read with the system ANSI code page first. If replacement characters
           ' appear, it is read again as UTF-7.
