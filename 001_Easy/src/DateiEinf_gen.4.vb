@@ -49,7 +49,7 @@ Partial Public Class DateiEinfügen
                     ' Pfad is reset so the path starts at that root.
                     If str.Length > 2 Then
                         If str.Contains("  " & Chr(7)) Then
-                            str = str.Remove(str.IndexOf("  " & Chr(7))).Replace("/", "")
+                            str = str.Remove(str.IndexOf("  " & Chr(7))).TrimEnd("/"c)
                             Pfad = ""
                         End If
                     End If
@@ -100,10 +100,10 @@ Partial Public Class DateiEinfügen
 
 
                     ' Entries with the Chr(7) separator are drive or network rows. For a drive the
-                    ' text before the separator ("C:\"; Linux "/" gives the root "\") is kept; a UNC
-                    ' entry keeps everything before the separator.
+                    ' text before the separator ("C:\"; Linux "/" gives the root "\", a mount such as
+                    ' "/media/cd" stays) is kept; a UNC entry keeps everything before the separator.
                     If OhneDP.Contains("  " + Chr(7) + "  ") Then
-                        Pfad += OhneDP.Remove(OhneDP.IndexOf("  " + Chr(7))).Replace("/", "")
+                        Pfad += OhneDP.Remove(OhneDP.IndexOf("  " + Chr(7))).TrimEnd("/"c)
                         If OhneDP.StartsWith("\\") Then
                             Pfad = OhneDP
                             If Pfad.Contains("  " + Chr(7) + "  ") Then Pfad = Pfad.Remove(Pfad.IndexOf("  " + Chr(7) + "  "))

@@ -55,16 +55,16 @@ Partial Public Class DateiEinfügen
     ''' Shows the folder level that holds o, with o selected; from a root back to the drives.
     ''' </summary>
     Private Sub ZeigOrdnerVon(ByVal o As String)
-        o = o.TrimEnd("\"c)
+        o = o.TrimEnd("\"c, "/"c)
         Lsv.Visible = False
         LsvMc.Visible = False
-        If o.LastIndexOf("\") < 0 Or o & "\" = Lw Then
+        If o.LastIndexOfAny("\/") < 0 Or o & "\" = Lw Then
             Pfad = "" : Lw = "" : Tv.Visible = False
             ZeigLaufwerkeUndOrdner()
             Exit Sub
         End If
-        RichtigerOrdner = o.Substring(o.LastIndexOf("\") + 1)
-        Pfad = o.Remove(o.LastIndexOf("\") + 1)
+        RichtigerOrdner = o.Substring(o.LastIndexOfAny("\/") + 1)
+        Pfad = o.Remove(o.LastIndexOfAny("\/") + 1)
         ZeigAktuellenOrdner(Pfad)
     End Sub
 
