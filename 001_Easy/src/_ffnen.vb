@@ -13,7 +13,7 @@ Public Class öffnen
             ' Each space in the document path becomes " " between quotes, e.g. a b becomes a" "b.
             If Not GewähltesElement.ToLower.Contains("acrobat reader dc") And Not GewähltesElement.ToLower.Contains("mp3directcut") Then ÖffneDieDatei = ÖffneDieDatei.Replace(" ", """ """)
             ÖffneDieDatei = ÖffneDieDatei.Trim
-            Process.Start(GewähltesElement, ÖffneDieDatei & "")
+            Process.Start(GewähltesElement, ÖffneDieDatei.Replace("\", IO.Path.DirectorySeparatorChar) & "")
         End If
     End Sub
 
