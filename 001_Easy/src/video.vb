@@ -183,7 +183,7 @@ Public Class video
         ' The old file must go before the rename, because RenameFile does not overwrite.
         ' RenameFile takes only a file name and keeps the .tmp file's folder.
         FileSystem.Kill(SndMarkenDatei)
-        My.Computer.FileSystem.RenameFile(SndMarkenDatei & ".tmp", "sndMarken.txt")
+        My.Computer.FileSystem.RenameFile(SndMarkenDatei & ".tmp", "sndmarken.txt")
     End Sub
 
     Private Sub TimerCue_Tick(sender As Object, e As EventArgs) Handles TimerCue.Tick
