@@ -135,12 +135,109 @@ static void halt(pid_t *p)
     *p = 0;
 }
 
+/* The audio CD (MCI cdaudio): the disc is the folder EASYS_BURNER_DIR, its audio files in name order are the
+   tracks. Positions are milliseconds, track 1 starting at 2000 (the lead-in); play hands the tracks from the
+   position on to ffplay, stop goes back to the start, a position off the disc (play from -1) is its end. */
+#include <dirent.h>
+#include <time.h>
+
+static char cdfile[99][PATH_MAX];
+static long cdlen[99], cdpos = 2000, cdsince; /* track lengths, the position, when playing began (0: stopped) */
+static int cdtracks, cdopen;
+static pid_t cdplayer;
+
+static long clockms(void) { struct timespec t; clock_gettime(CLOCK_MONOTONIC, &t); return t.tv_sec * 1000L + t.tv_nsec / 1000000 + 1; }
+static long cdstart(int k) { long s = 2000; for (int i = 1; i < k; i++) s += cdlen[i - 1]; return s; } /* of track k */
+static long cdnow(void) { long p = cdsince ? cdpos + clockms() - cdsince : cdpos; return p < cdstart(cdtracks + 1) ? p : cdstart(cdtracks + 1); }
+static int cdtrack(long p) { int k = 1; while (k < cdtracks && p >= cdstart(k + 1)) k++; return cdtracks ? k : 0; }
+
+static long audiolen(const char *f) /* ms of the audio in f, 0 when it holds none (ffprobe) */
+{
+    int fd[2];
+    char b[64] = "";
+    long s = 0, us = 0;
+    pid_t p;
+    if (pipe(fd)) return 0;
+    if ((p = fork()) == 0) {
+        dup2(fd[1], 1);
+        close(fd[0]);
+        freopen("/dev/null", "w", stderr);
+        execlp("ffprobe", "ffprobe", "-v", "error", "-select_streams", "a:0", "-show_entries", "stream=duration", "-of", "csv=p=0", f, (char *)NULL);
+        _exit(127);
+    }
+    close(fd[1]);
+    if (read(fd[0], b, sizeof b - 1) <= 0) *b = 0;
+    close(fd[0]);
+    waitpid(p, NULL, 0);
+    return sscanf(b, "%ld.%6ld", &s, &us) > 0 ? s * 1000 + us / 1000 : 0;
+}
+
+static void cdhalt(void)
+{
+    cdpos = cdnow();
+    cdsince = 0;
+    if (cdplayer > 0) { kill(-cdplayer, SIGTERM); waitpid(cdplayer, NULL, 0); }
+    cdplayer = 0;
+}
+
+static void cdplay(long at)
+{
+    char *a[104] = {"sh", "-c", "o=$1; shift; for f; do ffplay -nodisp -autoexit -loglevel quiet -ss $o \"$f\"; o=0; done", "sh"}, from[32];
+    int k = cdtrack(at), n = 4;
+    long o = at > cdstart(k) ? at - cdstart(k) : 0;
+    cdhalt();
+    cdpos = at < 0 || at >= cdstart(cdtracks + 1) ? cdstart(cdtracks + 1) : at;
+    if (cdpos == cdstart(cdtracks + 1)) return;
+    snprintf(from, sizeof from, "%ld.%03ld", o / 1000, o % 1000);
+    a[n++] = from;
+    for (; k <= cdtracks; k++) a[n++] = cdfile[k - 1];
+    a[n] = NULL;
+    if ((cdplayer = fork()) == 0) {
+        setpgid(0, 0);
+        freopen("/dev/null", "w", stderr);
+        execvp("sh", a);
+        _exit(127);
+    }
+    cdsince = clockms();
+}
+
+static int64_t cdaudio(const char *cmd, char *ret, int64_t len)
+{
+    const char *t, *d = getenv("EASYS_BURNER_DIR");
+    if (!strncasecmp(cmd, "open", 4) && !cdopen) {
+        struct dirent **e;
+        int n = d && *d ? scandir(d, &e, NULL, alphasort) : -1;
+        for (int i = 0; i < n; i++) {
+            if (cdtracks < 99) {
+                snprintf(cdfile[cdtracks], PATH_MAX, "%s/%s", d, e[i]->d_name);
+                if ((cdlen[cdtracks] = audiolen(cdfile[cdtracks])) > 0) cdtracks++;
+            }
+            free(e[i]);
+        }
+        if (n >= 0) free(e);
+        cdopen = 1;
+        cdpos = 2000;
+    } else if (!strncasecmp(cmd, "status", 6)) {
+        if (strstr(cmd, "number of tracks")) reply(ret, len, cdtracks);
+        else if (strstr(cmd, "current track")) reply(ret, len, cdtrack(cdnow()));
+        else if ((t = strstr(cmd, "position track"))) reply(ret, len, atoi(t + 14) >= 1 && atoi(t + 14) <= cdtracks ? cdstart(atoi(t + 14)) : 0);
+        else if (strstr(cmd, "position")) reply(ret, len, cdnow());
+        else reply(ret, len, 0);
+    } else if (!strncasecmp(cmd, "play", 4)) cdplay((t = strstr(cmd, " from ")) ? atol(t + 6) : cdnow());
+    else if (!strncasecmp(cmd, "resume", 6)) cdplay(cdpos);
+    else if (!strncasecmp(cmd, "pause", 5)) cdhalt();
+    else if (!strncasecmp(cmd, "stop", 4)) { cdhalt(); cdpos = 2000; }
+    else if (!strncasecmp(cmd, "close", 5)) { cdhalt(); cdopen = cdtracks = 0; cdpos = 2000; }
+    return 0;
+}
+
 static char opened[4096];
 
 int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
 {
     char c[4096], *arg;
     (void)cb;
+    if (cmd && strstr(cmd, "cdaudio")) return cdaudio(cmd, ret, len);
     snprintf(c, sizeof c, "%s", cmd ? cmd : "");
     arg = strchr(c, ' ');
     if (arg) *arg++ = 0; else arg = c + strlen(c);
