@@ -295,6 +295,7 @@ enr:
                                         CountES += 1
                                     Else
                                         My.Computer.FileSystem.MoveFile(dat, AktPfad & My.Computer.FileSystem.GetFileInfo(dat).Name, True)
+                                        CountES += 1
                                     End If
                                 Else
                                     If LöschOderMoveDatei Then
