@@ -235,7 +235,7 @@ Partial Public Class DateiEinfügen
                 Else
                     ZeigAktuellenOrdner(Pfad)
                     DirektOrdner = ""
-                    Exit Sub
+                    GoTo Gezeigt
                 End If
             End If
             ' A wildcard in the last segment becomes the filter. "D:\Musik\*.mp3" gives JokerES
@@ -251,6 +251,7 @@ Partial Public Class DateiEinfügen
 Laufwerke:
             ZeigLaufwerkeUndOrdner()
         End If
+Gezeigt:
         Text = Header
         Form1.Visible = False
         If DateilisteJetztHochladen = True Then
