@@ -4,7 +4,7 @@ Imports Easy
 
 ' J24 picture viewer and slide show, J31 new database, J38 file manager (folders, files, properties, open),
 ' J39 zip and unzip, J40 converters (PNG->PDF, WAV->MP3), J41 my cloud over the local FTP server, J42 burning onto the
-' CD drive stand-in (EASYS_BURNER_DIR, set by run-tests.sh), J43 MP3 in the video form.
+' CD drive stand-in (EASYS_BURNER_DIR, set by run-tests.sh), J43 MP3 in the video form and the CD player.
 ' Each test works in a folder of its own under Anwenderdaten and closes the forms it opened.
 Public Class DateiTests
 
@@ -84,6 +84,7 @@ Public Class DateiTests
                    F.DateiEinfügen.Show()
                    Ui.Warte(500)
                    Dim d = F.DateiEinfügen
+                   Assert.False(F.Form1.Visible)
                    Ui.Eingabe = "b" : Taste(d.Tv, Keys.Control Or Keys.N)
                    Assert.True(IO.Directory.Exists(o & "b"))
                    Ui.Eingabe = "c" : Taste(d.Tv, Keys.F2)
@@ -101,6 +102,9 @@ Public Class DateiTests
                    Assert.False(IO.Directory.Exists(o & "Kopie von a"))
                    Ui.Antwort = DialogResult.OK : Ui.Eingabe = "" : Taste(d.Tv, Keys.Control Or Keys.N)
                    Assert.Equal("Der Datei- oder Ordnername wurde nicht angegeben!", Ui.Gezeigt.Last)
+                   ' Up past Anwenderdaten: the run folder's path has "/" (StartupPath), still a folder, not a drive.
+                   Taste(d.Tv, Keys.Back) : Taste(d.Tv, Keys.Back) : Taste(d.Tv, Keys.Back)
+                   Assert.Equal(IO.Path.GetFileName(Environ("EASYS_RUN")), d.Tv.SelectedNode.Text.Trim)
                    d.Close()
                End Sub)
     End Sub
@@ -142,6 +146,72 @@ Public Class DateiTests
                    Assert.True(IO.File.Exists(Module1.PppPapierkorb & "b.txt"))
                    d.Close()
                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J38_Ausschneiden_und_Einfügen_zählt_die_verschobenen_Dateien()
+        Dim o = Ordner("a.txt", "b.txt")
+        Dim z = Ordner()
+        Ui.Run(Sub()
+                   Dim d = Liste(o)
+                   Taste(d.Lsv, Keys.Control Or Keys.A)
+                   Taste(d.Lsv, Keys.Control Or Keys.X)
+                   d.Close()
+                   d = Liste(z)
+                   Ui.Vorher = Function(f2) TypeOf f2 Is kopieren
+                   Taste(d.Lsv, Keys.Control Or Keys.V)
+                   d.Close()
+               End Sub)
+        Assert.True(IO.File.Exists(z & "b.txt") And Not IO.File.Exists(o & "a.txt"))
+        Assert.StartsWith("2 Elemente kopiert bzw. verschoben!", Ui.Gezeigt.Last)
+    End Sub
+
+    ''' <summary>A file picked for the editor's "Datei einfügen" stays unmarked: Delete in the file list takes the file in focus.</summary>
+    <Fact>
+    Public Sub J38_Datei_einfügen_im_Editor_lässt_keine_Markierung()
+        Dim o = Ordner("a.txt", "b.txt")
+        Ui.Run(Sub()
+                   IO.File.WriteAllText(Module1.ppEditor & "dt.txt", "")
+                   F.Form1.ÖffneDatei(Module1.ppEditor & "dt.txt")
+                   Ui.Warte(800)
+                   Dim t = F.texte
+                   Ui.Vorher = Function(p)
+                                   If TypeOf p IsNot DateiEinfügen Then Return False
+                                   If Module1.AktPfad = o Then Return True
+                                   Module1.AktPfad = o
+                                   GetType(DateiEinfügen).GetMethod("Zeigdateien", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p, Nothing)
+                                   Module1.Puste = "a.txt  " : CType(p, DateiEinfügen).BittePusten()
+                                   Taste(CType(p, DateiEinfügen).Lsv, Keys.Enter)
+                                   Return True
+                               End Function
+                   GetType(texte).GetMethod("CmB_ItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {t.CmB, New ToolStripItemClickedEventArgs(t.CmB.Items(0))})
+                   Assert.Contains("Inhalt a.txt", t.rtf.Text)
+                   t.Close() : F.DateiEinfügen.Close()
+                   Dim d = Liste(o, "b.txt")
+                   Ui.Antwort = DialogResult.Yes : Taste(d.Lsv, Keys.Delete)
+                   d.Close()
+               End Sub)
+        Assert.True(IO.File.Exists(o & "a.txt"))
+        Assert.False(IO.File.Exists(o & "b.txt"))
+    End Sub
+
+    ''' <summary>"öffnen mit" hands the program the document's path with the system's separators.</summary>
+    <Fact>
+    Public Sub J38_Öffnen_mit_gibt_dem_Programm_den_Pfad()
+        Dim o = Ordner()
+        IO.File.WriteAllText(Module1.PpVerschiedenes & "öffnenmit.txt", "Anlegen /usr/bin/touch" & vbCrLf)
+        Ui.Run(Sub()
+                   Module1.ÖffneDieDatei = o & "neu.txt"
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 IsNot öffnen Then Return False
+                                   CType(f2, öffnen).lsv.Items(0).Selected = True
+                                   f2.DialogResult = DialogResult.OK
+                                   Return True
+                               End Function
+                   F.öffnen.ShowDialog()
+               End Sub)
+        Warten(Function() IO.File.Exists(o & "neu.txt"), 5)
+        Assert.True(IO.File.Exists(o & "neu.txt"))
     End Sub
 
     <Fact>
@@ -274,7 +344,46 @@ Public Class DateiTests
                    Ui.Warte(300)
                    Assert.False(v.Visible)
                    Assert.NotEqual(WMPLib.WMPPlayState.wmppsPlaying, p.playState)
+                   ' S keeps the spot in the marks file, each time in the same one.
+                   For i = 1 To 2
+                       Taste(Liste(o, "lied.mp3").Lsv, Keys.Enter)
+                       Ui.Warte(500)
+                       Taste(F.video, Keys.S)
+                   Next
+                   Assert.Single(IO.Directory.GetFiles(Module1.PpVerschiedenes), Function(x) x.ToLower.EndsWith("sndmarken.txt"))
                End Sub)
+    End Sub
+
+    ''' <summary>The disc in the drive (EASYS_BURNER_DIR): Enter on the drive lists it, Enter on Track02.cda plays its second audio file.</summary>
+    <Fact>
+    Public Sub J43_CD_aus_dem_Laufwerk_spielt_Titel_2()
+        Dim cd = Environ("EASYS_BURNER_DIR")
+        Ordner()
+        Ton(cd & "/Track01.wav") : Ton(cd & "/Track02.wav")
+        IO.File.WriteAllText(cd & "/Track02.cda", "")
+        Dim titel = ""
+        Ui.Run(Sub()
+                   Module1.DirektOrdner = ""
+                   Dim d = F.DateiEinfügen
+                   d.Show()
+                   Ui.Warte(500)
+                   d.TVLW.SelectedNode = d.TVLW.Nodes.Find(cd, False)(0)
+                   Taste(d.TVLW, Keys.Enter)
+                   Module1.Puste = "Track02.cda  " : d.BittePusten()
+                   Ui.Vorher = Function(f2)
+                                   Dim c = TryCast(f2, CdPlayer)
+                                   If c Is Nothing Then Return False
+                                   If c.CmdPlay.Text <> "Pause" Then Return True
+                                   titel = c.LblTitelNr.Text
+                                   c.CmdStop.PerformClick()
+                                   Return True
+                               End Function
+                   Taste(d.Lsv, Keys.Enter)
+               End Sub)
+        For Each n In {"Track01.wav", "Track02.wav", "Track02.cda"}
+            IO.File.Delete(cd & "/" & n)
+        Next
+        Assert.Equal("Titel 2 von 2", titel)
     End Sub
 
     ''' <summary>Slide show from the file menu: the two pictures of the folder, one after the other, by its timer.</summary>
