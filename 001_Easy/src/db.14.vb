@@ -137,7 +137,9 @@ Partial Public Class db
             End If
 
             ' Step past the current record first, or a repeated search would find the same record
-            ' again.
+            ' again. A search without a hit goes back to the record, its fields and its page as
+            ' they were before.
+            Dim MerkR As Long = R, MerkFeld As Array = Feld, MerkAbfeld As Integer = Abfeld
             If R < Total Then R += 1   ' für Äktschn1 Dsn von 12 auf 13 14-04-99
             TrefferFeld = -1
             TrefferFeldOffset = -1
@@ -201,6 +203,7 @@ Endlose:
             ' without a match ends the search.
             If EhrenRunde = True Then
                 EhrenRunde = False
+                R = MerkR : Feld = MerkFeld : Abfeld = MerkAbfeld
                 Form1.TimerWartenBeep.Enabled = False
                 Xf()
                 Exit Sub

@@ -96,10 +96,18 @@ Public Class DbTests
                    Taste(f, Keys.Control Or Keys.Shift Or Keys.Delete)
                    Warte(f)
                    Assert.DoesNotContain("Beispiel", Datei())
+                   Ui.Antwort = DialogResult.OK
                    Ui.Eingabe = "erika"
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Contains("Musterfrau", f.RDS.Text)
+                   ' A search without a hit (the word only in a field extension) leaves record and page.
+                   Dim d = CType(Wert(f, "Db"), String())
+                   For i = 1 To CInt(Wert(f, "Total")) : d(i) = d(i).Replace("Frau" & ChrW(8), "Frau" & ChrW(8) & "xyzqq") : Next
+                   Ui.Eingabe = "xyzqq"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Assert.Equal(0, Wert(f, "Abfeld"))
                    Zu(f)
+                   Assert.Contains("Mustermann", Datei())
                End Sub)
     End Sub
 
