@@ -203,6 +203,7 @@ Fehler:             Prompt = "Syntaxfehler bei der Eingabe." & vbCrLf
                 ' Both batch entries share PLauf. Only the flag set here limits it to the range.
                 GoTo PLauf
             Case PLaufFürDieDB
+                VonDsnBisDsnIstAktiv = False
                 GoTo PLauf
             Case yLösch
                 bs = 1

@@ -140,6 +140,9 @@ Public Class DbTests
                    Warte(f)
                    Assert.Contains("Mustermann", Ui.Gezeigt)
                    Assert.Contains("Hauptstadt", f.RDS.Text)
+                   ' A range run (declined) before it leaves the run over the whole database its own range.
+                   Ui.Eingabe = "1-2"
+                   Menü(f, "CMX_ItemClicked", "PLaufVonDSNBisDSN")
                    Ui.Antwort = DialogResult.Yes
                    Menü(f, "CMX_ItemClicked", "PLaufFürDieDB")
                    Warte(f)
