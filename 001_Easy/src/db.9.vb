@@ -102,16 +102,17 @@ Partial Public Class db
         Db(R) = ModifiziertesDBE
 
         LadeVonPlatte = True
-        BsFelder = RDS.Text.Split(vbLf)
+        BsInsArray()
+        ' The newest log entry goes in front of the existing text and ends with Chr(7). The whole
+        ' file is rewritten on every edit. Feld(0) holds the name from the screen before the save
+        ' in the background adds the separators to it.
+        Puf = Now & "  Korrektur  " & Feld(0).ToString.TrimEnd & "  DSN:" + Dsn(R).ToString & Chr(7)
 
         BackgroundWorker1.RunWorkerAsync(0)
         FHGeändert = False
         Geändert = False
         DbDatumZeit = ""
 
-        ' The newest log entry goes in front of the existing text and ends with Chr(7). The whole
-        ' file is rewritten on every edit.
-        Puf = Now & "  Korrektur  " & Feld(0).ToString.TrimEnd & "  DSN:" + Dsn(R).ToString & Chr(7)
         If File.Exists(DbNameStatistik) Then Puf = Puf & File.ReadAllText(DbNameStatistik)
         File.WriteAllText(DbNameStatistik, Puf)
 

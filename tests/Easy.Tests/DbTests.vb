@@ -89,6 +89,7 @@ Public Class DbTests
                    Warte(f)
                    SetzeZeile(f, 0, "Beispiel")
                    Taste(f, Keys.Control Or Keys.S)
+                   Assert.Contains("  Korrektur  Beispiel  DSN:3" & ChrW(7), File.ReadAllText(Module1.PpDaten & "dbtest.daten.statistik"))
                    Warte(f)
                    Assert.Contains("Beispiel", Datei())
                    Assert.Equal(3L, Wert(f, "Total"))
