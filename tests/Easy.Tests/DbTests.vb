@@ -89,6 +89,7 @@ Public Class DbTests
                    Warte(f)
                    SetzeZeile(f, 0, "Beispiel")
                    Taste(f, Keys.Control Or Keys.S)
+                   Assert.Contains("  Korrektur  Beispiel  DSN:3" & ChrW(7), File.ReadAllText(Module1.PpDaten & "dbtest.daten.statistik"))
                    Warte(f)
                    Assert.Contains("Beispiel", Datei())
                    Assert.Equal(3L, Wert(f, "Total"))
@@ -96,10 +97,18 @@ Public Class DbTests
                    Taste(f, Keys.Control Or Keys.Shift Or Keys.Delete)
                    Warte(f)
                    Assert.DoesNotContain("Beispiel", Datei())
+                   Ui.Antwort = DialogResult.OK
                    Ui.Eingabe = "erika"
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Contains("Musterfrau", f.RDS.Text)
+                   ' A search without a hit (the word only in a field extension) leaves record and page.
+                   Dim d = CType(Wert(f, "Db"), String())
+                   For i = 1 To CInt(Wert(f, "Total")) : d(i) = d(i).Replace("Frau" & ChrW(8), "Frau" & ChrW(8) & "xyzqq") : Next
+                   Ui.Eingabe = "xyzqq"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Assert.Equal(0, Wert(f, "Abfeld"))
                    Zu(f)
+                   Assert.Contains("Mustermann", Datei())
                End Sub)
     End Sub
 
@@ -132,6 +141,9 @@ Public Class DbTests
                    Warte(f)
                    Assert.Contains("Mustermann", Ui.Gezeigt)
                    Assert.Contains("Hauptstadt", f.RDS.Text)
+                   ' A range run (declined) before it leaves the run over the whole database its own range.
+                   Ui.Eingabe = "1-2"
+                   Menü(f, "CMX_ItemClicked", "PLaufVonDSNBisDSN")
                    Ui.Antwort = DialogResult.Yes
                    Menü(f, "CMX_ItemClicked", "PLaufFürDieDB")
                    Warte(f)
