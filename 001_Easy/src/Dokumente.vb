@@ -477,8 +477,8 @@ ho:
                         mld.ShowDialog()
                     End If
                     Application.DoEvents()
-                    BackgroundWorker1.RunWorkerAsync(0)
                     DsnInDMNeuVergeben()
+                    BackgroundWorker1.RunWorkerAsync(0)
                     LblMoment.Visible = False
                     Form1.TimerWartenBeep.Enabled = False
                     Xk()
@@ -2414,7 +2414,8 @@ lerNochMal:
         If RausHier Then Exit Sub
         If TxtTabelle.Visible Then
             TxtTabelle.Update()
-            Dim ll As Integer = TxtTabelle.GetLineFromCharIndex(TxtTabelle.SelectionStart) + 1
+            ' Mono's TextBox counts its lines from 1, so the first line's number is taken off.
+            Dim ll As Integer = TxtTabelle.GetLineFromCharIndex(TxtTabelle.SelectionStart) - TxtTabelle.GetLineFromCharIndex(0) + 1
             TxtStatus.Text = "Element " & ll.ToString & " von " & AnzahlTreffer.ToString
 
         Else

@@ -131,6 +131,8 @@ Public Class DokumenteTests
                        Antworten("brief")
                        Taste(f, Keys.F1)
                        Assert.Equal("Brief Bank  DSN:1" & vbCrLf & "Brief Amt  DSN:3", f.TxtTabelle.Text)
+                       Rufe(f, "Timer1Status_Tick", Nothing, EventArgs.Empty)
+                       Assert.Equal("Element 1 von 2", f.TxtStatus.Text)
                        Antworten("bank+konto")
                        Taste(f, Keys.F1)
                        Assert.Equal("Brief Bank  DSN:1", f.TxtTabelle.Text)
