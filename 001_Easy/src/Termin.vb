@@ -296,7 +296,7 @@ Public Class Termin
                 Case Else
                     BiszumIndexSuchen = AktIndex + 29
             End Select
-            PlusSieben() : Exit Sub
+            PlusSieben() : rtf.Focus() : Exit Sub
         Else
 
             IgnorEnter = True
@@ -849,7 +849,7 @@ Public Class Termin
             Case Keys.F, Keys.F10
                 Folgetermin()
                 SysContextIstSichtbar = True
-                SendKeys.Send("{ESCAPE}")
+                SendKeys.Send("{ESC}")
             Case Keys.G, Keys.F9
                 GewesenerTermin()
             Case Keys.M
@@ -1514,6 +1514,7 @@ aus:
         Dim mT As String = " Tagestermin"
         If AnZ = 0 Or AnZ > 1 Then mT &= "e"
         rtf.Visible = True
+        lblStatus.Visible = True
         rtf.SelectionStart = 0
         rtf.Focus()
         BerechneIndex(Rein)

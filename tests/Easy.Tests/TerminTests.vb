@@ -92,6 +92,10 @@ Public Class TerminTests
                                    Antworten("220130")
                                    Taste(f, Keys.U)
                                    Assert.Equal(Oa(#1/22/2030#) & "Zahnarzt 10 Uhr", Termine.Trim)
+                                   Antworten("210130")
+                                   Taste(f, Keys.D)
+                                   Taste(f, Keys.F)
+                                   Assert.StartsWith(Format(#1/22/2030#, "ddd.") & "22.01.2030  Zahnarzt 10 Uhr", f.rtf.Text)
                                    Taste(f, Keys.T)
                                    Antworten("zahnarzt")
                                    Taste(f, Keys.F Or Keys.Control)
@@ -118,6 +122,10 @@ Public Class TerminTests
                                    f.CmdWeiter.PerformClick()
                                    Dim soll = String.Join("", From m In {9, 10, 11, 12} Select Oa(New Date(j, m, 5)) & "Abrechnung" & vbLf)
                                    Assert.Equal(soll, Termine)
+                                   Assert.True(f.lblStatus.Visible)
+                                   Taste(f, Keys.M)
+                                   f.CmdWeiter.PerformClick()
+                                   Assert.Same(f.rtf, f.ActiveControl)
                                    Ui.Vorher = Function(d As Form) As Boolean
                                                    If Not TypeOf d Is ewigeTermineBearbeiten Then Return False
                                                    Dim e = CType(d, ewigeTermineBearbeiten)
