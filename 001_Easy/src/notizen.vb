@@ -406,11 +406,11 @@ w:
         rtf.SelectionStart = Val(GetSetting("AmVvx.exe", "ssl", "notiz", ""))
         rtf.Focus()
         If NotizI = 1 Then
-            rtf.Text = "## " & Now.ToString & vbNewLine & vbNewLine & vbNewLine &
+            rtf.Text = "## " & Now.ToString & vbLf & vbLf & vbLf &
             rtf.Text
             Xk()
             ' 23 assumes a header line of 22 characters, e.g. "## " plus a 19-character date,
-            ' followed by its line break. This puts the caret on the first empty line. A date of
+            ' followed by its LF. This puts the caret on the first empty line. A date of
             ' another length moves it.
             rtf.SelectionStart = 23
         End If
@@ -466,7 +466,7 @@ w:
                 GoogleSuche()
 
             Case Keys.F5
-                rtf.Text = "## " & Now.ToString & vbNewLine & vbNewLine & vbNewLine &
+                rtf.Text = "## " & Now.ToString & vbLf & vbLf & vbLf &
             rtf.Text
                 Xk()
                 rtf.SelectionStart = 23

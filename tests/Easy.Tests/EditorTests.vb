@@ -258,14 +258,13 @@ Public Class EditorTests
                                    If TypeOf d IsNot notizen Then Return False
                                    Dim n = CType(d, notizen)
                                    Taste(n, Keys.F5)
-                                   n.rtf.Text = n.rtf.Text.Insert(23, "Zahnarzt J21")
+                                   n.rtf.Text = n.rtf.Text.Insert(n.rtf.SelectionStart, "Zahnarzt J21")
                                    Taste(n, Keys.Control Or Keys.S)
                                    Return True
                                End Function
                    Taste(t, Keys.F5)
                    Dim s = File.ReadAllText(Module1.NotizenDatei)
-                   Assert.Contains("## " & heute, s)
-                   Assert.Contains("Zahnarzt J21", s)
+                   Assert.Matches("## " & heute & " [0-9:]{8}" & vbLf & "Zahnarzt J21", s)
                    Schließe()
                End Sub)
     End Sub
