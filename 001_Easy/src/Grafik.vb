@@ -38,7 +38,8 @@ Public Class grafik
                 Module1.KopierDatei = Module1.GDateien(AktElement).ToString
 
             End If
-            MyImage = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Module1.KopierDatei)))
+            ' Mono's PictureBox draws no JPEG read straight from a stream, only a copy of it.
+            MyImage = New Bitmap(New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Module1.KopierDatei))))
             PictureBox1.Image = MyImage
 
             Dim Verhältnis As Single = 0
@@ -249,11 +250,11 @@ Public Class grafik
         End If
 
         If LstP.Visible = True Then
-            Lbl.Text = (AktElement + 1).ToString + "/" + Module1.GDateienMax.ToString + "  Dauer: " + M.ToString + ":" + S
+            Lbl.Text = (AktElement + 1).ToString + "/" + (Module1.GDateienMax + 1).ToString + "  Dauer: " + M.ToString + ":" + S
 
             Lbl.Refresh()
         Else
-            Lbl.Text = (AktElement + 1).ToString + "/" + Module1.GDateienMax.ToString
+            Lbl.Text = (AktElement + 1).ToString + "/" + (Module1.GDateienMax + 1).ToString
         End If
     End Sub
 

@@ -282,14 +282,14 @@ Public Class DateiTests
     Public Sub J24_Diaschau_zeigt_alle_Bilder_des_Ordners()
         Dim o = Ordner("c.txt")
         Bild(o & "a.png", Color.Red) : Bild(o & "b.png", Color.Blue)
-        Dim gesehen As New List(Of String)
+        Dim gesehen As New List(Of String), zähler = ""
         Ui.Run(Sub()
                    Ui.Starte()
                    Dim d = Liste(o)
                    Ui.Vorher = Function(f2)
                                    If TypeOf f2 IsNot grafik Then Return False
                                    Dim g = CType(f2, grafik)
-                                   If gesehen.Count = 0 Then g.LstP.SelectedIndex = 0 : g.CmdOK.PerformClick()
+                                   If gesehen.Count = 0 Then zähler = g.Lbl.Text : g.LstP.SelectedIndex = 0 : g.CmdOK.PerformClick()
                                    If g.PictureBox1.Image IsNot Nothing And Not gesehen.Contains(Module1.KopierDatei) Then gesehen.Add(Module1.KopierDatei)
                                    Return True
                                End Function
@@ -298,6 +298,7 @@ Public Class DateiTests
                End Sub)
         Assert.Equal({o & "a.png", o & "b.png"}, gesehen)
         Assert.Contains("Alle 2 Dias wurden gezeigt.", Ui.Gezeigt.Last)
+        Assert.StartsWith("1/2 ", zähler)
     End Sub
 
     ''' <summary>The slide show's "next" button reaches the last picture (GDateienMax is the last index).</summary>
