@@ -29,6 +29,9 @@ Partial Public Class Form1
         AltStringES = Mid(Replace(Chr(7) & AltStringES, Chr(7) & öD & Chr(7), Chr(7), Compare:=CompareMethod.Text), 2)
         AltStringES = AltStringES & öD & Chr(7)
         File.WriteAllText(AltDatei, AltStringES)
+        ' Easys.prv keeps the folder and the last file for Z (Zeige letzte Dateiliste) after a restart.
+        OrdnerES = öD.Substring(0, öD.LastIndexOfAny("\/".ToCharArray) + 1)
+        File.WriteAllText(Ppp & "Easys.prv", OrdnerES & Chr(9) & ZuletztBesuchteDatei)
         TimerWartenBeep.Enabled = False
         mp3Stop(öD)
 
