@@ -103,6 +103,16 @@ Public Class MyApps
         End Select
     End Sub
 
+    ' The files that match Muster in Ordner and its subfolders. Linked folders (Linux symlinks such as
+    ' /usr/bin/X11 -> ., Windows junctions) are not entered, so a link loop cannot hang the search.
+    Private Function DateienOhneVerknüpfteOrdner(Ordner As String, Muster As String) As List(Of String)
+        Dim Dateien As New List(Of String)(IO.Directory.GetFiles(Ordner, Muster))
+        For Each Unterordner In IO.Directory.GetDirectories(Ordner)
+            If (IO.File.GetAttributes(Unterordner) And IO.FileAttributes.ReparsePoint) = 0 Then Dateien.AddRange(DateienOhneVerknüpfteOrdner(Unterordner, Muster))
+        Next
+        Return Dateien
+    End Function
+
     Private Sub LstSwd_KeyDown(sender As Object, e As KeyEventArgs) Handles LstSwd.KeyDown
         Dateiliste.Clear()
         Select Case e.KeyData
@@ -856,8 +866,8 @@ Suche000:
             EingabeES = EingabeES.Trim
             If EingabeES = "" Then Exit Sub
             ' The first character names the drive and the rest is the file pattern, e.g. "D
-            ' rechnung*.pdf" searches drive D for "rechnung*.pdf". A leading "#" searches every
-            ' ready drive from A to Z.
+            ' rechnung*.pdf" searches drive D for "rechnung*.pdf"; on Linux the drive is "/". A
+            ' leading "#" searches every ready drive.
             Prompt = EingabeES.Substring(0, 1) & ":\"
             Try
                 If Not Prompt.StartsWith("#") Then
@@ -879,10 +889,11 @@ Suche000:
             LstSwd.Items.Add(" ")
             Dim x As Integer
             x = Asc(Prompt.ToUpper.Substring(0, 1))
-            ' 35 is the code of "#", which starts the drive loop at 65, "A".
-            If x = 35 Then x = 65
+            ' 35 is the code of "#", which starts the drive loop at the first drive of the drive
+            ' list: "A:\" or "C:\" on Windows, the root "/" (code 47) on Linux.
+            If x = 35 Then x = Asc(Environment.GetLogicalDrives(0))
             For anf = x To 90
-                Dim hdd As String = Chr(anf) & ":\"
+                Dim hdd As String = If(anf = 47, "/", Chr(anf) & ":\")
                 If IO.Directory.Exists(hdd) Then
                     LstSwd.Items(0) = " Die Suche läuft"
                     LstSwd.SelectedIndex = 0
@@ -909,7 +920,7 @@ Suche000:
                                 Dim dateiinvz As String
                                 ' Each top-level directory is searched in its own Try, so a
                                 ' directory that cannot be read skips only that branch.
-                                For Each dateiinvz In .GetFiles(SucheInUnterverzeichnissen, FileIO.SearchOption.SearchAllSubDirectories, EingabeES)
+                                For Each dateiinvz In DateienOhneVerknüpfteOrdner(SucheInUnterverzeichnissen, EingabeES)
                                     LstSwd.Update()
                                     LstSwd.Items.Add(dateiinvz)
                                     LstSwd.EndUpdate()
