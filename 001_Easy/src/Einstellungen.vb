@@ -435,8 +435,7 @@ Partial Public Class einstellungen
         End If
         'Vor dem Einstellen der Zeichen pro Zeile und Seite rechnen
         If DruckGrößeI < 8 Then DruckGrößeI = 8
-        ' A wrap width under 20, including the 0 left by a rejected entry, is replaced by 80
-        ' before the check. Example: 12 is saved as 80.
+        ' A wrap width under 20 is replaced by 80 before the check. Example: 12 is saved as 80.
         If BreiteImText < 20 Then BreiteImText = 80
         ZumEmenüZeichenproZeileUndSeiteBerechnen()
         ' This is only a warning, and saving goes on. Example: BreiteImText 100 with zZ 80 reports
@@ -697,17 +696,16 @@ Partial Public Class einstellungen
                         WortEingabe.ShowDialog()
                         EingabeES = EingabeES.Trim
                         ' Empty or non-numeric input becomes 0 and is rejected by the range check.
-                        ' The rejected number stays in BreiteImText until saving replaces anything
-                        ' under 20 with 80. Example: 5 is kept in memory and 80 is written.
                         If EingabeES = "" Then EingabeES = "0"
                         If Not IsNumeric(EingabeES) Then EingabeES = "0"
-                        BreiteImText = CInt(EingabeES)
-                        ' Only 20 to 1024 is accepted. On rejection the node text is not updated.
-                        If BreiteImText < 20 Or (BreiteImText > 1024 And BreiteImText <> 0) Then
+                        ' Only 20 to 1024 is accepted. On rejection BreiteImText and the node text
+                        ' keep the old value.
+                        If CInt(EingabeES) < 20 Or (CInt(EingabeES) > 1024 And CInt(EingabeES) <> 0) Then
                             Prompt = "Hier sind nur Werte zwischen 20 und 1024 zulässig!"
                             mld.ShowDialog()
                             Exit Sub
                         End If
+                        BreiteImText = CInt(EingabeES)
                         Tv.SelectedNode.Text = welchekombo & BreiteImText.ToString
                     Case BrlBreiteC 'Easy 19 Start
                         EingabeES = welchekombo & BrlZeileI.ToString
