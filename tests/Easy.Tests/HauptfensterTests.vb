@@ -1,9 +1,10 @@
 Imports System.Reflection
 Imports Easy
 
-' Main-window jobs: J03 Extras menu (CmExtras), J09 settings (einstellungen, Easys.ini),
-' J10 quickstarts (Ctrl+Q quickies, QDialog) and open quickly (Ö openquick), J11 MyApps (P: calculator,
-' Unicode table, memo files, process list), J12 timers (reminders "MLD:"/"QS:", demo limit),
+' Main-window jobs: J02 main tree (Z last file list, R radio), J03 Extras menu (CmExtras, cloud login),
+' J09 settings (einstellungen, Easys.ini), J10 quickstarts (Ctrl+Q quickies, QDialog) and open quickly
+' (Ö openquick), J11 MyApps (P: calculator, Unicode table, memo files, process list, sun and moon from
+' sasu<year>.txt, file search), J12 timers (reminders "MLD:"/"QS:", demo limit),
 ' J44 internet (Alt+I, links through Gießkanne/ÖffneOderDownload), with the rules they rest on.
 Public Class HauptfensterTests
     Private Const Bf As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
@@ -51,6 +52,56 @@ Public Class HauptfensterTests
         Next
         Return Nothing
     End Function
+
+    ' ---------- J02 main tree ----------
+
+    <Fact>
+    Public Sub J02_ZZeigtDenOrdnerDerZuletztGeoeffnetenDatei()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim a = Module1.ppEditor & "hauptfenster-z.txt", prv = Module1.Ppp & "Easys.prv"
+                   MitDateien({Module1.AltDatei, prv, a},
+                       Sub()
+                           File.WriteAllText(a, "Z")
+                           F.ÖffneDatei(a)
+                           Global.Easy.My.MyProject.Forms.texte.Close()
+                           ' Form1_Load reads it back after a restart
+                           Assert.Equal(Module1.ppEditor & vbTab & a, File.ReadAllText(prv))
+                           Taste(F.tv, Keys.Z)
+                           Try
+                               Ui.Warte(300)
+                               Assert.True(Global.Easy.My.MyProject.Forms.DateiEinfügen.Visible)
+                               Assert.Contains(Global.Easy.My.MyProject.Forms.DateiEinfügen.Lsv.Items.Cast(Of ListViewItem), Function(i) i.Text.StartsWith("hauptfenster-z.txt  "))
+                           Finally
+                               Global.Easy.My.MyProject.Forms.DateiEinfügen.Close()
+                           End Try
+                       End Sub)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J02_RZeigtDieSenderUndGibtEinenDemSpieler()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   MitDateien({Module1.AltDatei, Module1.Ppp & "Easys.prv"},
+                       Sub()
+                           Taste(F.tv, Keys.R)
+                           Dim d = Global.Easy.My.MyProject.Forms.DateiEinfügen
+                           Try
+                               Ui.Warte(300)
+                               d.Tv.SelectedNode = d.Tv.Nodes("deutschland")
+                               Taste(d.Tv, Keys.Enter)
+                               Ui.Warte(300)
+                               Taste(d.Lsv, Keys.Enter)
+                               Assert.EndsWith(".m3u", Module1.VideoDatei)
+                               Assert.True(Global.Easy.My.MyProject.Forms.video.Visible)
+                           Finally
+                               Global.Easy.My.MyProject.Forms.video.Close()
+                               d.Close()
+                           End Try
+                       End Sub)
+               End Sub)
+    End Sub
 
     ' ---------- J03 Extras menu ----------
 
@@ -124,6 +175,23 @@ Public Class HauptfensterTests
                    Assert.False(File.Exists(icoo))
                End Sub)
         Assert.Equal(3, formen.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CloudanmeldungAngemeldetNenntDieCloudbefehle()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim icoo = Module1.Ppp & "easys.icoo"
+                   MitDateien({icoo},
+                       Sub()
+                           ' behind the login (the demo refuses the login itself): its file is there
+                           File.WriteAllText(icoo, New String("x"c, 130))
+                           Menü("Cloudanmeldung")
+                           Assert.StartsWith("Du bist schon bei Deiner Cloud angemeldet.", Module1.Prompt)
+                           Assert.Contains(vbCrLf & "öffne datenbank Name" & vbCrLf, Module1.Prompt)
+                       End Sub)
+                   Module1.PWAusDateiAuslesen()
+               End Sub)
     End Sub
 
     ' ---------- J09 settings ----------
@@ -206,14 +274,14 @@ Public Class HauptfensterTests
                            e.Show()
                            Ui.Warte(200)
                            Dim k = Knoten(e.Tv.Nodes, " Autom. Wortumbruch ")
-                           Dim vorher = k.Text
+                           Dim vorher = k.Text, alt = Module1.BreiteImText.ToString
                            e.Tv.SelectedNode = k
                            Ui.Eingabe = "5"
                            Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                            Assert.Equal("Hier sind nur Werte zwischen 20 und 1024 zulässig!", Module1.Prompt)
                            Assert.Equal(vorher, k.Text)
                            Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(ChrW(13)))
-                           Assert.Equal("80", File.ReadAllText(ini).Split(vbTab)(40))
+                           Assert.Equal(alt, File.ReadAllText(ini).Split(vbTab)(40))
                        End Sub)
                    Module1.LadeVoreinstellungen()
                End Sub)
@@ -430,6 +498,39 @@ Public Class HauptfensterTests
                    Assert.StartsWith("Aktuell laufen bei Dir ", Module1.Prompt)
                    Assert.Contains(ich.ProcessName & Module1.Lzz & ich.Id & " " & vbCrLf, Module1.Prompt)
                    Assert.False(m.Visible)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SonnenzeitenUndMondphasenAusSasu()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Module1.Sonnenaufgang("21.06.2026")
+                   Assert.Equal("Jena 04:59 21:32", Module1.SonnenSuche)
+                   Assert.StartsWith("03.01. Vollmond 11:03 Uhr" & vbCrLf & "10.01. Letztes Viertel 16:48 Uhr" & vbCrLf, Module1.MondJahresString)
+                   Module1.Sonnenaufgang(Date.Now.ToShortDateString)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateisucheAufDerWurzelDerLaufwerksliste()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim n = "suche" & Guid.NewGuid.ToString("N").Substring(0, 8) & ".txt"
+                   File.WriteAllText(Module1.ppEditor & n, "S")
+                   Try
+                       ' Linux: the drive is "/", the first entry of the drive list
+                       Ui.Eingabe = Environment.GetLogicalDrives(0) & " " & n
+                       Dim m = Apps("Systemweite Dateisuche")
+                       Try
+                           Assert.Equal("   1 Datei/en gefunden", m.LstSwd.Items(0))
+                           Assert.EndsWith(n, m.LstSwd.Items(1).ToString)
+                       Finally
+                           m.Close()
+                       End Try
+                   Finally
+                       File.Delete(Module1.ppEditor & n)
+                   End Try
                End Sub)
     End Sub
 
