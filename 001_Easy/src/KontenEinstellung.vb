@@ -65,9 +65,9 @@ Public Class KontenEinstellung
     Private Sub CmdPopT_KeyDown(sender As Object, e As KeyEventArgs) Handles CmdPopT.KeyDown
         Select Case e.KeyData
             Case Keys.Space, Keys.Enter
-                ' The account type follows the file extension of the focused entry: ".imap" runs
+                ' The account type follows the file extension of the selected entry: ".imap" runs
                 ' the IMAP test, any other name runs the POP3 test.
-                If LsvKonten.FocusedItem.Text.ToLower.EndsWith(".imap") Then
+                If LsvKonten.SelectedItems(0).Text.ToLower.EndsWith(".imap") Then
                     ImapTest()
                 Else
                     Poptest()
@@ -91,7 +91,7 @@ Public Class KontenEinstellung
             ' Writes the same twelve tab-separated fields in the same order as LeeresKonto: name,
             ' address, login, password, full name, SMTP server, SMTP port, auth flag, encryption,
             ' receiving server, receiving port, keep-on-server flag.
-            Dim WriteMe = LsvKonten.FocusedItem.Text.Trim & vbTab &
+            Dim WriteMe = LsvKonten.SelectedItems(0).Text.Trim & vbTab &
             RtfEigeneMailadresse.Text.Trim & vbTab &
             RtfUsername.Text.Trim & vbTab &
             RtfPasswort.Text.Trim & vbTab &
@@ -115,7 +115,7 @@ Public Class KontenEinstellung
                 WriteMe &= "0"
             End If
 
-            My.Computer.FileSystem.WriteAllText(PpMKonten & LsvKonten.FocusedItem.Text, WriteMe, False)
+            My.Computer.FileSystem.WriteAllText(PpMKonten & LsvKonten.SelectedItems(0).Text, WriteMe, False)
             Xk()
             Me.Close()
         Catch
@@ -238,12 +238,12 @@ Public Class KontenEinstellung
         Dim liste As ListView = CType(sender, ListView)
 
         If liste.SelectedIndices.Count > 0 Then
-            LadeKonto(PpMKonten & LsvKonten.FocusedItem.Text)
+            LadeKonto(PpMKonten & LsvKonten.SelectedItems(0).Text)
             GoogleCheck(mEigeneMailadresse)
             ' A Gmail address makes GoogleCheck set IstOkay to False, and the account file is then
             ' deleted from disk, not just hidden.
             If Not IstOkay Then
-                My.Computer.FileSystem.DeleteFile(PpMKonten & LsvKonten.FocusedItem.Text)
+                My.Computer.FileSystem.DeleteFile(PpMKonten & LsvKonten.SelectedItems(0).Text)
                 RefreshKontenListe()
                 Prompt = "Das gewählte Konto ist ungültig und wurde gelöscht!"
                 mld.ShowDialog()
