@@ -39,7 +39,7 @@ Partial Public Class mails
 
         For Each xKonto In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto")
             If NurEinKonto = True Then
-                If EinzelKonto <> xKonto.ToString Then GoTo Überspringen
+                If EinzelKonto.Replace("\", "/") <> xKonto.Replace("\", "/") Then GoTo Überspringen
             End If
             LadeKonto(xKonto)
             If mPasswort = "" Then
