@@ -100,7 +100,6 @@ Start:  ReDim Q(1024)
                         mld.ShowDialog()
                         Exit Do
                     End If
-                    Regel(Z) = Regel(Z).ToLower
                     ' Each line needs at least five tab-separated fields: name, field, filter
                     ' word, action and folder.
                     r = Regel(Z).Split(vbTab)
