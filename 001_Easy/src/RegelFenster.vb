@@ -108,10 +108,10 @@ Public Class RegelFenster
                         LstOrdner.Focus()
                     Else
                         ' Example entry: "Werbung" & vbTab & "2" & vbTab & "Rabatt" & vbTab & "0"
-                        ' & vbTab & "Spam". It goes into slot 100. The placeholder still in slot
-                        ' RegelMax ends with Leerregel and is dropped on save. Array.Sort then
+                        ' & vbTab & "Spam". It goes into slot 100, named as the placeholder in slot
+                        ' RegelMax, which ends with Leerregel and is dropped on save. Array.Sort then
                         ' puts slot 100 into name order.
-                        Regel(100) = EingabeES.Trim & vbTab & LstWelchesFeld.SelectedIndex.ToString & vbTab & RtfSuchwort.Text.Trim & vbTab & LstWasTun.SelectedIndex.ToString & vbTab & LstOrdner.SelectedItem
+                        Regel(100) = Regel(RegelMax).Remove(Regel(RegelMax).IndexOf(vbTab)) & vbTab & LstWelchesFeld.SelectedIndex.ToString & vbTab & RtfSuchwort.Text.Trim & vbTab & LstWasTun.SelectedIndex.ToString & vbTab & LstOrdner.SelectedItem
                         LstRegelliste.Focus()
                         Speichern()
                         CmdRegelSave.Enabled = False
