@@ -507,7 +507,7 @@ Partial Module Module1
             ReDim AdressenSchwungCc(50)
         End If
 
-        convert = convert.Replace(vbLf, " ")
+        convert = convert.Replace(vbLf, " ").Replace(vbCr, " ")
         convert = Regex.Replace(convert, "[\\/:?*,;()^""<>|]", " ")
 
         convert = convert.Replace(ControlChars.Quote, " ")
