@@ -328,7 +328,7 @@ Partial Module Module1
             ZWs &= Tm(x2).ToString & vbTab
         Next
         ZWs = ZWs.Substring(0, ZWs.Length - 1) 'das letzte Trennzeichen raus.
-        Using tMarkenWas As New System.IO.StreamReader(tMarkenDatei)
+        Using tMarkenWas As New System.IO.StreamReader(New FileStream(tMarkenDatei, FileMode.OpenOrCreate))
             Using tMarkenNeu As New System.IO.StreamWriter(tMarkenDatei & ".tmp")
                 tMarkenNeu.Write(ZWs) : tMarkenNeu.WriteLine()
                 Do
