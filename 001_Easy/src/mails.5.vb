@@ -319,11 +319,13 @@ Partial Public Class mails
     End Sub
     Private Sub Lsv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Lsv.KeyDown
         Select Case e.KeyData
-            Case Keys.Enter, Keys.Space : Lsv.Visible = False
+            ' Mono raises no LostFocus for a focused control that is hidden, so the focus leaves Lsv
+            ' first; Lsv_LostFocus then fills the field and focuses it.
+            Case Keys.Enter, Keys.Space : RtfBody.Focus() : Lsv.Visible = False
             ' Escape adds 10 to AktFeld to mark that no search hit was chosen. Lsv_LostFocus
             ' subtracts it again and fills the field with the typed SuchMailAdr instead. For
             ' example, Cc is 2, becomes 12, then 2 again.
-            Case Keys.Escape : AktFeld += 10 : KeineAdressenWahl = True : Lsv.Visible = False
+            Case Keys.Escape : AktFeld += 10 : KeineAdressenWahl = True : RtfBody.Focus() : Lsv.Visible = False
             ' The index moves one past the current hit so the search continues after it.
             Case Keys.F3 : WeiterSuchen = True : LsvAdrIndex += 1 : AdressenSuche()
             Case (Keys.Control Or Keys.F) : e.SuppressKeyPress = True : LsvAdrIndex += 1 : AdressenSuche()
