@@ -92,7 +92,7 @@ Partial Public Class mails
             MResult = RtfBody.Text.ToString
             Nachricht.SubjectEncoding = System.Text.Encoding.GetEncoding("ISO-8859-1")
 
-            MResult = MResult.Replace(vbLf, vbCrLf)
+            MResult = MResult.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
             MResult = MResult.Replace("€", "EUR")
 
 
