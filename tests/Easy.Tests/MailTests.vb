@@ -174,6 +174,29 @@ Public Class MailTests
     End Sub
 
     <Fact>
+    Public Sub J25_PfeiltasteZeigtUndSpeichertDasGewählteKonto()
+        Dim a = "", b = ""
+        Ui.Run(Sub()
+                   Try
+                       a = Konto("j25a.konto") : b = Konto("j25b.konto")
+                       File.WriteAllText(b, File.ReadAllText(b).Replace("Easys Test", "Zweites Konto"))
+                       Dim k = F.KontenEinstellung
+                       k.Show() : Ui.Warte(300)
+                       Dim it = k.LsvKonten.Items.Cast(Of ListViewItem).ToList
+                       ' Mono's arrow key selects the next entry before it moves the focus there
+                       it.First(Function(i) i.Text = "j25a.konto").Focused = True
+                       it.First(Function(i) i.Text = "j25b.konto").Selected = True : Ui.Warte(200)
+                       Assert.Equal("Zweites Konto", k.RtfVorundZuname.Text)
+                       k.CmdSpeichern.PerformClick() : Ui.Warte(200)
+                       Assert.Contains("Zweites Konto", File.ReadAllText(b))
+                       Assert.Contains("Easys Test", File.ReadAllText(a))
+                   Finally
+                       Schließen(a, b)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub J26_F9HoltZweiMailsInDenPosteingang()
         Dim t = Tag("J26"), p = ""
         Ui.Run(Sub()
@@ -194,6 +217,35 @@ Public Class MailTests
                        OrdnerÖffnen(m, "Posteingang")
                        Assert.Contains(m.LsvMails.Items.Cast(Of ListViewItem), Function(i) i.SubItems(1).Text = t & " zwei" And i.Text.StartsWith("Neu "))
                        neu.ForEach(Sub(d) File.Delete(d))
+                   Finally
+                       Schließen(p)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J26_EinMailkontoAbrufenHoltDasGewählteKonto()
+        Dim t = Tag("J26e"), p = ""
+        Ui.Run(Sub()
+                   Try
+                       Ui.Starte()
+                       Senden(t)
+                       Dim n As Integer
+                       Using c As New MailKit.Net.Pop3.Pop3Client
+                           c.Connect("mail.example", 995, True) : c.Authenticate("easystest", "easystest") : n = c.Count
+                       End Using
+                       p = Konto("j26eins.konto", , (n - 1).ToString)
+                       Dim m = MailsÖffnen()
+                       Dim it = m.Cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "1 Mailkonto abrufen")
+                       GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m.Cm, {New ToolStripItemClickedEventArgs(it)})
+                       Assert.True(m.LstKonten.Visible)
+                       m.LstKonten.SelectedIndex = m.LstKonten.Items.IndexOf("j26eins.konto")
+                       Taste(m.LstKonten, Keys.Enter)
+                       Assert.Matches("Auf dem j26eins.konto sind \d+ neue Nachrichten.", Ui.Gezeigt.Last)
+                       Dim neu = Directory.GetFiles(Module1.PpMPostEingang, "*.emlu").Where(Function(d) File.ReadAllText(d).Contains(t)).ToList
+                       Assert.Single(neu)
+                       File.Delete(neu(0))
                    Finally
                        Schließen(p)
                        Aufräumen(t)
@@ -230,6 +282,38 @@ Public Class MailTests
     End Sub
 
     <Fact>
+    Public Sub J27_RegelnBehaltenZielordnerUndNamen()
+        Dim o = "Archiv" & Tag("J27r").Substring(5)
+        Ui.Run(Sub()
+                   Try
+                       Ui.Starte()
+                       Directory.CreateDirectory(Module1.PpM & o)
+                       File.WriteAllText(Module1.RegelDatei, "Archivregel" & vbTab & "2" & vbTab & "archivtest" & vbTab & "0" & vbTab & o & vbCrLf)
+                       Dim r = F.RegelFenster
+                       r.Show() : Ui.Warte(300)
+                       ' a new rule, and a new folder for it before it is saved
+                       Ui.Vorher = Function(d)
+                                       Ui.Eingabe = If(Module1.EingabeES.Contains("Regelname"), "Hansregel", "hansordner" & o)
+                                       Return False
+                                   End Function
+                       r.CmdNeueRegel.PerformClick() : Ui.Warte(200)
+                       r.RtfSuchwort.Text = "hans"
+                       r.CmdOrdner.PerformClick() : Ui.Warte(200)
+                       r.CmdRegelSave.PerformClick() : Ui.Warte(200)
+                       Assert.DoesNotContain(Ui.Gezeigt, Function(g) g.Contains(" existiert nicht!"))
+                       Assert.Equal({"Archivregel" & vbTab & "2" & vbTab & "archivtest" & vbTab & "0" & vbTab & o,
+                                     "Hansregel" & vbTab & "0" & vbTab & "hans" & vbTab & "0" & vbTab & "hansordner" & o}, File.ReadAllLines(Module1.RegelDatei))
+                       r.Close()
+                   Finally
+                       File.Delete(Module1.RegelDatei)
+                       For Each d In {o, "hansordner" & o}
+                           If Directory.Exists(Module1.PpM & d) Then Directory.Delete(Module1.PpM & d)
+                       Next
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub J28_AntwortMitAnlageWirdGesendetUndKommtAn()
         Dim t = Tag("J28"), p = "", k = ""
         Dim anl = ""
@@ -252,6 +336,7 @@ Public Class MailTests
                        Dim an = AufServer("Re: " & t, , 20)
                        Assert.True(an.Count = 1, String.Join(vbLf, Ui.Gezeigt))
                        Assert.Equal("<" & t & "@mail.example>", an(0).Headers("In-Reply-To"))
+                       Assert.DoesNotContain(vbLf & vbLf, an(0).TextBody.Trim)   ' no blank line after each quoted line
                        Assert.Equal(t & ".txt", an(0).Attachments.Single.ContentDisposition.FileName)
                        Assert.Contains(Directory.GetFiles(Module1.PpmGesendet), Function(d) File.ReadAllText(d).Contains("Subject: Re: " & t))
                    Finally
@@ -311,7 +396,7 @@ Public Class MailTests
     End Sub
 
     <Fact>
-    Public Sub EntwurfWirdGespeichertUndWiederGeöffnet()
+    Public Sub EntwurfWirdGespeichertWiederGeöffnetUndGesendet()
         Dim t = Tag("Entwurf"), k = ""
         Ui.Run(Sub()
                    Try
@@ -319,6 +404,7 @@ Public Class MailTests
                        Dim m = MailsÖffnen()
                        Taste(m.lsvOrdner, Keys.Control Or Keys.M)
                        m.RtfAn.Text = Adr : m.RtfBetreff.Text = t : m.RtfBody.Text = "Entwurfstext " & t
+                       File.Delete(Module1.tMarkenDatei)     ' a new user's first draft: no bookmark file yet
                        Taste(m.RtfBody, Keys.Control Or Keys.S)
                        Dim d = Directory.GetFiles(Module1.PpmEntwürfe).Single(Function(x) File.ReadAllText(x).Contains(t))
                        OrdnerÖffnen(m, "entwürfe")
@@ -329,7 +415,31 @@ Public Class MailTests
                        Assert.Equal(t, m.RtfBetreff.Text)
                        Assert.Contains("Entwurfstext " & t, m.RtfBody.Text)
                        Assert.False(File.Exists(d))
-                       Ui.Antwort = DialogResult.No      ' sna: leave the draft without saving
+                       Taste(m, Keys.Control Or Keys.Enter)
+                       Assert.Single(AufServer(t, , 20))
+                   Finally
+                       Schließen(k)
+                       Aufräumen(t)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdressauswahlFülltAnUndGibtDenFokusZurück()
+        Dim k = ""
+        Ui.Run(Sub()
+                   Try
+                       k = Konto("j28wahl.konto")
+                       Dim m = MailsÖffnen()
+                       Taste(m.lsvOrdner, Keys.Control Or Keys.M)
+                       m.RtfAn.Focus()
+                       Taste(m.RtfAn, Keys.Space)
+                       Assert.True(m.Lsv.Focused)
+                       m.Lsv.Items(0).Selected = True
+                       Taste(m.Lsv, Keys.Enter)
+                       Assert.Equal(m.Lsv.Items(0).Text.Split(" "c).Last & ";", m.RtfAn.Text.Trim)
+                       Assert.True(m.RtfAn.Focused)
+                       Ui.Antwort = DialogResult.No      ' sna: leave the mail without saving
                        Taste(m.RtfBody, Keys.Escape)
                    Finally
                        Schließen(k)
