@@ -298,7 +298,13 @@ Raus:
             Catch
             End Try
         End If
-        If Jaws = False Then SendKeys.Send("{DOWN}{UP}")
+        If Jaws = False Then
+            ' Down and Up bring the caret back to its column on Windows, not under Mono: the found
+            ' word is put back where Find put it.
+            Dim t = TryCast(ActiveForm?.ActiveControl, TextBoxBase), a = t?.SelectionStart, l = t?.SelectionLength
+            SendKeys.SendWait("{DOWN}{UP}")
+            t?.Select(a, l)
+        End If
     End Sub
 
     Private Sub TimerSay_Tick(sender As Object, e As EventArgs) Handles TimerSay.Tick

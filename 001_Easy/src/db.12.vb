@@ -61,7 +61,7 @@ Partial Public Class db
                 HolFokuswort(RPro.Text, RPro.SelectionStart)
                 memo.ShowDialog()
             Case Keys.Apps, Keys.Shift Or Keys.F10
-                CmRPro.Visible = True
+                CmRPro.Show() : CmRPro.Focus() : CmRPro.Items(0).Select()
             Case Keys.Control Or Keys.Shift Or Keys.H
                 e.SuppressKeyPress = True
                 Gießkanne(Handbuch)

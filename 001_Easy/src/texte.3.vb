@@ -11,7 +11,7 @@ Partial Public Class texte
             Case ". Speichere Text in beliebiger Dokumentmappe   Strg+Punkt"
                 TextStringFürDm = rtf.Text.Trim() : SpeicherInEinerDM.ShowDialog()
             Case "Bearbeitungsoptionen ..."
-                CmB.Visible = True : CmB.Items(0).Select()
+                CmB.Show() : CmB.Focus() : CmB.Items(0).Select()
             Case "Speichern in meiner Cloud  Strg+Umschalt+S"
                 PrüfeObEsAlleDateienGibt()
                 ' A non-empty Prompt from the file check stops the upload.
