@@ -259,12 +259,11 @@ FormatierenEnde:
         Do : If (Not sZ.ToString.Contains(Los.ToString.Substring(0, 1))) Or Los.StartsWith(C2) Then Exit Do
             Los = Los.ToString.Substring(1) : Loop
         If Los.Contains("@") And (Not Los.Contains("://")) Then
-            With mails
-                .Close()
-                TuDirektWas = Los
-                FETextMitFeldinhalten = DruckES
-                .Show()
-            End With
+            ' Close disposes a mail window that was shown; Show then opens a new one.
+            mails.Close()
+            TuDirektWas = Los
+            FETextMitFeldinhalten = DruckES
+            mails.Show()
             Exit Sub
         End If
         ' Every "%" becomes the drive letter of the program's start path.

@@ -339,7 +339,8 @@ e1:
             mld.ShowDialog()
             Exit Sub
         End If
-        DruckES = System.IO.File.ReadAllText(DruckVorschauDatei)
+        ' Read as the editor writes it: Windows-1252, UTF-8 only with its byte order mark.
+        DruckES = System.IO.File.ReadAllText(DruckVorschauDatei, System.Text.Encoding.GetEncoding(1252))
         AlleFeldersammeln()
         FeldNamenFürSerienBrief = KopfZeile.Substring(1)
         texte.WiSiG()

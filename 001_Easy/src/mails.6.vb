@@ -398,6 +398,9 @@ Partial Public Class mails
         DateiEinfügen.Close() : DateiEinfügen.Visible = False
         ' Mail from FE ends with focus on the recipient, overriding the subject focus set above.
         If MailenAusFE = True Then
+            ' On Windows the focus brings this window back over the start menu that closing the
+            ' file list showed; under Mono only Activate does.
+            Activate()
             RtfAn.Focus()
         End If
         MailenAusFE = False

@@ -113,7 +113,11 @@ Partial Public Class texte
                 mld.ShowDialog()
                 MailAdresseAusDS = "@"
             End If
+            ' Closing the editor of a file empties DruckES (texte_FormClosed), so the mail takes the
+            ' text kept here.
+            Dim MailText As String = DruckES
             Me.Close()
+            DruckES = MailText
             Gießkanne(MailAdresseAusDS)
         Else
             Form1.Druck()

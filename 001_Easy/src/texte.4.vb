@@ -428,10 +428,13 @@ L2:
                    "Dateiname: " & TxtName & ".csv" & vbNewLine &
                    "Sie kann mit MS Excel sofort geöffnet werden."
         Else
-          ' "a  b\nc  d\n" becomes "\"a\",\"b\"\n\"c\",\"d\"\n\"".
+          ' "a  b\n\nc  d\n" becomes "\"a\",\"b\"\n\"c\",\"d\"": blank lines and the last line feed
+          ' hold no record.
+          Do While Tx.Contains(vbLf & vbLf) : Tx = Tx.Replace(vbLf & vbLf, vbLf) : Loop
+          Tx = Tx.Trim(CChar(vbLf))
           Tx = Tx.ToString.Replace("  ", """,""")
           Tx = Tx.ToString.Replace(vbLf, """" & vbLf & """")
-          Tx = """" & Tx
+          Tx = """" & Tx & """"
           Prompt = "Der Standardexport ist erledigt." & vbNewLine &
                    "Dateiname: " & TxtName & ".csv" & vbNewLine &
                    "Alle Felder sind in Anführungszeichen eingeschlossen." & vbNewLine &

@@ -61,6 +61,8 @@ Breite:
                 rtf.Focus()
                 Xk()
             Case "Speichere Block"
+                ' The block file's name is asked in TxtName; the editor keeps its own file.
+                Dim TextName As String = TxtName
                 SichernUnter()
                 SuffixundOrdnerDran()
                 ' Reset to None so that, when the file does not exist and no question is
@@ -87,6 +89,7 @@ Breite:
                     Xk()
                     rtf.SelectionLength = 0
                 End If
+                TxtName = TextName
 
             Case "Konvertiere Text nach Unicode Braille"
                 ' The removal length is taken before the converter runs. The converted
@@ -368,7 +371,7 @@ Abbruch:
             xU = My.Computer.FileSystem.ReadAllText(TxtName, System.Text.Encoding.GetEncoding(1252))
             ' These sequences appear when UTF-8 text is read with the ANSI code page. In that
             ' case the file is read again as UTF-8.
-            If xU.Contains("Ã¼") Or xU.Contains("Ã–") Or xU.Contains("Ã¤") Or xU.Contains("ÃŸ") Or xU.Contains("Ã¶") Or xU.Contains("Ãœ") Then
+            If xU.Contains("Ã¼") Or xU.Contains("Ã–") Or xU.Contains("Ã¤") Or xU.Contains("ÃŸ") Or xU.Contains("Ã¶") Or xU.Contains("Ãœ") Or xU.Contains("Ã„") Then
                 xU = My.Computer.FileSystem.ReadAllText(TxtName, System.Text.Encoding.UTF8)
             End If
             Asc2Windowds(xU)

@@ -110,7 +110,8 @@ Partial Public Class texte
         Else
             Try
                 If RtfAktiv Then
-                    rtf.LoadFile(TxtName)
+                    ' Loaded once, when opened: a later focus keeps the edits.
+                    If Not RtfGeladen Then rtf.LoadFile(TxtName) : RtfGeladen = True
                     Form1.TimerWartenBeep.Enabled = False
                     Call Xk()
                 End If

@@ -376,6 +376,10 @@ SchonWied:
 
             If File.Exists(AktPfad & "Unbenannt.rtf") Then Kill(AktPfad & "Unbenannt.rtf")
             If File.Exists(AktPfad & "Unbenannt.txt") Then Kill(AktPfad & "Unbenannt.txt")
+        Else
+            ' A refused overwrite keeps the old name and the changed state.
+            TxtName = AlterName
+            Exit Sub
         End If
         If x = 7 Then TxtName = GeladeneDatei
         Text = "Editor: " & My.Computer.FileSystem.GetFileInfo(TxtName).Name & "  Easys " & ProgId.ToString
@@ -390,6 +394,7 @@ SchonWied:
         Dim FolderSt As String = AktPfad
         Dim DefaultName As String = ""
         If NurFürStrgPlusU Then DefaultName = TxtName
+        AlterName = TxtName
         EingabeES = "   Neuer Dateiname? " & TxtName
         WortEingabe.ShowDialog()
         EingabeES = EingabeES.Trim
@@ -537,7 +542,7 @@ SucheAbFokus:
         ' 51 entries, indices 0 to 50, as the shift in rtf_KeyPress requires.
         ReDim Undo(50)
         ReDim UndoOffset(50)
-        RtfAktiv = False
+        RtfAktiv = False : RtfGeladen = False
         ZuletztBesuchteDatei = TxtName
         GeladeneDatei = TxtName.ToLower
         ' cm is rebuilt on every load because its entries depend on the loaded file; CmB and

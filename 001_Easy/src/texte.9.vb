@@ -264,12 +264,13 @@ Textanfang:
     Public Sub äöü()
         ÄÖÜAktiv = True
         ' Each line break gets a space on both sides, so the first and last word of every line are
-        ' bounded by spaces. The padding stays in the text that is written back.
+        ' bounded by spaces. The padding, and the space the check puts after the last word, are
+        ' taken out again in the text that is written back.
         EingabeES = rtf.Text.Replace(vbLf, " " & vbLf & " ")
         warten.ShowDialog()
         ÄÖÜAktiv = False
         rtf.SelectionStart = 0
-        rtf.Text = EingabeES
+        rtf.Text = EingabeES.Replace(" " & vbLf & " ", vbLf).TrimEnd(" "c)
     End Sub
 
     Private Sub Md2HtmlTabellenErkennen()
@@ -284,13 +285,13 @@ Textanfang:
             ' Only lines starting with "|" are kept; all other lines of BlockString are lost when
             ' it is overwritten.
             If Line.Trim().StartsWith("|") Then
-                Dim Columns As String() = Line.Split("|"c)
+                Dim Columns As String() = Line.Trim().Split("|"c)
                 Dim Cells As New List(Of String)()
-                For Each Cell In Columns
-                    Dim Trimmed As String = Cell.Trim()
-                    ' Empty cells are dropped, so "| a | | c |" yields two cells and later columns
-                    ' shift left.
-                    If Not String.IsNullOrEmpty(Trimmed) Then
+                For c As Integer = 1 To Columns.Length - 1
+                    Dim Trimmed As String = Columns(c).Trim()
+                    ' Only the parts outside the outer pipes are dropped, so "| a | | c |" yields
+                    ' three cells, the middle one empty.
+                    If c < Columns.Length - 1 Or Not String.IsNullOrEmpty(Trimmed) Then
                         Cells.Add(Trimmed)
                     End If
                 Next

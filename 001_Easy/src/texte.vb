@@ -309,6 +309,7 @@ Partial Public Class texte
     Private Const ZählWortwiederholung As String = " Zähle Wortwiederholungen"
 
     Private AktZ As Integer = 0, BitteNachExcel As Boolean, BlockEnde As Integer = 0, BlockString As String = "", DateienOhneRsk As String = "\quickstartdatei.txt"
+    Private AlterName As String = ""
     Private FalschesDateiFormat As Boolean
     Private FormFeedKonvertNötig As Boolean
     Private Geändert As Boolean
@@ -338,6 +339,7 @@ Partial Public Class texte
     Private NaviSW As String = ""
     Private NurFürStrgPlusU As Boolean
     Private PassenNoch As Integer = 0
+    Private RtfGeladen As Boolean
     Private RtfOffset As Integer = 0
     Private RtfWegenRtf As String = ""
     Private RückwärtsAktiv As Boolean
