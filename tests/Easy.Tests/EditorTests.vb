@@ -63,10 +63,47 @@ Public Class EditorTests
                    Taste(t, Keys.Control Or Keys.U)
                    Assert.Equal("Erste Zeile" & vbCrLf & "Zweite Zeile", Datei("j13neu.txt"))
                    t.rtf.Text &= " geändert"
+                   ' Save as onto an existing file, refused: the old name and the change stay
+                   Ui.Eingabe = "j13.txt"
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot JaNein Then Return False
+                                   d.DialogResult = DialogResult.No
+                                   Return True
+                               End Function
+                   Taste(t, Keys.Control Or Keys.U)
+                   Assert.StartsWith("Editor: j13neu.txt", t.Text)
+                   Assert.Equal("Erste Zeile" & vbCrLf & "Zweite Zeile", Datei("j13.txt"))
                    Ui.Vorher = Function(d As Form) TypeOf d Is sna AndAlso d.GetType.GetMethod("sna_KeyDown", Bf).Invoke(d, {d, New KeyEventArgs(Keys.S)}) Is Nothing
                    Taste(t, Keys.Escape)
                    Assert.False(t.Visible)
                    Assert.EndsWith("Zweite Zeile geändert", Datei("j13neu.txt"))
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J13_RtfWirdNurBeimOeffnenGeladen()
+        Ui.Run(Sub()
+                   Dim t = Öffne("j13.rtf", "{\rtf1\ansi Hallo\par}")
+                   Dim fokus = Sub() GetType(texte).GetMethod("rtf_GotFocus", Bf).Invoke(t, {t.rtf, EventArgs.Empty})
+                   fokus()
+                   t.rtf.AppendText("Welt")
+                   fokus()
+                   Assert.Contains("Welt", t.rtf.Text)
+                   Schließe()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J13_TextAlsMail()
+        Ui.Run(Sub()
+                   File.WriteAllText(Module1.PpMKonten & "j13.konto", String.Join(vbTab, {"j13.konto", "easystest@mail.example", "easystest", "easystest", "Easys Test", "mail.example", "587", "1", "TLS", "mail.example", "995", "1"}))
+                   ' The mail window had a window before
+                   F.mails.Show() : Ui.Warte(500) : F.mails.Close()
+                   Dim t = Öffne("j13mail.txt", "Lieber Hans")
+                   Taste(t, Keys.Control Or Keys.M)
+                   Ui.Warte(1000)
+                   Assert.Equal("Lieber Hans", F.mails.RtfBody.Text.Trim)
                    Schließe()
                End Sub)
     End Sub
@@ -108,12 +145,18 @@ Public Class EditorTests
                    Taste(t, Keys.Control Or Keys.F2)
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "C Kopieren")
                    Assert.Equal("Mitte ", Clipboard.GetText)
+                   Ui.Eingabe = "j15block.txt"
+                   Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Speichere Block")
+                   t.rtf.Text &= " neu"
+                   Taste(t, Keys.Control Or Keys.S)
+                   Assert.Equal("Mitte ", File.ReadAllText(Module1.ppEditor & "j15block.txt"))
+                   Assert.Equal("Anfang Mitte Ende neu", Datei("j15.txt"))
                    t.rtf.SelectionStart = 7
                    Taste(t, Keys.Control Or Keys.F1)
                    t.rtf.SelectionStart = 13
                    Taste(t, Keys.Control Or Keys.F2)
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
-                   Assert.Equal("Anfang Ende", t.rtf.Text)
+                   Assert.Equal("Anfang Ende neu", t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
@@ -121,11 +164,11 @@ Public Class EditorTests
     <Fact>
     Public Sub J15_AufraeumenSpaltenUndCsvExport()
         Ui.Run(Sub()
-                   Dim t = Öffne("j15tab.txt", "Name  Ort" & vbLf & "Anna  Berlin" & vbLf & vbLf & vbLf & "Bernd  Köln")
-                   Menü(t, t.CmB, "CmB_ItemClicked", "3 Alle Leerzeilen entfernen")
-                   Assert.Equal("Name  Ort" & vbLf & "Anna  Berlin" & vbLf & "Bernd  Köln", t.rtf.Text)
+                   Dim t = Öffne("j15tab.txt", "Name  Ort" & vbLf & "Anna  Berlin" & vbLf & vbLf & vbLf & "Bernd  Köln" & vbLf)
                    Menü(t, t.CmB, "CmB_ItemClicked", "9 Standardexport einer Tabelle ins CSV-Format")
-                   Assert.Equal("""Name"",""Ort""" & vbLf & """Anna"",""Berlin""" & vbLf & """Bernd"",""Köln", File.ReadAllText(Module1.ppEditor & "j15tab.txt.csv"))
+                   Assert.Equal("""Name"",""Ort""" & vbLf & """Anna"",""Berlin""" & vbLf & """Bernd"",""Köln""", File.ReadAllText(Module1.ppEditor & "j15tab.txt.csv"))
+                   Menü(t, t.CmB, "CmB_ItemClicked", "3 Alle Leerzeilen entfernen")
+                   Assert.Equal("Name  Ort" & vbLf & "Anna  Berlin" & vbLf & "Bernd  Köln" & vbLf, t.rtf.Text)
                    Menü(t, t.CmB, "CmB_ItemClicked", "Spalte löschen...")
                    Assert.Equal({"Lösche Spalte Name", "Lösche Spalte Ort"}, t.LstSpalteNr.Items.Cast(Of String).ToArray)
                    Schließe()
@@ -149,9 +192,9 @@ Public Class EditorTests
                    Ui.Antwort = DialogResult.Yes
                    tippe("Quaxel")
                    Assert.Contains("QUAXEL Quaxel 9", File.ReadAllText(Module1.NeueWorteDatei))
-                   t.rtf.Text = "Maedchen aergern"
+                   t.rtf.Text = "Maedchen" & vbLf & "aergern"
                    Taste(t, Keys.Control Or Keys.Alt Or Keys.U)
-                   Assert.Equal("Mädchen ärgern", t.rtf.Text.Trim)
+                   Assert.Equal("Mädchen" & vbLf & "ärgern", t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
@@ -159,11 +202,11 @@ Public Class EditorTests
     <Fact>
     Public Sub J17_MarkdownWirdMdHtml()
         Ui.Run(Sub()
-                   Dim t = Öffne("j17.md", "# Titel" & vbLf & vbLf & "| A | B |" & vbLf & "|---|---|" & vbLf & "| 1 | 2 |")
+                   Dim t = Öffne("j17.md", "# Titel" & vbLf & vbLf & "| A | B | C |" & vbLf & "|---|---|---|" & vbLf & "| 1 |  | 3 |")
                    Taste(t, Keys.Control Or Keys.S)
                    Dim h = File.ReadAllText(Module1.ppEditor & "j17.md.html")
                    Assert.Contains("<h1>Titel</h1>", h)
-                   Assert.Contains("<table", h)
+                   Assert.Matches("<td>1</td>\s*<td></td>\s*<td>3</td>", h)
                    Schließe()
                End Sub)
     End Sub
@@ -286,7 +329,7 @@ Public Class EditorTests
     <Fact>
     Public Sub J19_VorschauFuelltDieFelderDesDatensatzes()
         Ui.Run(Sub()
-                   Dim t = Öffne("j19vor.txt", "Guten Tag *Vorname* *Zuname*")
+                   Dim t = Öffne("j19vor.txt", "Grüß Gott *Vorname* *Zuname*")
                    Taste(t, Keys.Control Or Keys.S)
                    Schließe()
                    Dim d = Module1.PpDaten & "j19.daten"
@@ -297,7 +340,7 @@ Public Class EditorTests
                    Dim erster = File.ReadAllLines(d)(3).Split(Chr(7))
                    Ui.Gezeigt.Clear()
                    GetType(Easy.db).GetMethod("RDS_KeyDown", Bf).Invoke(db, {db.RDS, New KeyEventArgs(Keys.Control Or Keys.Shift Or Keys.P)})
-                   Assert.Contains("Guten Tag " & erster(2).Split(Chr(8))(0) & " " & erster(0).Split(Chr(8))(0), Ui.Gezeigt.Last)
+                   Assert.Contains("Grüß Gott " & erster(2).Split(Chr(8))(0) & " " & erster(0).Split(Chr(8))(0), Ui.Gezeigt.Last)
                    GetType(Easy.db).GetField("ZeigeNichtDateieinfügenDialog", Bf).SetValue(db, True)
                    Schließe()
                End Sub)
