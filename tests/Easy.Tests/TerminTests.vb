@@ -105,6 +105,9 @@ Public Class TerminTests
                                    Taste(f, Keys.Y)
                                    Assert.Equal("", Termine.Trim)
                                    Assert.Contains(Oa(#1/22/2030#) & "Zahnarzt 10 Uhr", File.ReadAllText(Module1.terminDateiBak))
+                                   Taste(f, Keys.F)
+                                   Taste(f, Keys.Escape)
+                                   Assert.False(f.Visible)
                                End Sub)
                End Sub)
     End Sub
