@@ -66,6 +66,8 @@ Public Class öffnen
                 DialogResult = DialogResult.OK
             Case 27 ' Escape
                 DialogResult = DialogResult.Cancel
+            Case 40 ' Pfeil runter: Mono's ListView goes on from the first entry, so a single one stayed unselected
+                If lsv.SelectedIndices.Count = 0 Then lsv.Items(0).Selected = True
         End Select
 
     End Sub

@@ -195,7 +195,7 @@ Public Class DateiTests
         Assert.False(IO.File.Exists(o & "b.txt"))
     End Sub
 
-    ''' <summary>"öffnen mit" hands the program the document's path with the system's separators.</summary>
+    ''' <summary>"öffnen mit" hands the program the document's path with the system's separators; its only entry is chosen by Down and Enter.</summary>
     <Fact>
     Public Sub J38_Öffnen_mit_gibt_dem_Programm_den_Pfad()
         Dim o = Ordner()
@@ -204,8 +204,8 @@ Public Class DateiTests
                    Module1.ÖffneDieDatei = o & "neu.txt"
                    Ui.Vorher = Function(f2)
                                    If TypeOf f2 IsNot öffnen Then Return False
-                                   CType(f2, öffnen).lsv.Items(0).Selected = True
-                                   f2.DialogResult = DialogResult.OK
+                                   Ui.Taste(CType(f2, öffnen).lsv, Keys.Down)
+                                   Ui.Taste(CType(f2, öffnen).lsv, Keys.Enter)
                                    Return True
                                End Function
                    F.öffnen.ShowDialog()
