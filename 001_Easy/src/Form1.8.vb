@@ -481,6 +481,7 @@ xMl:
 
             Case Keys.P Or Keys.Control
                 DruckES = rtf.Text
+                TauscheEasysDruckbefehle()
                 Druck()
 
             Case Keys.Space Or Keys.Control

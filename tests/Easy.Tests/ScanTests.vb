@@ -36,6 +36,8 @@ Public Class ScanTests
                        Taste(F.tv, Keys.S)
                        Warten(Function() Module1.ScanErfolg)
                        Assert.Contains("Texterkennung", F.rtf.Text)
+                       ' Ctrl+P prints the text: its plain lines get their print codes first, or the page never ends
+                       Taste(F.rtf, Keys.P Or Keys.Control)
                        Ui.Eingabe = "scantest"
                        Taste(F.rtf, Keys.S Or Keys.Control)
                        Assert.Contains("Das ist ein Test der Texterkennung", File.ReadAllText(datei))
