@@ -407,7 +407,6 @@ Partial Public Class Form1
         ' If start and end are equal, BlockInhalt becomes an empty string.
         BlockInhalt = rtf.SelectedText
         CmBlock.Show()
-        CmBlock.Focus()
     End Sub
 
 
