@@ -391,6 +391,7 @@ OcrZeigen:
 
 PdfScannen:
         NachPdfScannen = True
+        ScanResult = DialogResult.None
         Prompt = ""
         GoTo ScanStarten
 

@@ -80,6 +80,33 @@ Public Class ScanTests
     End Sub
 
     <Fact>
+    Public Sub J05_QNachEinerFotokopieScanntInsPdf()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim bild = Seite("Nach der Fotokopie")
+                   Dim pdf = Module1.PppAPDfDir
+                   Dim vorher = Directory.GetFiles(pdf)
+                   Dim fragen = 0
+                   Ui.Antwort = DialogResult.Yes
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot JaNein Then Return False
+                                   fragen += 1 : d.DialogResult = DialogResult.No
+                                   Return True
+                               End Function
+                   Try
+                       Taste(F.tv, Keys.F)
+                       Warten(Function() fragen = 1)
+                       Taste(F.tv, Keys.Q)
+                       Warten(Function() Ui.Gezeigt.Contains("Anzahl zusammengefasster Seiten: 1"))
+                       Assert.Contains("GlyphLessFont", File.ReadAllText(pdf & "ausgabe.pdf", Text.Encoding.GetEncoding(28591)))
+                   Finally
+                       For Each d In Directory.GetFiles(pdf).Except(vorher) : File.Delete(d) : Next
+                       File.Delete(bild)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub J05_FFotokopiertNachJpgUndLaesstAusgabePdfStehen()
         Ui.Run(Sub()
                    Ui.Starte()
