@@ -140,7 +140,7 @@ Partial Module Module1
                     counter = counter + 2
                 Loop Until counter = DataLength
                 If MinI16 * -1 > MaxI16 Then MaxI16 = MinI16 * -1
-                newi16 = newi16 \ MaxI16
+                newi16 = newi16 \ Math.Max(MaxI16, 1S)
                 datstr.Seek(44, SeekOrigin.Begin)
                 counter = 44
                 Do
@@ -168,7 +168,7 @@ Partial Module Module1
                     counter = counter + 4
                 Loop Until counter = DataLength
                 If MinI32 * -1 > MaxI32 Then MaxI32 = MinI32 * -1
-                NewI32 = NewI32 \ MaxI32
+                NewI32 = NewI32 \ Math.Max(MaxI32, 1)
                 datstr.Seek(44, SeekOrigin.Begin)
                 counter = 44
                 Do

@@ -2,7 +2,9 @@
    Mapped by the <dllmap> entries of 001_Easy/src/app.config (Easy.exe.config) under Mono.
    Exports: Beep, GetShortPathNameA, GetDriveTypeA, GetDiskFreeSpaceEx(A/W), mciSendStringA,
    waveOutGetNumDevs, SHFormatDrive. MCI: open/status/play/stop/close/record/save, played with
-   ffplay and recorded with arecord where present, otherwise a (near) silent WAV is saved.
+   ffplay and recorded with arecord where there is a sound card (/dev/snd); without one (ALSA's null
+   device gives its frames at no pace, not silent) or without arecord, a silent WAV as long as the
+   recording is saved.
    The CD/DVD drive (a device): preloaded (LD_PRELOAD), statfs reports the folder EASYS_BURNER_DIR, a
    mount point, as an ISO 9660 disc, so Mono lists it as DriveType.CDRom; GetDriveTypeA says 5 for it.
    Build: gcc -shared -fPIC -o libwinshim.so winshim.c */
@@ -20,9 +22,11 @@
 #include <sys/statvfs.h>
 #include <sys/vfs.h>
 #include <sys/wait.h>
+#include <time.h>
 
 static char wavfile[64];
 static pid_t player, recorder;
+static struct timespec recstart;
 
 static void unixpath(char *s) { for (; *s; s++) if (*s == '\\') *s = '/'; }
 
@@ -111,11 +115,12 @@ static long wavinfo(const char *f, const char *what)
     return bytes ? data * 1000 / bytes : 0;
 }
 
-static void silentwav(const char *f)
+static void silentwav(const char *f, long n) /* n bytes of silence: 22050 Hz, mono, 16 bit */
 {
-    unsigned char h[44] = "RIFF\x68\xac\0\0WAVEfmt \x10\0\0\0\x01\0\x01\0\x22\x56\0\0\x44\xac\0\0\x02\0\x10\0data\x44\xac\0\0";
+    unsigned char h[44] = "RIFF\0\0\0\0WAVEfmt \x10\0\0\0\x01\0\x01\0\x22\x56\0\0\x44\xac\0\0\x02\0\x10\0data\0\0\0\0";
+    for (int i = 0; i < 4; i++) { h[4 + i] = (unsigned char)((n + 36) >> 8 * i); h[40 + i] = (unsigned char)(n >> 8 * i); }
     FILE *fp = fopen(f, "wb");
-    if (fp) { fwrite(h, 1, 44, fp); fseek(fp, 44142, SEEK_SET); fwrite("\1", 1, 2, fp); fclose(fp); } /* 1 s of silence but a last sample of 1: Maxvol divides by the peak */
+    if (fp) { fwrite(h, 1, 44, fp); if (n > 0) { fseek(fp, 43 + n, SEEK_SET); fputc(0, fp); } fclose(fp); }
 }
 
 static pid_t run(char *const argv[])
@@ -169,7 +174,8 @@ int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
         char *a[] = {"arecord", "-q", "-f", "cd", "-t", "wav", wavfile, NULL};
         halt(&recorder);
         remove(wavfile);
-        recorder = run(a);
+        clock_gettime(CLOCK_MONOTONIC, &recstart);
+        if (access("/dev/snd", F_OK) == 0) recorder = run(a);
         return 0;
     }
     if (!strcasecmp(c, "stop")) { halt(&player); halt(&recorder); return 0; }
@@ -185,7 +191,11 @@ int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
             size_t n;
             while ((n = fread(b, 1, sizeof b, in)) > 0) fwrite(b, 1, n, out);
             fclose(out);
-        } else silentwav(f);
+        } else {
+            struct timespec t;
+            clock_gettime(CLOCK_MONOTONIC, &t);
+            silentwav(f, ((t.tv_sec - recstart.tv_sec) * 1000 + (t.tv_nsec - recstart.tv_nsec) / 1000000) * 441 / 10 & ~1L);
+        }
         if (in) { fclose(in); remove(wavfile); }
         return 0;
     }

@@ -71,9 +71,12 @@ Public Class MakroTests
                    Dim mp3 = Module1.PpSounds & "n" & i & ".mp3"
                    Try
                        Taste(F.tv, Keys.F11 Or Keys.Control)
-                       Ui.Warte(1500)
+                       Ui.Warte(3000)
                        Taste(F.tv, Keys.F12 Or Keys.Control)
                        Assert.True(File.Exists(mp3))
+                       ' the recording lasts from Ctrl+F11 to Ctrl+F12, silent as the null sound device is
+                       Dim pr = Process.Start(New ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of csv=p=0 """ & mp3.Replace("\", "/") & """") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+                       Assert.InRange(Val(pr.StandardOutput.ReadToEnd), 2.5, 6)
                        Assert.False(File.Exists(mp3.Replace(".mp3", ".wav")))
                        Assert.Empty(Ui.Gezeigt.Where(Function(p) p.StartsWith("Die Aufnahme") Or p.StartsWith("Das externe")))
                    Finally
