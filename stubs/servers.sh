@@ -133,7 +133,7 @@ xferlog_enable=YES
 vsftpd_log_file=/var/log/vsftpd-easys.log
 EOF
 # served files: update check (ab2017.txt, rsk.exe), update package, cloud command, cloud size
-echo "99.9.9 Easys Version 99.9.9 ist verfügbar (Testserver)." > $FTPDIR/ab2017.txt
+echo "26.1.1 Easys Version 26.1.1 ist verfügbar (Testserver)." > $FTPDIR/ab2017.txt
 if [ -f "$ROOT/001_Easy/Programmdaten/rsk.exe" ]; then cp "$ROOT/001_Easy/Programmdaten/rsk.exe" $FTPDIR/rsk.exe
 else printf 'haus 1\nhäuser 1\nstraße 1\n' > $FTPDIR/rsk.exe; fi
 echo "öffne notizen" > $FTPDIR/befehl.txt

@@ -97,9 +97,9 @@ Public Class HauptfensterTests
                            Menü("Prüfung auf Updates")
                            Assert.True(F.TimerUpdate.Enabled)
                            Rufe(F, "TimerUpdate_Tick", F.TimerUpdate, EventArgs.Empty)
-                           ' the server offers 99.9.9, yet the demo shows no offer and starts no esupdate
+                           ' the server offers 26.1.1 (newer than 25.3.1), yet the demo shows no offer and starts no esupdate
                            Assert.Equal("", Feld(F, "DaIstEinRunterladFehler").GetValue(F))
-                           Assert.StartsWith("99.9.9", File.ReadAllText(pd & "ab2017.txt"))
+                           Assert.StartsWith("26.1.1", File.ReadAllText(pd & "ab2017.txt"))
                            Assert.NotEqual("", Feld(F, "DemoVersion").GetValue(F))
                            Assert.Equal(n, Ui.Gezeigt.Count)
                            Assert.False(F.TimerUpdate.Enabled)
