@@ -36,6 +36,8 @@ Public Class ScanTests
                        Taste(F.tv, Keys.S)
                        Warten(Function() Module1.ScanErfolg)
                        Assert.Contains("Texterkennung", F.rtf.Text)
+                       ' Ctrl+P prints the text: its plain lines get their print codes first, or the page never ends
+                       Taste(F.rtf, Keys.P Or Keys.Control)
                        Ui.Eingabe = "scantest"
                        Taste(F.rtf, Keys.S Or Keys.Control)
                        Assert.Contains("Das ist ein Test der Texterkennung", File.ReadAllText(datei))
@@ -70,6 +72,33 @@ Public Class ScanTests
                        Dim aus = File.ReadAllText(pdf & "ausgabe.pdf", Text.Encoding.GetEncoding(28591))
                        Assert.Contains("/Count 2", aus)
                        Assert.Contains("GlyphLessFont", aus)
+                   Finally
+                       For Each d In Directory.GetFiles(pdf).Except(vorher) : File.Delete(d) : Next
+                       File.Delete(bild)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J05_QNachEinerFotokopieScanntInsPdf()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim bild = Seite("Nach der Fotokopie")
+                   Dim pdf = Module1.PppAPDfDir
+                   Dim vorher = Directory.GetFiles(pdf)
+                   Dim fragen = 0
+                   Ui.Antwort = DialogResult.Yes
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot JaNein Then Return False
+                                   fragen += 1 : d.DialogResult = DialogResult.No
+                                   Return True
+                               End Function
+                   Try
+                       Taste(F.tv, Keys.F)
+                       Warten(Function() fragen = 1)
+                       Taste(F.tv, Keys.Q)
+                       Warten(Function() Ui.Gezeigt.Contains("Anzahl zusammengefasster Seiten: 1"))
+                       Assert.Contains("GlyphLessFont", File.ReadAllText(pdf & "ausgabe.pdf", Text.Encoding.GetEncoding(28591)))
                    Finally
                        For Each d In Directory.GetFiles(pdf).Except(vorher) : File.Delete(d) : Next
                        File.Delete(bild)
