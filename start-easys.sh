@@ -50,5 +50,7 @@ if [ -z "$DISPLAY" ]; then
     command -v openbox >/dev/null && { openbox >/dev/null 2>&1 & }
 fi
 
+# the stand-in programs are found from any working folder, as Windows finds explorer.exe and cmd.exe on its PATH
+export PATH="$pd:$PATH"
 cd "$pd"
 if [ "$1" = esupdate ]; then mono esupdate.exe; else LD_PRELOAD=$pd/libwinshim.so mono Easy.exe "$@"; fi

@@ -18,7 +18,7 @@ lauf() {
     pd=$EASYS_RUN/Programmdaten
     cp -an "$here/tests/Easy.Tests/bin/Debug/net48/." "$pd/"
     cp -a ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. "$pd/"
-    (cd "$pd" && xvfb-run -a -s "-screen 0 1280x1024x24" env LD_PRELOAD="$pd/libwinshim.so" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
+    (cd "$pd" && xvfb-run -a -s "-screen 0 1280x1024x24" env LD_PRELOAD="$pd/libwinshim.so" PATH="$pd:$PATH" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
 }
 
 : > "$log"

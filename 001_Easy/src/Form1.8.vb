@@ -37,7 +37,7 @@ Partial Public Class Form1
 
         If öD.ToLower.EndsWith(" (doppelklick") Then
             öD = öD.Substring(0, öD.Length - 13) '13 ist die länge
-            Process.Start(öD)
+            Process.Start("explorer.exe", """" & öD & """")
             rtf.Visible = True
             Exit Sub
         End If
@@ -252,7 +252,7 @@ xMl:
                             End If
                         End If
                     Loop
-                    Process.Start(öD)
+                    Process.Start("explorer.exe", """" & öD & """")
                     rtf.Visible = True
 
                     ' The file dialog reopens in the file's folder with the file preselected;

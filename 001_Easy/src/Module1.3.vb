@@ -303,7 +303,7 @@ FormatierenEnde:
                     SupressSound = False
                     mld.ShowDialog()
                 Else  'datei exists
-                    System.Diagnostics.Process.Start(Los)
+                    System.Diagnostics.Process.Start("explorer.exe", """" & Los & """")
                 End If
             End If
             Exit Sub
@@ -331,7 +331,7 @@ FormatierenEnde:
         If (Los.ToLower.EndsWith(".docx")) Or
            Los.ToLower.EndsWith(".exe") Or
            Los.ToLower.EndsWith(".pdf") Then
-            System.Diagnostics.Process.Start(Los)
+            System.Diagnostics.Process.Start("explorer.exe", """" & Los & """")
         Else
             SupressSound = True
             Form1.ÖffneDatei(Los.ToString)

@@ -266,7 +266,7 @@ NochmalMaxVol:
             mld.ShowDialog()
         Else
             Try
-                Process.Start(DLFile)
+                Process.Start("explorer.exe", """" & DLFile & """")
             Catch
             End Try
             Prompt = "x"

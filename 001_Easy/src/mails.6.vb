@@ -566,7 +566,7 @@ Partial Public Class mails
             TxtName.ToLower.EndsWith(".pdf") = True Or TxtName.ToLower.EndsWith(".xls") = True Or
             TxtName.ToLower.EndsWith(".xlsx") = True Then BitteanWindows = True
         If BitteanWindows = True Then
-            Process.Start(TxtName) : BitteanWindows = False
+            Process.Start("explorer.exe", """" & TxtName & """") : BitteanWindows = False
         Else
             If TxtName.ToLower.EndsWith(".zip") Then
                 ' Archives are unpacked, and the return skips refocusing the attachment list.

@@ -114,7 +114,7 @@ Public Class DateiTests
 
     <Fact>
     Public Sub J38_Dateien_öffnen_markieren_einfügen_umbenennen_Eigenschaften_Papierkorb()
-        Dim o = Ordner("a.txt")
+        Dim o = Ordner("a.txt", "a.pdf")
         Dim z = Ordner()
         Ui.Run(Sub()
                    Ui.Starte()
@@ -123,6 +123,9 @@ Public Class DateiTests
                    Assert.True(F.texte.Visible)
                    Assert.Equal(o & "a.txt", Module1.TxtName)
                    F.texte.Close()
+                   ' A PDF goes to the system's program (explorer.exe) and the program goes on.
+                   d = Liste(o, "a.pdf")
+                   Taste(d.Lsv, Keys.Enter)
                    d = Liste(o, "a.txt")
                    Taste(d.Lsv, Keys.Space)
                    d.Close()
