@@ -150,11 +150,7 @@ EINLESEN:
         ' The count is raised before the answer is read, so the page just scanned is counted.
         If NachPdfScannen Then WievieleBlätter += 1
         If JaNein.DialogResult = DialogResult.Yes Then
-            ' SendKeys goes to the active form. Under Mono the window manager makes a form active
-            ' only some time after the dialog before it has closed or after it is shown, so each
-            ' SendKeys waits for its form (at most 2 s).
-            Dim bis As Date = Now.AddSeconds(2)
-            Do Until ActiveForm Is Me Or Now > bis : Application.DoEvents() : Loop
+            WarteBisAktiv(Me)
             If NachPdfScannen = False Then SendKeys.Send("fn") Else SendKeys.Send("q")
         ElseIf NachPdfScannen Then
             ' PdfDateikette begins with a space, so each name is a separate argument. Ghostscript
@@ -168,14 +164,20 @@ EINLESEN:
             Prompt = "Anzahl zusammengefasster Seiten: " & WievieleBlätter.ToString : mld.ShowDialog()
             ' State is reset so the next scan session starts with an empty file list.
             NachPdfScannen = False : PdfDateikette = "" : WievieleBlätter = 0
-            Dim bis As Date = Now.AddSeconds(2)
-            Do Until ActiveForm Is Me Or Now > bis : Application.DoEvents() : Loop
+            WarteBisAktiv(Me)
             SendKeys.Send("a")
-            bis = Now.AddSeconds(2)
-            Do Until ActiveForm Is My.Forms.DateiEinfügen Or Now > bis : Application.DoEvents() : Loop
+            WarteBisAktiv(My.Forms.DateiEinfügen)
             SendKeys.Send("pdf{ENTER}ausgabe.pdf")
         End If
 
+    End Sub
+
+    ' SendKeys goes to the active form. Under Mono the window manager makes a form active only some
+    ' time after the dialog before it has closed or after it is shown, so each SendKeys waits for
+    ' its form (at most 2 s).
+    Private Sub WarteBisAktiv(f As Form)
+        Dim bis As Date = Now.AddSeconds(2)
+        Do Until ActiveForm Is f Or Now > bis : Application.DoEvents() : Loop
     End Sub
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
