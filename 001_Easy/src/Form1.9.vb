@@ -299,11 +299,11 @@ Raus:
             End Try
         End If
         If Jaws = False Then
-            ' Down and Up bring the caret back to its column on Windows, not under Mono: the found
-            ' word is put back where Find put it.
-            Dim t = TryCast(ActiveForm?.ActiveControl, TextBoxBase), a = t?.SelectionStart, l = t?.SelectionLength
+            ' Down and Up bring the caret back to its column on Windows, not under Mono: the caret
+            ' is put back where Find put it, with nothing selected, as Down and Up leave it.
+            Dim t = TryCast(ActiveForm?.ActiveControl, TextBoxBase), a = t?.SelectionStart
             SendKeys.SendWait("{DOWN}{UP}")
-            t?.Select(a, l)
+            t?.Select(a, 0)
         End If
     End Sub
 

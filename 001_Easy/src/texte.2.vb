@@ -145,6 +145,8 @@ Partial Public Class texte
                 Dim SpaltenAddition As String = ""
                 ' Row 0 is the heading and is not added.
                 For Zeile = 1 To tZ.Length - 1
+                    ' The empty piece after a final line feed is no row.
+                    If Zeile = tZ.Length - 1 And tZ(Zeile) = "" Then Exit For
                     ' Columns are separated by two spaces, and Chr(7) turns them into a single
                     ' split character.
                     tZ(Zeile) = tZ(Zeile).ToString.Replace("  ", Chr(7))

@@ -247,8 +247,8 @@ L1:
         For i As Integer = 0 To tZ.Length - 1
           ' Only adjacent repeats collapse to one line. Equal lines with other lines between them
           ' are kept.
-          If PreviousLine <> tZ(i).ToString Then
-            Prompt = Prompt + PreviousLine & vbLf
+          If i = 0 OrElse PreviousLine <> tZ(i).ToString Then
+            Prompt = Prompt + If(i = 0, "", vbLf) & tZ(i)
           End If
           PreviousLine = tZ(i)
         Next

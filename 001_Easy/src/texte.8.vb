@@ -497,6 +497,7 @@ SucheAbFokus:
             Bausteine.ShowDialog()
 
             If Bausteine.DialogResult = Windows.Forms.DialogResult.OK Then
+                GeheNichtÜberRtfGotfokus = True
                 rtf.Text = rtf.Text.Insert(Sel, InsertBlock)
                 rtf.SelectionStart = Sel + InsertBlockLänge
             End If

@@ -157,6 +157,7 @@ Public Class EditorTests
                    Taste(t, Keys.Control Or Keys.F2)
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
                    Assert.Equal("Anfang Ende neu", t.rtf.Text)
+                   Assert.Equal(0, t.rtf.SelectionLength)
                    Schließe()
                End Sub)
     End Sub
@@ -171,6 +172,17 @@ Public Class EditorTests
                    Assert.Equal("Name  Ort" & vbLf & "Anna  Berlin" & vbLf & "Bernd  Köln" & vbLf, t.rtf.Text)
                    Menü(t, t.CmB, "CmB_ItemClicked", "Spalte löschen...")
                    Assert.Equal({"Lösche Spalte Name", "Lösche Spalte Ort"}, t.LstSpalteNr.Items.Cast(Of String).ToArray)
+                   Taste(t, Keys.Escape, "LstSpalteNr_KeyDown")
+                   t.rtf.Text = "a" & vbLf & "a" & vbLf & "b" & vbLf & "c"
+                   Menü(t, t.CmB, "CmB_ItemClicked", "0 Doppelte Zeilen entfernen")
+                   Assert.Equal("a" & vbLf & "b" & vbLf & "c", t.rtf.Text)
+                   ' The empty piece after the last line feed is no row of the sum
+                   t.rtf.Text = "Name  Betrag" & vbLf & "Brot  2" & vbLf & "Milch  3" & vbLf
+                   Menü(t, t.CmB, "CmB_ItemClicked", "Addiere die Werte der Spalte...")
+                   t.LstSpalteNr.SelectedIndex = 1
+                   Taste(t, Keys.Space, "LstSpalteNr_KeyDown")
+                   GetType(texte).GetMethod("CmdOKAY_Click", Bf).Invoke(t, {t, EventArgs.Empty})
+                   Assert.EndsWith(vbLf & ".  5", t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
@@ -287,6 +299,9 @@ Public Class EditorTests
                                End Function
                    Taste(t, Keys.F2)
                    Assert.Equal("Hallo und tschüss", t.rtf.Text.TrimEnd)
+                   ' Under Mono the editor gets the focus back only after the snippet was inserted
+                   GetType(texte).GetMethod("rtf_GotFocus", Bf).Invoke(t, {t.rtf, EventArgs.Empty})
+                   Assert.True(GetType(texte).GetField("Geändert", Bf).GetValue(t))
                    Assert.Contains("TBS:Gruss", File.ReadAllText(Module1.PpVerschiedenes & "Bausteine.txt"))
                    Schließe()
                End Sub)
