@@ -244,8 +244,8 @@ Partial Public Class mails
                     If MailAnsichtI > 1 Then ThemenWahl = True
                 End If
                 ' z keeps the folder position so focus can return to it when the folder turns out
-                ' to be empty.
-                Dim z = LsvOrdIndex : ZeigOrdnerInhalt(AktPfad) : Form1.TimerWartenBeep.Enabled = False
+                ' to be empty. LsvMailIndex is reset so LsvMails_GotFocus selects the first mail.
+                Dim z = LsvOrdIndex : LsvMailIndex = -1 : ZeigOrdnerInhalt(AktPfad) : Form1.TimerWartenBeep.Enabled = False
                 If ThemenWahl Then
                     If LsvThemen.Items.Count = 0 Then
                         OrdnerAnsicht()

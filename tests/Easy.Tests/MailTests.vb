@@ -281,6 +281,31 @@ Public Class MailTests
                End Sub)
     End Sub
 
+    ''' <summary>Down to a later mail, Escape, Enter on the same folder: the first mail is selected and shown, and Entf takes that one.</summary>
+    <Fact>
+    Public Sub J27_EntfNachWiederöffnenNimmtDieGezeigteMail()
+        Dim t = {Tag("J27e"), Tag("J27e")}
+        Ui.Run(Sub()
+                   Try
+                       Eml(t(0)) : Eml(t(1))
+                       Dim m = MailsÖffnen()
+                       OrdnerÖffnen(m, "Posteingang")
+                       Dim später = m.LsvMails.Items.Cast(Of ListViewItem).Last(Function(i) t.Contains(i.SubItems(1).Text))
+                       später.Focused = True : später.Selected = True : Ui.Warte(200)
+                       Taste(m.LsvMails, Keys.Escape)
+                       OrdnerÖffnen(m, "Posteingang")
+                       Dim gezeigt = m.LsvMails.SelectedItems(0)
+                       Assert.Equal(0, gezeigt.Index)
+                       Assert.Contains("Hallo aus " & gezeigt.SubItems(1).Text, m.RtfBody.Text)
+                       Taste(m.LsvMails, Keys.Delete)
+                       Assert.True(File.Exists(Module1.PpMPostEingang & später.SubItems(1).Text & ".emlu"))
+                       Assert.DoesNotContain(gezeigt, m.LsvMails.Items.Cast(Of ListViewItem))
+                   Finally
+                       Schließen(t.SelectMany(Function(x) {Module1.PpMPostEingang, Module1.PpmGelöscht}.Select(Function(o) o & x & ".emlu")).ToArray)
+                   End Try
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J27_RegelnBehaltenZielordnerUndNamen()
         Dim o = "Archiv" & Tag("J27r").Substring(5)
