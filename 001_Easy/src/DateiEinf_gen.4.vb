@@ -80,7 +80,8 @@ Partial Public Class DateiEinfügen
                 Me.Close()
                 Exit Sub
             Case Keys.Right
-                e.SuppressKeyPress = True
+                ' Mono's TreeView has already expanded the node, which SuppressKeyPress prevents on Windows.
+                e.SuppressKeyPress = True : TVLW.SelectedNode.Collapse()
                 If TVLW.SelectedNode.Text = MDIDC Then
                     MeineCloud()
                     Exit Sub

@@ -220,6 +220,23 @@ Public Class DateiTests
         Assert.True(IO.File.Exists(o & "neu.txt"))
     End Sub
 
+    ''' <summary>Right on a drive, then Backspace out of its folders: the drive list comes back with the drive closed, as on Windows.</summary>
+    <Fact>
+    Public Sub J38_Laufwerksliste_kommt_mit_geschlossenem_Laufwerk_zurück()
+        Ordner()
+        Ui.Run(Sub()
+                   Module1.DirektOrdner = "" : Module1.Explorer = True : Module1.JokerES = "*.*"
+                   Dim d = F.DateiEinfügen
+                   d.Show()
+                   Ui.Warte(500)
+                   d.TVLW.SelectedNode = d.TVLW.Nodes(0)
+                   Taste(d.TVLW, Keys.Right)
+                   Taste(d.Tv, Keys.Back)
+                   Assert.True(d.TVLW.Visible)
+                   Assert.False(d.TVLW.Nodes(0).IsExpanded)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J39_Dateien_zippen_und_Archiv_entpacken()
         Dim o = Ordner("a.txt", "b.txt")
