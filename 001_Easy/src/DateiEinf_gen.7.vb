@@ -178,7 +178,7 @@
             Case Keys.Control Or Keys.A : t = "Alle Elemente kopieren   Strg+A"
             Case Keys.Control Or Keys.D : t = DateiGruppenC
             Case Keys.Control Or Keys.N : t = NeueDatei
-            Case Keys.Control Or Keys.Oemtilde : t = "öffnen mit ...   Strg+Ö"
+            Case Keys.Control Or Keys.Oemtilde, Keys.Control Or Keys.Oem1 : t = "öffnen mit ...   Strg+Ö"
             Case Keys.Control Or Keys.Shift Or Keys.Q : t = "Quickstartverknüpfung erstellen   Strg+Umschalt+Q"
             Case Keys.Control Or Keys.S : t = DateiListeSpeichernC
             Case Keys.Control Or Keys.Shift Or Keys.S : t = "Speichern in meiner Cloud  Strg+Umschalt+S"

@@ -1588,12 +1588,13 @@ ho:
                 springZumVorherigenAbsatz()
 
 
-            Case Keys.Oemtilde Or Keys.Control
+            Case Keys.Oemtilde Or Keys.Control, Keys.Oem1 Or Keys.Control
                 e.SuppressKeyPress = True
                 HolFokuswort(Rtf.Text, Rtf.SelectionStart)
                 ÖffneDieDatei = FokusWort
                 If Rtf.SelectionLength > 0 Then ÖffneDieDatei = Rtf.SelectedText
-                öffnen.ShowDialog()
+                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
+                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
             Case Keys.OemPeriod Or Keys.Control
                 e.SuppressKeyPress = True
                 AktDMInBeliebDM()

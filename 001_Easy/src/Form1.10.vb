@@ -40,7 +40,7 @@ Partial Public Class Form1
                     Prompt = "Du hast Dich noch nicht bei Deiner Cloud angemeldet." & vbCrLf & "Gehe hierfür ins Extramenü auf ""Cloudanmeldung""!"
                     My.Forms.mld.ShowDialog()
                 End If
-            Case Keys.Oemtilde
+            Case Keys.Oemtilde, Keys.Oem1
                 e.SuppressKeyPress = True
                 ' All jump targets sit after the Exit Sub below, so they are reached only through
                 ' GoTo and share e with the key handler.

@@ -397,7 +397,7 @@ Partial Public Class mails
     End Sub
     Private Sub LsvMails_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles LsvMails.KeyDown
         Select Case e.KeyData
-            Case Keys.Oemtilde Or Keys.Control : HolDateinamen()
+            Case Keys.Oemtilde Or Keys.Control, Keys.Oem1 Or Keys.Control : HolDateinamen()
                 ' Without a file name for the current mail, the dialog is not opened.
                 If Delname = "" Then Exit Sub
                 ÖffneDieDatei = AktPfad & Delname : öffnen.ShowDialog()

@@ -45,7 +45,7 @@ Partial Public Class mails
             Case Keys.Control Or Keys.OemPeriod
                 e.SuppressKeyPress = True
                 ArchiviereMailInEinerDm()
-            Case Keys.Oemtilde Or Keys.Control
+            Case Keys.Oemtilde Or Keys.Control, Keys.Oem1 Or Keys.Control
                 'Dateien via Indexer pflegen.
                 e.SuppressKeyPress = True
                 HolFokuswort(RtfBody.Text, RtfBody.SelectionStart)
@@ -53,7 +53,8 @@ Partial Public Class mails
                 If RtfBody.SelectionLength > 0 Then
                     ÖffneDieDatei = RtfBody.SelectedText
                 End If
-                öffnen.ShowDialog()
+                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
+                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
             Case Keys.G Or Keys.Control
                 'Im Browser und in thunderbird suchen.
                 e.SuppressKeyPress = True

@@ -452,14 +452,15 @@ w:
                 e.SuppressKeyPress = True
                 ArchiviereInBeliebigerDm()
 
-            Case Keys.Control Or Keys.Oemtilde
+            Case Keys.Control Or Keys.Oemtilde, Keys.Control Or Keys.Oem1
                 e.SuppressKeyPress = True
                 HolFokuswort(rtf.Text, rtf.SelectionStart)
                 ÖffneDieDatei = FokusWort
                 If rtf.SelectionLength > 0 Then
                     ÖffneDieDatei = rtf.SelectedText
                 End If
-                öffnen.ShowDialog()
+                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
+                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
 
             Case Keys.Control Or Keys.G
                 e.SuppressKeyPress = True

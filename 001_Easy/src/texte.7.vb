@@ -229,13 +229,14 @@ strgShiftF4:
                 TextStringFürDm = rtf.Text.Trim
                 SpeicherInEinerDM.ShowDialog()
 
-            Case Keys.Control Or Keys.Oemtilde
+            Case Keys.Control Or Keys.Oemtilde, Keys.Control Or Keys.Oem1
                 e.SuppressKeyPress = True
                 If NaviMdAktiv Then Exit Sub
                 HolFokuswort(rtf.Text, rtf.SelectionStart)
                 ÖffneDieDatei = FokusWort
                 If rtf.SelectionLength > 0 Then ÖffneDieDatei = rtf.SelectedText
-                öffnen.ShowDialog()
+                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
+                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
 
             Case Keys.Control Or Keys.G
                 e.SuppressKeyPress = True

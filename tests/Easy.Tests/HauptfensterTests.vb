@@ -380,7 +380,7 @@ Public Class HauptfensterTests
                                            Rufe(o, "rtf_KeyDown", o.rtf, New KeyEventArgs(Keys.Enter))
                                            Return True
                                        End Function
-                           Taste(F.tv, Keys.Oemtilde)
+                           Taste(F.tv, Keys.Oem1)  ' the Ö key as Mono reports it on a German keymap
                            Try
                                Assert.True(Global.Easy.My.MyProject.Forms.texte.Visible)
                                Assert.Equal(b & ChrW(7) & a & ChrW(7), Module1.AltStringES)
