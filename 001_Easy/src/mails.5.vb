@@ -244,8 +244,8 @@ Partial Public Class mails
                     If MailAnsichtI > 1 Then ThemenWahl = True
                 End If
                 ' z keeps the folder position so focus can return to it when the folder turns out
-                ' to be empty.
-                Dim z = LsvOrdIndex : ZeigOrdnerInhalt(AktPfad) : Form1.TimerWartenBeep.Enabled = False
+                ' to be empty. LsvMailIndex is reset so LsvMails_GotFocus selects the first mail.
+                Dim z = LsvOrdIndex : LsvMailIndex = -1 : ZeigOrdnerInhalt(AktPfad) : Form1.TimerWartenBeep.Enabled = False
                 If ThemenWahl Then
                     If LsvThemen.Items.Count = 0 Then
                         OrdnerAnsicht()
@@ -397,7 +397,7 @@ Partial Public Class mails
     End Sub
     Private Sub LsvMails_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles LsvMails.KeyDown
         Select Case e.KeyData
-            Case Keys.Oemtilde Or Keys.Control : HolDateinamen()
+            Case Keys.Oemtilde Or Keys.Control, Keys.Oem1 Or Keys.Control : HolDateinamen()
                 ' Without a file name for the current mail, the dialog is not opened.
                 If Delname = "" Then Exit Sub
                 ÖffneDieDatei = AktPfad & Delname : öffnen.ShowDialog()
