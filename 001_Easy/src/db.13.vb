@@ -81,6 +81,7 @@ err:
         ' order matches their number order.
         Dim smvI As Integer = 1000
         Dim DsN As Integer = 0
+        Dim MerkR As Long = R, MerkFeld As Array = Feld
 
         For i = 1 To LsvTab.Items.Count - 1 'Die Schleife für die Anzahl der Datensätze
             ' Rows end in "DSN:" plus the number written by TabellenZeileZusammenstellen, so
@@ -88,7 +89,7 @@ err:
             ' not a number.
             DsN = Val(LsvTab.Items(i).Text.Substring(LsvTab.Items(i).Text.LastIndexOf(":") + 1))
             ' Db(R) is read right after this call, so R must point to the record for DsN at this
-            ' point.
+            ' point. R and Feld go back to the record on screen after the loop.
             GibtsDieDsn(DsN.ToString)
             Feld = Db(R).Split(Chr(7)) 'Mit der Begrenzung der Felder neu einlesen
             ' The last piece is the DSN and is left as it is. Chr(8) is appended first so IndexOf
@@ -205,6 +206,7 @@ wo:
                     Prompt &= "Nutze zusätzlich das C.O-Feld!"
                     mld.ShowDialog()
                     EtikettenDruckIstAktiv = False
+                    R = MerkR : Feld = MerkFeld
                     Exit Sub
                 End If
 
@@ -230,6 +232,7 @@ wo:
                 smvI += 1
             End If
         Next
+        R = MerkR : Feld = MerkFeld
         TxtStatus.Visible = False
 
         If Not SerienBriefIstAktiv And Not EtikettenDruckIstAktiv Then 'Muss am Ende kommen, da auch Serienbriefe und Etiketten hier nicht gesendet werden sollen
