@@ -127,7 +127,7 @@ Partial Public Class Form1
     Private pFont As Font
     Private ProcID1 As Integer = 0
     Private ProcID2 As Integer = 0
-    Private PrinterDialogNichtZeigen As Boolean
+    Friend PrinterDialogNichtZeigen As Boolean
     Private ProgIDDatei As String = ""
     Private ProgIDDemo As String = ""
     Private Const Programmliste As String = " convert.exe ds.exe dwmail.exe esupdate.exe rsk.exe scan.exe tesseract.exe "

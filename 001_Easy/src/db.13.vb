@@ -277,6 +277,8 @@ nextBrief:
         Next
         EtikettenDruckIstAktiv = False
         SerienBriefIstAktiv = False
+        SerienMailAktiv = False
+        Form1.PrinterDialogNichtZeigen = False
         Xk()
 ' Label printing reaches this point with the last, partly filled sheet still in EtikettenString.
 ' That sheet is written here, then the code jumps back to the print loop. The flags are cleared at
