@@ -275,6 +275,8 @@ Wiederhol:
                     Dim dr As DialogResult = PrintDialog1.ShowDialog()
                     If dr = Windows.Forms.DialogResult.OK Then
                         If SerienBriefIstAktiv Then PrinterDialogNichtZeigen = True
+                        ' Mono's dialog wraps the controller in a "Printing" window that keeps the keyboard.
+                        docToPrint.PrintController = New StandardPrintController
                         docToPrint.Print()
                     End If
                     If dr = DialogResult.Cancel Then DruckAbbruch = True

@@ -189,6 +189,35 @@ Public Class DbTests
                End Sub)
     End Sub
 
+    ' Serial letters to the PDF printer from a record that is not the table's last row, then the
+    ' table printed: the record on screen stays the one Ctrl+S writes, no status window is left,
+    ' and the later print has its codes and its print dialog.
+    <Fact>
+    Public Sub J34_SerienbriefeDannTabelleDrucken()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Dim brief As String = Module1.ppEditor & "serienbrief.txt"
+                   File.WriteAllText(brief, "Hallo *Vorname* *Zuname*")
+                   Taste(f, Keys.F10)
+                   Dim r = Wert(f, "R"), dialoge As Integer = 0
+                   Ui.Eingabe = ""
+                   Taste(f, Keys.F1)
+                   Ui.Vorher = Function(p)
+                                   If TypeOf p Is DateiEinfügen Then Module1.EDatei = brief : p.Close() : Return True
+                                   If p.Text <> "Print" Then Return False
+                                   dialoge += 1
+                                   CType(p.AcceptButton, Button).PerformClick()
+                                   Return True
+                               End Function
+                   Menü(f, "CmLst_ItemClicked", "SerienBriefeC")
+                   Assert.Equal(r, Wert(f, "R"))
+                   Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(x) x.Text = "Printing")
+                   Rufe(f, "LsvTab_KeyDown", f.LsvTab, New KeyEventArgs(Keys.Control Or Keys.P))
+                   Assert.Equal(2, dialoge)
+                   Zu(f)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J35_NeuesFeld()
         Ui.Run(Sub()
