@@ -442,6 +442,8 @@ PLauf:
         Geändert = False
         Prompt = "Der Programmierlauf ist beendet."
         mld.ShowDialog()
+        ' Mono leaves the focus on the hidden LblMoment.
+        RDS.Focus()
         Timer1Status.Enabled = True
     End Sub
 

@@ -40,6 +40,7 @@ Partial Public Class db
                 TxtStatus.Visible = True
                 LstKonten.Visible = False
                 LsvTab.Visible = True
+                LsvTab.Focus()
             Case Keys.Enter, Keys.Space
                 ' This needs a selected item. The account name is taken as everything after its
                 ' first nine characters.

@@ -147,6 +147,8 @@ Public Class DbTests
                    Ui.Antwort = DialogResult.Yes
                    Menü(f, "CMX_ItemClicked", "PLaufFürDieDB")
                    Warte(f)
+                   ' The record has the keys again after the run.
+                   Assert.True(f.RDS.Focused)
                    Dim erika = Datei().Split(ControlChars.Lf).First(Function(x) x.StartsWith("Musterfrau")).Split(ChrW(7))
                    Assert.Equal("Erika" & ChrW(8), erika(14))
                    Ui.Gezeigt.Clear()
@@ -175,6 +177,10 @@ Public Class DbTests
                                End Function
                    Ui.Eingabe = "Serienbetreff"
                    Ui.Gezeigt.Clear()
+                   Rufe(f, "SerienMailsZusammenstellen")
+                   ' Escape in the account list gives the keys back to the table; the second run sends.
+                   Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Escape))
+                   Assert.True(f.LsvTab.Focused)
                    Rufe(f, "SerienMailsZusammenstellen")
                    Assert.True(f.LstKonten.Items.Count > 0, String.Join("|", Ui.Gezeigt))
                    f.LstKonten.SelectedIndex = f.LstKonten.Items.IndexOf("Über das dbtest.konto")
