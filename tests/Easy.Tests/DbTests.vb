@@ -147,6 +147,8 @@ Public Class DbTests
                    Ui.Antwort = DialogResult.Yes
                    Menü(f, "CMX_ItemClicked", "PLaufFürDieDB")
                    Warte(f)
+                   ' The record has the keys again after the run.
+                   Assert.True(f.RDS.Focused)
                    Dim erika = Datei().Split(ControlChars.Lf).First(Function(x) x.StartsWith("Musterfrau")).Split(ChrW(7))
                    Assert.Equal("Erika" & ChrW(8), erika(14))
                    Ui.Gezeigt.Clear()
@@ -176,6 +178,10 @@ Public Class DbTests
                    Ui.Eingabe = "Serienbetreff"
                    Ui.Gezeigt.Clear()
                    Rufe(f, "SerienMailsZusammenstellen")
+                   ' Escape in the account list gives the keys back to the table; the second run sends.
+                   Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Escape))
+                   Assert.True(f.LsvTab.Focused)
+                   Rufe(f, "SerienMailsZusammenstellen")
                    Assert.True(f.LstKonten.Items.Count > 0, String.Join("|", Ui.Gezeigt))
                    f.LstKonten.SelectedIndex = f.LstKonten.Items.IndexOf("Über das dbtest.konto")
                    Rufe(f, "LstKonten_KeyDown", f.LstKonten, New KeyEventArgs(Keys.Enter))
@@ -185,6 +191,35 @@ Public Class DbTests
                    Dim da = Directory.GetFiles("/home/easystest/Maildir/new").Select(Function(x) Text(File.ReadAllText(x))).Where(Function(x) x.Contains(marke)).ToList
                    Assert.Equal(2, da.Count)
                    Assert.Contains(da, Function(x) x.Contains("Hallo Erika Musterfrau"))
+                   Zu(f)
+               End Sub)
+    End Sub
+
+    ' Serial letters to the PDF printer from a record that is not the table's last row, then the
+    ' table printed: the record on screen stays the one Ctrl+S writes, no status window is left,
+    ' and the later print has its codes and its print dialog.
+    <Fact>
+    Public Sub J34_SerienbriefeDannTabelleDrucken()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Dim brief As String = Module1.ppEditor & "serienbrief.txt"
+                   File.WriteAllText(brief, "Hallo *Vorname* *Zuname*")
+                   Taste(f, Keys.F10)
+                   Dim r = Wert(f, "R"), dialoge As Integer = 0
+                   Ui.Eingabe = ""
+                   Taste(f, Keys.F1)
+                   Ui.Vorher = Function(p)
+                                   If TypeOf p Is DateiEinfügen Then Module1.EDatei = brief : p.Close() : Return True
+                                   If p.Text <> "Print" Then Return False
+                                   dialoge += 1
+                                   CType(p.AcceptButton, Button).PerformClick()
+                                   Return True
+                               End Function
+                   Menü(f, "CmLst_ItemClicked", "SerienBriefeC")
+                   Assert.Equal(r, Wert(f, "R"))
+                   Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(x) x.Text = "Printing")
+                   Rufe(f, "LsvTab_KeyDown", f.LsvTab, New KeyEventArgs(Keys.Control Or Keys.P))
+                   Assert.Equal(2, dialoge)
                    Zu(f)
                End Sub)
     End Sub
