@@ -2030,6 +2030,7 @@ ho:
                         Rtf.SelectionStart = ((StartOfWort + 1))
                         RskStoppen = False
                         RskVonVorne = False
+                        e.KeyChar = ChrW(0)
                         Exit Sub
                     End If
                     If RskAktiv = 0 And rR > BreiteImText And SilbTrennI = 0 Then iÜ = AtBI : GoTo lWeilEsNichtWeg

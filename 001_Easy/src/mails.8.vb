@@ -353,6 +353,7 @@ LabelRechenergebnis:
                         RtfBody.SelectionStart = PositionES + 1
                         RskStoppen = False
                         RskVonVorne = False
+                        e.KeyChar = ChrW(0)
                         Exit Sub
                     End If
                     ' On line overflow without hyphenation, a line feed goes in front of the last

@@ -756,6 +756,7 @@ foo1:
                 rtf.SelectionStart = pos + 1
                 RskStoppen = False
                 RskVonVorne = False
+                e.SuppressKeyPress = True
                 Exit Sub
             End If
             If RskAktiv = 0 And rand > BreiteImText And SilbTrennI = 0 Then

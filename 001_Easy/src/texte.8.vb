@@ -100,6 +100,7 @@ SchonWied:
                         rtf.SelectionStart = WortII + 1
                         RskStoppen = False
                         RskVonVorne = False
+                        e.KeyChar = ChrW(0)
                         Exit Select
                     ElseIf RskAktiv = 0 And ZeilenPos > BreiteImText And SilbTrennI = 0 Then
                         ' Hier wird noch untersucht, ob ein Wort, das das Fass zum Überlaufen bringt ein Bindestrich hat

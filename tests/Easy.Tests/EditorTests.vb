@@ -158,6 +158,16 @@ Public Class EditorTests
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
                    Assert.Equal("Anfang Ende neu", t.rtf.Text)
                    Assert.Equal(0, t.rtf.SelectionLength)
+                   ' Delete in the shown block menu, as Mono hands it on (PreviewKeyDown only)
+                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                   t.rtf.SelectionStart = 7
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 12
+                   Taste(t, Keys.Control Or Keys.F2)
+                   GetType(Control).GetMethod("OnPreviewKeyDown", Bf).Invoke(t.CmBlock, {New PreviewKeyDownEventArgs(Keys.Delete)})
+                   Ui.Warte(300)
+                   Assert.Equal("Anfang neu", t.rtf.Text)
+                   Assert.False(CBool(GetType(ToolStrip).GetProperty("KeyboardActive", Bf).GetValue(t.CmBlock)))
                    Schließe()
                End Sub)
     End Sub
@@ -204,6 +214,10 @@ Public Class EditorTests
                    Ui.Antwort = DialogResult.Yes
                    tippe("Quaxel")
                    Assert.Contains("QUAXEL Quaxel 9", File.ReadAllText(Module1.NeueWorteDatei))
+                   ' Cancel at the question keeps the one typed space
+                   Ui.Antwort = DialogResult.Cancel
+                   tippe("Quaxelino")
+                   Assert.EndsWith("Quaxel Quaxelino ", t.rtf.Text)
                    t.rtf.Text = "Maedchen" & vbLf & "aergern"
                    Taste(t, Keys.Control Or Keys.Alt Or Keys.U)
                    Assert.Equal("Mädchen" & vbLf & "ärgern", t.rtf.Text)
