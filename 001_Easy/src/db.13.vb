@@ -265,7 +265,7 @@ nextBrief:
         ' This prints every smv file left in Ppp, which is why the old ones are deleted at the
         ' start. Between label sheets the user is asked for a new sheet, but not after the last
         ' one.
-        For Each foundFile As String In My.Computer.FileSystem.GetFiles(Ppp, FileIO.SearchOption.SearchTopLevelOnly, "smv*.*")
+        For Each foundFile As String In My.Computer.FileSystem.GetFiles(Ppp, FileIO.SearchOption.SearchTopLevelOnly, "smv*.*").OrderBy(Function(d) d)
             DruckES = My.Computer.FileSystem.ReadAllText(foundFile)
             Form1.Druck()
             zähler += 1
