@@ -2453,7 +2453,7 @@ lerNochMal:
             Dim DreifachesR As Integer
             Dim VonVorne As Boolean
             Do
-                DreifachesR = Rtf.Find(vbCr & "##", 0, Rtf.SelectionStart, RichTextBoxFinds.Reverse)
+                DreifachesR = Finde(Rtf, vbCr & "##", 0, Rtf.SelectionStart, RichTextBoxFinds.Reverse)
                 If DreifachesR <> -1 Then
                     Exit Do
                 Else

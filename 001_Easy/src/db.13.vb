@@ -485,7 +485,7 @@ etikettenRest:
         Do
             ' If no match follows the cursor, the search restarts at position 0, and subfound
             ' notes that it wrapped around.
-            SelS = RPro.Find(ChrW(13) & "Sub ", RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.MatchCase)
+            SelS = Finde(RPro, ChrW(13) & "Sub ", RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.MatchCase)
             If SelS = -1 Then
                 RPro.SelectionStart = 0
                 subfound = True
@@ -523,7 +523,7 @@ etikettenRest:
             ' RichTextBoxFinds.None matches regardless of case. The search starts one past the
             ' cursor so that repeating it finds the next match. With the line-start search active,
             ' the leading ChrW(13) limits matches to line starts.
-            Dim selS As Integer = RPro.Find(SuchWort, RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.None)
+            Dim selS As Integer = Finde(RPro, SuchWort, RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.None)
             If selS = -1 Then xf()
         End If
     End Sub

@@ -1085,7 +1085,7 @@ fehler:
             Do
                 ' Linie(Z) holds the trimmed, blank-collapsed text. A line typed with extra
                 ' blanks is therefore not found, and nothing is selected.
-                FundPos = RPro.Find(Linie(Z).ToString, SuchStart, RPro.Text.Length, RichTextBoxFinds.MatchCase) 'Fehlerhafte Zeile selektieren
+                FundPos = Finde(RPro, Linie(Z).ToString, SuchStart, RPro.Text.Length, RichTextBoxFinds.MatchCase) 'Fehlerhafte Zeile selektieren
                 If FundPos = -1 Then Exit Do
                 If Not RPro.GetLineFromCharIndex(RPro.GetFirstCharIndexOfCurrentLine()) < Z Then Exit Do
                 SuchStart = FundPos + 1
@@ -1111,7 +1111,7 @@ fehler:
                     ' Drops the trailing ":" to rebuild the "goto name" text for selecting it
                     ' in the editor.
                     SuchWort = "goto " & SuchWort.Substring(0, SuchWort.Length - 1)
-                    RPro.Find(SuchWort, 0, RPro.Text.Length, RichTextBoxFinds.MatchCase) 'Zeile selektieren
+                    Finde(RPro, SuchWort, 0, RPro.Text.Length, RichTextBoxFinds.MatchCase) 'Zeile selektieren
                     Prompt = "Das Lebel " & SuchWort & " existiert nicht!"
                     mld.ShowDialog()
                     Exit Sub

@@ -140,7 +140,7 @@ Partial Public Class db
 Weiter:
         ' The search starts after the cursor so the current label is skipped. When nothing
         ' follows, it starts over from the top.
-        I = RPro.Find(":" & vbCr, RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.MatchCase)
+        I = Finde(RPro, ":" & vbCr, RPro.SelectionStart + 1, RPro.Text.Length, RichTextBoxFinds.MatchCase)
         If I <> -1 Then Xk() : Exit Sub
         RPro.SelectionStart = 0
         GoTo Weiter

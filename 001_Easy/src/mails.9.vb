@@ -264,9 +264,9 @@ Partial Public Class mails
         If EingabeES.Length > 0 Then
             SuchWort = EingabeES
             If SuchWort = SuchWort.ToLower Then
-                stelle = RtfBody.Find(EingabeES, RtfBody.SelectionStart + 1, RtfBody.Text.Length, RichTextBoxFinds.None)
+                stelle = Finde(RtfBody, EingabeES, RtfBody.SelectionStart + 1, RtfBody.Text.Length, RichTextBoxFinds.None)
             Else
-                stelle = RtfBody.Find(EingabeES, RtfBody.SelectionStart + 1, RtfBody.Text.Length, RichTextBoxFinds.MatchCase)
+                stelle = Finde(RtfBody, EingabeES, RtfBody.SelectionStart + 1, RtfBody.Text.Length, RichTextBoxFinds.MatchCase)
             End If
 
             If stelle = -1 Then
@@ -428,7 +428,7 @@ Partial Public Class mails
         Dim fi As Boolean
         If RtfBody.Text.Contains(vbLf & "##") Then
 
-            Dim Ursche_Punkt = RtfBody.Find(vbCr & "##", 0, RtfBody.SelectionStart, RichTextBoxFinds.Reverse)
+            Dim Ursche_Punkt = Finde(RtfBody, vbCr & "##", 0, RtfBody.SelectionStart, RichTextBoxFinds.Reverse)
             If Ursche_Punkt = -1 Then
                 RtfBody.ScrollToCaret()
                 RtfBody.SelectionStart = 0

@@ -272,9 +272,15 @@ Public Class DbTests
     Public Sub Kompilieren_LehntUnbekanntenBefehlAb()
         Ui.Run(Sub()
                    Ui.Gezeigt.Clear()
-                   Dim f = Öffne("Quatschbefehl Zuname" & vbLf & "*** ENDE ***")
+                   Dim f = Öffne("marke:" & vbLf & "Quatschbefehl Zuname" & vbLf & "Sub eins" & vbLf & "EndSub" & vbLf & "*** ENDE ***")
                    Assert.False(File.Exists(Module1.PpDaten & "dbtest.daten.prx"))
                    Assert.DoesNotContain("Kompilierung erfolgreich.", Ui.Gezeigt)
+                   ' The faulty line is selected; F4 goes to the next Sub, F1 to the next label, from the top again.
+                   Assert.Equal("Quatschbefehl Zuname", f.RPro.SelectedText)
+                   Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.F4))
+                   Assert.Equal(28, f.RPro.SelectionStart)
+                   Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.F1))
+                   Assert.Equal(5, f.RPro.SelectionStart)
                    Zu(f)
                End Sub)
     End Sub

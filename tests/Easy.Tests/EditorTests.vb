@@ -326,10 +326,15 @@ Public Class EditorTests
         Ui.Run(Sub()
                    Dim t = Öffne("j21.txt", "x")
                    Dim heute = Now.ToShortDateString
+                   Dim markiert As Integer = -1
                    Ui.Vorher = Function(d As Form) As Boolean
                                    If TypeOf d IsNot notizen Then Return False
                                    Dim n = CType(d, notizen)
+                                   ' After a block (Ctrl+F1/F2) the new note selects nothing, as on Windows.
+                                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                                   n.rtf.Select(0, 5)
                                    Taste(n, Keys.F5)
+                                   markiert = n.rtf.SelectionLength
                                    n.rtf.Text = n.rtf.Text.Insert(n.rtf.SelectionStart, "Zahnarzt J21")
                                    Taste(n, Keys.Control Or Keys.S)
                                    Return True
@@ -337,6 +342,7 @@ Public Class EditorTests
                    Taste(t, Keys.F5)
                    Dim s = File.ReadAllText(Module1.NotizenDatei)
                    Assert.Matches("## " & heute & " [0-9:]{8}" & vbLf & "Zahnarzt J21", s)
+                   Assert.Equal(0, markiert)
                    Schließe()
                End Sub)
     End Sub
