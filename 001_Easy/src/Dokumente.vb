@@ -953,8 +953,9 @@ ho:
                 CmBlock.Close()
                 Clipboard.SetText(BlockInhalt)
                 Dateiliste.Clear()
-                Rtf.Text = ""
-                Rtf.SelectionLength = 0
+                Dim Sicher = Rtf.SelectionStart
+                Rtf.Text = Rtf.Text.Remove(Sicher, BlockInhalt.Length)
+                Rtf.Select(Sicher, 0)
             Case Keys.P Or Keys.Control
                 CmBlock.Close()
                 e.SuppressKeyPress = True

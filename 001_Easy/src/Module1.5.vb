@@ -85,6 +85,8 @@ Start:  ReDim Q(1024)
         ReDim RFilterWort(100)
         ReDim rName(100)
         ReDim ROrdner(100)
+        ' Without a rule file there is no rule.
+        RegelMax = -1
 
         'Wenn die Regeldatei existiert, dann lese Sie ein
         If File.Exists(RegelDatei) Then

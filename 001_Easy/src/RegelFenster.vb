@@ -221,6 +221,10 @@ Public Class RegelFenster
         Next
         LstOrdner.EndUpdate()
     End Sub
+    Private Sub RegelFenster_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' A new rule that was not saved is dropped: the rules are as the file has them.
+        LadeRegeln()
+    End Sub
     Private Sub RegelFenster_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim a = e.KeyData
         Select Case a

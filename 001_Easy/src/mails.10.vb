@@ -60,7 +60,8 @@ Endtry:
         If System.Linq.Enumerable.Count(DirInfo.GetFiles("*.eml*")) > 50 Then
             p = 49
         End If
-        For Each File As FileInfo In DirInfo.GetFiles("*.eml*")
+        ' In name order, as Windows lists them (the names are dates); Linux keeps the folder's order.
+        For Each File As FileInfo In DirInfo.GetFiles("*.eml*").OrderBy(Function(d) d.Name)
             p += 1
             If p = 100 Then
                 xW()

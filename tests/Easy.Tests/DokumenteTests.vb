@@ -84,6 +84,12 @@ Public Class DokumenteTests
                        Assert.StartsWith("Brief an die Stadtwerke", f.Rtf.Text)
                        Assert.Equal(46, f.Rtf.SelectionStart)
                        Assert.Equal("Zaehler", f.Rtf.SelectedText)
+                       ' Ctrl+X in the block menu cuts only the block, as its item "X Ausschneiden" does
+                       Taste(f, Keys.F1 Or Keys.Control)
+                       f.Rtf.Select(53, 0)
+                       Taste(f, Keys.F2 Or Keys.Control)
+                       Rufe(f, "CmBlock_KeyDown", f.CmBlock, New KeyEventArgs(Keys.X Or Keys.Control))
+                       Assert.Equal("Brief an die Stadtwerke" & vbLf & "Bitte pruefen Sie den stand.", f.Rtf.Text)
                    Finally
                        Zu(f)
                    End Try

@@ -306,6 +306,22 @@ Public Class MailTests
                End Sub)
     End Sub
 
+    ''' <summary>The inbox lists the mails in name order, as Windows lists the files (the names are dates: oldest first).</summary>
+    <Fact>
+    Public Sub J27_PosteingangInNamensfolge()
+        Dim b = Tag("J27n"), t = {b & "1", b & "2", b & "3", b & "4", b & "5"}
+        Ui.Run(Sub()
+                   Try
+                       For Each x In t : Eml(x) : Next
+                       Dim m = MailsÖffnen()
+                       OrdnerÖffnen(m, "Posteingang")
+                       Assert.Equal(t, m.LsvMails.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text).Where(Function(x) t.Contains(x)))
+                   Finally
+                       Schließen(t.Select(Function(x) Module1.PpMPostEingang & x & ".emlu").ToArray)
+                   End Try
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J27_RegelnBehaltenZielordnerUndNamen()
         Dim o = "Archiv" & Tag("J27r").Substring(5)
@@ -334,6 +350,36 @@ Public Class MailTests
                        For Each d In {o, "hansordner" & o}
                            If Directory.Exists(Module1.PpM & d) Then Directory.Delete(Module1.PpM & d)
                        Next
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>A new rule left unsaved (a name, then Escape) is dropped; the window opens again, and the saved rules are applied.</summary>
+    <Fact>
+    Public Sub J27_UngespeicherteRegelFälltWeg()
+        Dim t = Tag("J27u"), o = "Archiv" & Tag("J27u").Substring(5), p = ""
+        Ui.Run(Sub()
+                   Try
+                       p = Eml(t)
+                       File.Delete(Module1.RegelDatei)
+                       Dim m = MailsÖffnen()
+                       Ui.Eingabe = "Probe"
+                       F.RegelFenster.Show() : Ui.Warte(300)    ' no rule yet: it asks for a name at once
+                       Taste(F.RegelFenster, Keys.Escape)
+                       F.RegelFenster.Show() : Ui.Warte(300)
+                       Taste(F.RegelFenster, Keys.Escape)
+                       Directory.CreateDirectory(Module1.PpM & o)
+                       File.WriteAllText(Module1.RegelDatei, "Archivregel" & vbTab & "2" & vbTab & t.ToLower & vbTab & "0" & vbTab & o & vbCrLf)
+                       F.RegelFenster.Show() : Ui.Warte(300)
+                       Taste(F.RegelFenster, Keys.Control Or Keys.N)
+                       Taste(F.RegelFenster, Keys.Escape)
+                       Dim it = m.Cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "A Regeln anwenden")
+                       GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m.Cm, {New ToolStripItemClickedEventArgs(it)})
+                       Assert.True(File.Exists(Module1.PpM & o & "\" & Path.GetFileName(p)))
+                   Finally
+                       Schließen(p)
+                       File.Delete(Module1.RegelDatei)
+                       If Directory.Exists(Module1.PpM & o) Then Directory.Delete(Module1.PpM & o, True)
                    End Try
                End Sub)
     End Sub
