@@ -168,6 +168,20 @@ Public Class EditorTests
                    Ui.Warte(300)
                    Assert.Equal("Anfang neu", t.rtf.Text)
                    Assert.False(CBool(GetType(ToolStrip).GetProperty("KeyboardActive", Bf).GetValue(t.CmBlock)))
+                   ' Letters in the shown menu: K selects the K items in turn, Y picks "Y Löschen" once
+                   t.rtf.SelectionStart = 7
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 10
+                   Taste(t, Keys.Control Or Keys.F2)
+                   Dim drücke = Sub(k As Keys)
+                                    GetType(Control).GetMethod("OnPreviewKeyDown", Bf).Invoke(t.CmBlock, {New PreviewKeyDownEventArgs(k)})
+                                    Ui.Warte(300)
+                                End Sub
+                   drücke(Keys.K) : drücke(Keys.K)
+                   Assert.Equal("Konvertiere Text von Unicode nach Ascii", t.CmBlock.Items.Cast(Of ToolStripItem).Single(Function(i) i.Selected).Text)
+                   Assert.Equal("Anfang neu", t.rtf.Text)
+                   drücke(Keys.Y)
+                   Assert.Equal("Anfang ", t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
