@@ -313,7 +313,7 @@ Public Class Termin
 
                 Prompt = (13 - frm).ToString & " Termine eintragen?"
                 JaNein.DialogResult = DialogResult.None
-                JaNein.ShowDialog()
+                JaNein.ShowDialog(Me)
                 If JaNein.DialogResult = vbYes Then
                     For k = frm To 12
                         Dim ausg As Date = Jahr & "," & k.ToString & ",01"
@@ -354,7 +354,7 @@ Public Class Termin
             Prompt = "Anzahl einzutragender Termine " & AnzahlTermine.ToString & vbCrLf & "Starttermin ist " & Format(StartAusgabeDatum, "dddd").ToString & ", der " & Tag.ToString & ". " & LstMonatsnamen.SelectedItem.ToString & " " & Jahr.ToString & vbCrLf & "Termintext " & EingabeES & vbCrLf
             If TagesAbstandJa = True Then Prompt &= "Terminabstände in Tagen " & (LstAbstand.SelectedIndex + 1).ToString & vbCrLf
             Prompt &= "          Jetzt eintragen?"
-            Dim SDR As System.Windows.Forms.DialogResult = MessageBox.Show(Prompt, "Abfrage", MessageBoxButtons.YesNo)
+            Dim SDR As System.Windows.Forms.DialogResult = MessageBox.Show(Me, Prompt, "Abfrage", MessageBoxButtons.YesNo)
             If SDR = DialogResult.Yes Then
                 Dim StartTag As String = ""
                 Dim TTT As String = ""

@@ -40,6 +40,8 @@ Partial Public Class db
             ' spaces. DSN is always the last column.
             TabellenKopf = " " & ChrW(7) & SsfListe.ToString.Replace(ChrW(8), "  ") & "DSN"
             LsvTab.Items.Clear()
+            ' The info log (StatistikZeigen) turns the sorting off; sorted, the header row comes first.
+            LsvTab.Sorting = SortOrder.Ascending
             ' ########## Wechsel in die Tabellenansicht
             If MachDSTabelle Then EingabeES = "\" & ChrW(179) ' Volltabelle,Chr179 wäre Muss-Tabelle
             ' Terms joined by "+" form a search table. A record qualifies only if it contains

@@ -117,8 +117,13 @@ Public Class DbTests
         Ui.Run(Sub()
                    Dim f = Öffne()
                    Ui.Eingabe = ""
+                   ' After the info log (kept in file order) a table is sorted again: the header row first.
+                   File.WriteAllText(Module1.PpDaten & "dbtest.daten.statistik", "01.01.2030  Korrektur  Zyx  DSN:2" & ChrW(7))
+                   Menü(f, "cm_ItemClicked", "StatistikC")
+                   Rufe(f, "LsvTab_KeyDown", f.LsvTab, New KeyEventArgs(Keys.Escape))
                    Taste(f, Keys.F1)
                    Assert.Equal(3, f.LsvTab.Items.Count)
+                   Assert.StartsWith(" " & ChrW(7), f.LsvTab.Items(0).Text)
                    f.LsvTab.Visible = False
                    Taste(f, Keys.Shift Or Keys.Delete)
                    SetzeZeile(f, 5, "*münch")

@@ -17,7 +17,8 @@ Public Class TerminTests
         Ui.Warte(50)
     End Sub
 
-    ''' <summary>WortEingabe gets the inputs in turn; MessageBox and JaNein are answered Yes.</summary>
+    ''' <summary>WortEingabe gets the inputs in turn; MessageBox and JaNein are answered Yes (their owner kept in Besitzer).</summary>
+    Private Shared Besitzer As Form
     Private Shared Sub Antworten(ParamArray eingaben() As String)
         Dim q As New Queue(Of String)(eingaben)
         Ui.Vorher = Function(d As Form) As Boolean
@@ -26,7 +27,7 @@ Public Class TerminTests
                             d.DialogResult = DialogResult.OK
                             Return True
                         End If
-                        If TypeOf d Is JaNein OrElse d.GetType.FullName.Contains("MessageBox") Then d.DialogResult = DialogResult.Yes : Return True
+                        If TypeOf d Is JaNein OrElse d.GetType.FullName.Contains("MessageBox") Then Besitzer = d.Owner : d.DialogResult = DialogResult.Yes : Return True
                         Return False
                     End Function
     End Sub
@@ -185,7 +186,8 @@ Public Class TerminTests
                End Sub)
     End Sub
 
-    ' Series rules: fixed day interval with a count, and the n-th weekday of each month.
+    ' Series rules: fixed day interval with a count, and the n-th weekday of each month. The question
+    ' after the text is the calendar's own, so the calendar gets the keys back when it closes.
     <Fact>
     Public Sub SerienTagesabstandUndWochentagImMonat()
         Ui.Run(Sub()
@@ -198,6 +200,7 @@ Public Class TerminTests
                                    Antworten("Training")
                                    f.CmdWeiter.PerformClick()
                                    Assert.Equal(String.Join("", From d In {1, 15, 29} Select Oa(New Date(j, 1, d)) & "Training" & vbLf), Termine)
+                                   Assert.Same(f, Besitzer)
                                    File.WriteAllText(Module1.terminDatei, "")
                                    Rufe(f, "Laden")
                                    Taste(f, Keys.D3)
@@ -208,6 +211,7 @@ Public Class TerminTests
                                    f.CmdWeiter.PerformClick()
                                    Dim tage = Termine.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Date.FromOADate(CInt(l.Substring(0, 5)))).ToList()
                                    Assert.Equal(12, tage.Count)
+                                   Assert.Same(f, Besitzer)
                                    Assert.All(tage, Sub(d)
                                                         Assert.Equal(DayOfWeek.Friday, d.DayOfWeek)
                                                         Assert.InRange(d.Day, 8, 14)
