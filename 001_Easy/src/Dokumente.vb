@@ -921,12 +921,12 @@ ho:
                 ' This relies on the selection that BlockEndeMarkieren made, which starts at
                 ' BlockAnfang.
                 Rtf.Text = Rtf.Text.Remove(S, BlockInhalt.Length)
-                Rtf.Select(S, 0)
+                Rtf.SelectionStart = S
                 Exit Sub
             Case "Y Löschen   Entf."
                 Dim S = Rtf.SelectionStart
                 Rtf.Text = Rtf.Text.Remove(S, BlockInhalt.Length)
-                Rtf.Select(S, 0)
+                Rtf.SelectionStart = S
                 Exit Sub
             Case "Drucken   Strg+P"
                 DruckES = Rtf.SelectedText
@@ -943,7 +943,7 @@ ho:
                 CmBlock.Close()
                 Dim Sicher = Rtf.SelectionStart
                 Rtf.Text = Rtf.Text.Remove(Sicher, BlockInhalt.Length)
-                Rtf.Select(Sicher, 0)
+                Rtf.SelectionStart = Sicher
             Case Keys.C Or Keys.Control
                 CmBlock.Close()
                 Clipboard.SetText(BlockInhalt)
@@ -955,7 +955,7 @@ ho:
                 Dateiliste.Clear()
                 Dim Sicher = Rtf.SelectionStart
                 Rtf.Text = Rtf.Text.Remove(Sicher, BlockInhalt.Length)
-                Rtf.Select(Sicher, 0)
+                Rtf.SelectionStart = Sicher
             Case Keys.P Or Keys.Control
                 CmBlock.Close()
                 e.SuppressKeyPress = True

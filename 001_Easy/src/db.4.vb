@@ -191,11 +191,11 @@ Partial Public Class db
                 ' length passes the text end, Remove throws. Setting Text moves the caret, so it
                 ' is set back.
                 RPro.Text = RPro.Text.Remove(StartFromBlock, BlockInhalt.Length)
-                RPro.Select(StartFromBlock, 0)
+                RPro.SelectionStart = StartFromBlock
             Case "Y Löschen   Entf."
                 Dim StartFromBlock As Integer = RPro.SelectionStart
                 RPro.Text = RPro.Text.Remove(StartFromBlock, BlockInhalt.Length)
-                RPro.Select(StartFromBlock, 0)
+                RPro.SelectionStart = StartFromBlock
             Case "Drucken   Strg+P"
                 DruckES = BlockInhalt
                 TauscheEasysDruckbefehle()
@@ -213,7 +213,7 @@ Partial Public Class db
                 CmBlockRPro.Close()
                 Dim StartFromBlock As Integer = RPro.SelectionStart
                 RPro.Text = RPro.Text.Remove(StartFromBlock, BlockInhalt.Length)
-                RPro.Select(StartFromBlock, 0)
+                RPro.SelectionStart = StartFromBlock
             Case Keys.P Or Keys.Control
                 CmBlockRPro.Close()
                 e.SuppressKeyPress = True

@@ -258,7 +258,7 @@ Partial Public Class mails
                 ' Removes BlockInhalt.Length characters from the selection start. This assumes the
                 ' selection still starts at the marked block start.
                 RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
-                RtfBody.Select(xx, 0)
+                RtfBody.SelectionStart = xx
 
             Case "C Kopieren"
                 Clipboard.SetText(BlockInhalt)
@@ -267,7 +267,7 @@ Partial Public Class mails
             Case "Y Löschen   Entf."
                 Dim xx = RtfBody.SelectionStart
                 RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
-                RtfBody.Select(xx, 0)
+                RtfBody.SelectionStart = xx
 
             Case "Drucken   Strg+P"
                 DruckES = RtfBody.SelectedText
@@ -303,7 +303,7 @@ Partial Public Class mails
                 CmBlock.Close()
                 Dim xx = RtfBody.SelectionStart
                 RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
-                RtfBody.Select(xx, 0)
+                RtfBody.SelectionStart = xx
             Case Keys.Control Or Keys.P
                 CmBlock.Close()
                 e.SuppressKeyPress = True

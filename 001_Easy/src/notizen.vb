@@ -158,11 +158,11 @@ Public Class notizen
                 ' The block's length is cut at the caret, which relies on the caret still standing
                 ' at the block start set by BlockendeMarkieren.
                 rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
-                rtf.Select(t, 0)
+                rtf.SelectionStart = t
             Case "Y Löschen   Entf."
                 Dim t As Integer = rtf.SelectionStart
                 rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
-                rtf.Select(t, 0)
+                rtf.SelectionStart = t
             Case "Drucken   Strg+P"
                 DruckES = BlockInhalt
                 TauscheEasysDruckbefehle()
@@ -178,7 +178,7 @@ Public Class notizen
                 CmBlock.Close()
                 Dim t As Integer = rtf.SelectionStart
                 rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
-                rtf.Select(t, 0)
+                rtf.SelectionStart = t
             Case Keys.Control Or Keys.P
                 CmBlock.Close()
                 e.SuppressKeyPress = True

@@ -131,11 +131,11 @@ wenigerals81:
                 Clipboard.SetText(BlockInhalt)
                 Dim offset As Integer = rtf.SelectionStart
                 rtf.Text = rtf.Text.Remove(offset, l)
-                rtf.Select(offset, 0)
+                rtf.SelectionStart = offset
             Case "Y Löschen   Entf."
                 Dim offset As Integer = rtf.SelectionStart
                 rtf.Text = rtf.Text.Remove(offset, BlockInhalt.Length)
-                rtf.Select(offset, 0)
+                rtf.SelectionStart = offset
         End Select
     End Sub
 
@@ -146,7 +146,7 @@ wenigerals81:
                 e.SuppressKeyPress = True
                 Dim offset As Integer = rtf.SelectionStart
                 rtf.Text = rtf.Text.Remove(offset, BlockInhalt.Length)
-                rtf.Select(offset, 0)
+                rtf.SelectionStart = offset
 
             Case (Keys.Control Or Keys.P)
                 CmBlock.Close()

@@ -139,6 +139,7 @@ Public Class EditorTests
     Public Sub J15_BlockKopierenUndLoeschen()
         Ui.Run(Sub()
                    Dim t = Öffne("j15.txt", "Anfang Mitte Ende")
+                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
                    t.rtf.SelectionStart = 7
                    Taste(t, Keys.Control Or Keys.F1)
                    t.rtf.SelectionStart = 13
@@ -159,7 +160,6 @@ Public Class EditorTests
                    Assert.Equal("Anfang Ende neu", t.rtf.Text)
                    Assert.Equal(0, t.rtf.SelectionLength)
                    ' Delete in the shown block menu, as Mono hands it on (PreviewKeyDown only)
-                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
                    t.rtf.SelectionStart = 7
                    Taste(t, Keys.Control Or Keys.F1)
                    t.rtf.SelectionStart = 12
