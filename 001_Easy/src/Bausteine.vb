@@ -435,7 +435,8 @@ Public Class Bausteine
     ' A trailing LF keeps the next header on its own line once this text is put in front of the
     ' rest of the file.
     If Not rtf.Text.EndsWith(Chr(10)) Then rtf.Text &= Chr(10)
-    Dim Zelle As String = My.Computer.FileSystem.ReadAllText(bD)
+    ' The file text is turned to LF, as in LöscheEintrag, so that the Replace below can match.
+    Dim Zelle As String = Replace(My.Computer.FileSystem.ReadAllText(bD), vbCrLf, Chr(10))
     ' Only when editing: the old header and body are removed wherever they occur. This matches
     ' only if KopfZeile and InsertBlock still hold what BerechneInsertBlock built for this
     ' snippet.
@@ -455,9 +456,10 @@ Public Class Bausteine
     EingabeES = EingabeES.Trim
     If EingabeES.Length > 0 Then
       KopfZeile = "TBS:" & EingabeES & Chr(10)
-      Dim Zelle As String = My.Computer.FileSystem.ReadAllText(bD)
-      ' The old header includes its LF, so only a whole header line matches and not a longer name
-      ' that starts with the same text. Every matching occurrence is replaced.
+      Dim Zelle As String = Replace(My.Computer.FileSystem.ReadAllText(bD), vbCrLf, Chr(10))
+      ' The file text is turned to LF like the header. The old header includes its LF, so only a
+      ' whole header line matches and not a longer name that starts with the same text. Every
+      ' matching occurrence is replaced.
       Zelle = Replace(Zelle, InsertBlock, KopfZeile)
       My.Computer.FileSystem.WriteAllText(bD, Zelle, False)
       Laden()

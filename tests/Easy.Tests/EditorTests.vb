@@ -320,7 +320,12 @@ Public Class EditorTests
                                                                 Taste(b, Keys.Control Or Keys.N, "LsvTbs_KeyDown")
                                                                 b.rtf.Text = " und tschüss"
                                                                 Taste(b, Keys.Control Or Keys.S)
-                                                                b.LsvTbs.Items(0).Selected = True
+                                                                ' Editing the sample snippet (written with CRLF) replaces it
+                                                                b.LsvTbs.Items(1).Selected = True
+                                                                Taste(b, Keys.Control Or Keys.B, "LsvTbs_KeyDown")
+                                                                b.rtf.Text = "Beste Grüße"
+                                                                Taste(b, Keys.Control Or Keys.S)
+                                                                b.LsvTbs.FindItemWithText("Gruss").Selected = True
                                                                 Taste(b, Keys.Enter, "LsvTbs_KeyDown")
                                                             End Sub))
                                    Return True
@@ -331,6 +336,7 @@ Public Class EditorTests
                    GetType(texte).GetMethod("rtf_GotFocus", Bf).Invoke(t, {t.rtf, EventArgs.Empty})
                    Assert.True(GetType(texte).GetField("Geändert", Bf).GetValue(t))
                    Assert.Contains("TBS:Gruss", File.ReadAllText(Module1.PpVerschiedenes & "Bausteine.txt"))
+                   Assert.Equal(2, Split(File.ReadAllText(Module1.PpVerschiedenes & "Bausteine.txt"), "TBS:Musterbaustein").Length)
                    Schließe()
                End Sub)
     End Sub
