@@ -4,6 +4,7 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.Easy.Form1
             AddHandler System.Windows.Forms.Application.Idle, AddressOf MenüsAnschließen
+            AppsTaste()
         End Sub
     End Class
 End Namespace
