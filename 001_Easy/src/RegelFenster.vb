@@ -211,7 +211,7 @@ Public Class RegelFenster
         LstOrdner.Items.Clear()
         LstOrdner.Update()
         Dim a = -1
-        For Each Ordner As String In My.Computer.FileSystem.GetDirectories(PpM)
+        For Each Ordner As String In My.Computer.FileSystem.GetDirectories(PpM).OrderBy(Function(d) d)
             ' a follows the order of Items.Add, so it equals the new folder's list index.
             a += 1
             LstOrdner.Items.Add(My.Computer.FileSystem.GetDirectoryInfo(Ordner).Name)

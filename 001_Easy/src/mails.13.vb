@@ -59,9 +59,10 @@ Partial Public Class mails
             If(Cc = "", "", HCC & Cc & vbCrLf) & "Betreff:     " & betreff & "<br><br>"
     End Sub
 
-    ''' <summary>The sub-folders of Pfad (ending in a separator) as Pfad &amp; name, whatever separator the system returns.</summary>
+    ''' <summary>The sub-folders of Pfad (ending in a separator) as Pfad &amp; name, whatever separator the system returns,
+    ''' in name order as Windows gives them: the callers take the inbox's index in this order for the sorted folder list.</summary>
     Private Function Unterordner(Pfad As String) As IEnumerable(Of String)
-        Return My.Computer.FileSystem.GetDirectories(Pfad).Select(Function(d) Pfad & Path.GetFileName(d))
+        Return My.Computer.FileSystem.GetDirectories(Pfad).Select(Function(d) Pfad & Path.GetFileName(d)).OrderBy(Function(d) d)
     End Function
 
     Private Sub HolDateinamen()

@@ -314,6 +314,7 @@ Public Class MailTests
                    Try
                        For Each x In t : Eml(x) : Next
                        Dim m = MailsÖffnen()
+                       Assert.StartsWith("Posteingang" & ChrW(7), m.lsvOrdner.SelectedItems(0).Text)
                        OrdnerÖffnen(m, "Posteingang")
                        Assert.Equal(t, m.LsvMails.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text).Where(Function(x) t.Contains(x)))
                    Finally
