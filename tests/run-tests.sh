@@ -18,13 +18,15 @@ lauf() {
     pd=$EASYS_RUN/Programmdaten
     cp -an "$here/tests/Easy.Tests/bin/Debug/net48/." "$pd/"
     cp -a ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. "$pd/"
-    (cd "$pd" && xvfb-run -a -s "-screen 0 1280x1024x24" env LD_PRELOAD="$pd/libwinshim.so" PATH="$pd:$PATH" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
+    (cd "$pd" && xvfb-run -a -n $((100 + ${nr:-0})) -s "-screen 0 1280x1024x24" env LD_PRELOAD="$pd/libwinshim.so" PATH="$pd:$PATH" mono xunit.console.exe Easy.Tests.dll -noappdomain -parallel none "$@")
 }
 
 : > "$log"
 if [ $# -gt 0 ]; then lauf "$@" | tee -a "$log"; exit "${PIPESTATUS[0]}"; fi
 rc=0
 for f in "$here"/tests/Easy.Tests/*Tests.vb; do
+    # each class on its own display number: the previous class's Xvfb may still be going away
+    nr=$(( ${nr:-0} + 1 ))
     lauf -class "Easy.Tests.$(basename "$f" .vb)" | tee -a "$log" || rc=1
 done
 exit $rc
