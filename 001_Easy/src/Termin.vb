@@ -849,7 +849,7 @@ Public Class Termin
             Case Keys.F, Keys.F10
                 Folgetermin()
                 SysContextIstSichtbar = True
-                ' Mono's SendKeys has no key code for Escape: the Escape goes to the view as a posted key.
+                ' The Escape that SendKeys.Send("{ESC}") sent goes to the view as a posted key.
                 BeginInvoke(New MethodInvoker(Sub() rtf_KeyDown(rtf, New KeyEventArgs(Keys.Escape))))
             Case Keys.G, Keys.F9
                 GewesenerTermin()
