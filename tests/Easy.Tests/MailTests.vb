@@ -21,6 +21,12 @@ Public Class MailTests
         Ui.Warte(200)
     End Sub
 
+    ''' <summary>Chooses the folder list's menu item with this text.</summary>
+    Private Shared Sub Menü(m As mails, text As String)
+        Dim it = m.Cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text)
+        GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m.Cm, {New ToolStripItemClickedEventArgs(it)})
+    End Sub
+
     Private Shared Function Feld(Of T)(o As Object, name As String) As T
         Return CType(o.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o), T)
     End Function
@@ -237,8 +243,7 @@ Public Class MailTests
                        End Using
                        p = Konto("j26eins.konto", , (n - 1).ToString)
                        Dim m = MailsÖffnen()
-                       Dim it = m.Cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "1 Mailkonto abrufen")
-                       GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m.Cm, {New ToolStripItemClickedEventArgs(it)})
+                       Menü(m, "1 Mailkonto abrufen")
                        Assert.True(m.LstKonten.Visible)
                        m.LstKonten.SelectedIndex = m.LstKonten.Items.IndexOf("j26eins.konto")
                        Taste(m.LstKonten, Keys.Enter)
@@ -374,8 +379,7 @@ Public Class MailTests
                        F.RegelFenster.Show() : Ui.Warte(300)
                        Taste(F.RegelFenster, Keys.Control Or Keys.N)
                        Taste(F.RegelFenster, Keys.Escape)
-                       Dim it = m.Cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "A Regeln anwenden")
-                       GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m.Cm, {New ToolStripItemClickedEventArgs(it)})
+                       Menü(m, "A Regeln anwenden")
                        Assert.True(File.Exists(Module1.PpM & o & "\" & Path.GetFileName(p)))
                    Finally
                        Schließen(p)
