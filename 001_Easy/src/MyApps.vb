@@ -692,8 +692,8 @@ memoeingabe0:
         GibMyAppsVarAus = False
         LblHilfe.Visible = False
         Tv.Visible = False
+        MemoIstAktiv = True
         If File.Exists(MemoDatei) Then
-            MemoIstAktiv = True
             Dim memoText As String = File.ReadAllText(MemoDatei)
             rtf.Text = memoText
         End If

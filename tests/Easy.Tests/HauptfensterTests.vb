@@ -487,6 +487,25 @@ Public Class HauptfensterTests
     End Sub
 
     <Fact>
+    Public Sub MemosEditierenOhneMemodateiSpeichertSie()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim alt = Module1.MemoDatei
+                   Module1.MemoDatei = Module1.PpVerschiedenes & "ohne.memos"
+                   Dim m = Apps("Memos editieren")
+                   Try
+                       m.rtf.Text = "Zahnarzt" & vbLf & "Apotheke"
+                       Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.Control Or Keys.S))
+                       Assert.Equal({"Apotheke", "Zahnarzt"}, File.ReadAllLines(Module1.MemoDatei))
+                   Finally
+                       m.Close()
+                       File.Delete(Module1.MemoDatei)
+                       Module1.MemoDatei = alt
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ProzesslisteNenntDieLaufendenProgramme()
         Ui.Run(Sub()
                    Ui.Starte()
