@@ -1001,7 +1001,9 @@ Wbs0:
                 BdsEs += vbLf
                 bdv = 0
             End If
-            BdsEs = BdsEs + jj.ToString & "=" & ChrW(jj).ToString & "  "
+            ' ChrW takes values up to 65535 only; a code point above it (up to 99999 + 256) is two
+            ' UTF-16 characters.
+            BdsEs = BdsEs + jj.ToString & "=" & If(jj > 65535, Char.ConvertFromUtf32(jj), ChrW(jj).ToString) & "  "
             bdv += 1
         Next
         LblHilfe.Visible = False

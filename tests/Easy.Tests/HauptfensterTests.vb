@@ -452,6 +452,11 @@ Public Class HauptfensterTests
                        Assert.Equal("65=A  66=B  67=C  68=D  69=E  70=F  71=G  ", zeilen(0))
                        Assert.EndsWith("321=" & ChrW(321) & "  ", m.rtf.Text)
                        Assert.True(m.rtf.ReadOnly)
+                       ' the upper bound that the message names: code points past 65535 too
+                       Ui.Eingabe = "99999"
+                       Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.Escape))
+                       Rufe(m, "Tv_KeyDown", m.Tv, New KeyEventArgs(Keys.Enter))
+                       Assert.EndsWith("100255=" & Char.ConvertFromUtf32(100255) & "  ", m.rtf.Text)
                        Ui.Eingabe = "32"
                        Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.Escape))
                        Assert.True(m.Tv.Visible)
