@@ -27,7 +27,7 @@ Public Class MakroausListeStarten
             Lst.Items.Add(Prompt & vbBell & aa)
         Next
         If Lst.Items.Count = 0 Then Prompt = "Keine Makros vorhanden!" : mld.ShowDialog() : Close()
-        If Lst.Items.Count = 1 Then Prompt = " Makro" Else : Prompt = " Makros"
+        If Lst.Items.Count = 1 Then Prompt = " Makro" Else Prompt = " Makros"
         LblStatus.Text = Lst.Items.Count.ToString & Prompt & " vorhanden"
     End Sub
 

@@ -35,11 +35,12 @@ Public Class MakroTests
                    Ui.Starte()
                    Dim datei = Module1.ppVMakros & "makro-F7.txt"
                    File.WriteAllText(datei, "'Editor öffnen" & vbCrLf & "e" & vbCrLf)
-                   Dim liste As String = Nothing
+                   Dim liste As String = Nothing, status As String = Nothing
                    Ui.Vorher = Function(d As Form) As Boolean
                                    If TypeOf d IsNot MakroausListeStarten Then Return False
                                    Dim l = CType(d, MakroausListeStarten).Lst
                                    liste = CStr(l.SelectedItem)
+                                   status = CType(d, MakroausListeStarten).LblStatus.Text
                                    Taste(l, Keys.Enter)
                                    Return True
                                End Function
@@ -52,6 +53,7 @@ Public Class MakroTests
                                              End While
                                          End Sub)
                        Assert.EndsWith(Chr(7) & "F7", liste)
+                       Assert.Equal("1 Makro vorhanden", status)
                        Assert.True(Global.Easy.My.MyProject.Forms.DateiEinfügen.Visible)
                        Assert.Equal(Module1.ppEditor, Module1.DirektOrdner)
                        Assert.False(F.TimerMakro.Enabled)
