@@ -225,6 +225,26 @@ Public Class HauptfensterTests
     End Sub
 
     <Fact>
+    Public Sub J09_BuchstabeWaehltDenNaechstenKnotenDerEinstellungen()
+        Ui.Run(Sub()
+                   Ui.Starte()
+                   Dim e = Global.Easy.My.MyProject.Forms.einstellungen
+                   e.Show()
+                   Ui.Warte(200)
+                   Try
+                       Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                       ' as Windows' tree view: the next node with that letter, round to the first
+                       For Each t In {"Ordnerkurzangaben festlegen für", "OrdnerVoreinstellungen ändern für", "Ordnerkurzangaben festlegen für"}
+                           Rufe(e.Tv, "OnKeyPress", New KeyPressEventArgs("o"c))
+                           Assert.Equal(t, e.Tv.SelectedNode.Text)
+                       Next
+                   Finally
+                       e.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub EasysIniJedesFeldAnSeinemPlatzUndAufruestung()
         Ui.Run(Sub()
                    Ui.Starte()
