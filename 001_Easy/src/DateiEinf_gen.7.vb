@@ -77,12 +77,13 @@
     End Sub
 
     ' Windows' TreeView selects the folder whose name begins with the letters typed one after
-    ' another (within a second); Mono's does not (and its SendKeys raises no KeyPress).
+    ' another (within a second), "-" and "." too; Mono's does not (and its SendKeys raises no KeyPress).
     Private TvSuche As String = "", TvSucheBis As Date
     Private Sub Tv_KeyDown2(sender As Object, e As KeyEventArgs) Handles Tv.KeyDown
-        If e.Modifiers <> Keys.None Or Tv.Nodes.Count = 0 Or Not (e.KeyCode >= Keys.A And e.KeyCode <= Keys.Z Or e.KeyCode >= Keys.D0 And e.KeyCode <= Keys.D9) Then Exit Sub
+        Dim z = Zeichen(e.KeyCode)
+        If e.Modifiers <> Keys.None Or Tv.Nodes.Count = 0 Or z.Trim = "" OrElse Char.IsControl(z(0)) Then Exit Sub
         If Now > TvSucheBis Then TvSuche = ""
-        TvSuche &= ChrW(e.KeyCode) : TvSucheBis = Now.AddSeconds(1)
+        TvSuche &= z : TvSucheBis = Now.AddSeconds(1)
         Dim n As TreeNode = Tv.Nodes(0)
         Do Until n Is Nothing OrElse n.Text.Trim.StartsWith(TvSuche, StringComparison.CurrentCultureIgnoreCase)
             n = n.NextVisibleNode
