@@ -428,6 +428,7 @@ etikettenRest:
             File.WriteAllText(DbNameStatistik, theLog)
         End If
         LsvTab.Items.Clear()
+        LsvTabellenIndex = 0   ' as in TabelleZusammenstellen
         LsvTab.Sorting = SortOrder.None
         TabellenKopf = " " & Chr(7) & "Datum/Uhrzeit  Aktion  Erstes Feld  DSN:"
         LsvTab.Update()

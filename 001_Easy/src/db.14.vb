@@ -40,6 +40,8 @@ Partial Public Class db
             ' spaces. DSN is always the last column.
             TabellenKopf = " " & ChrW(7) & SsfListe.ToString.Replace(ChrW(8), "  ") & "DSN"
             LsvTab.Items.Clear()
+            ' The row index of an earlier, longer table would point past the new one's last row.
+            LsvTabellenIndex = 0
             ' The info log (StatistikZeigen) turns the sorting off; sorted, the header row comes first.
             LsvTab.Sorting = SortOrder.Ascending
             ' ########## Wechsel in die Tabellenansicht
