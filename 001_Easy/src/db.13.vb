@@ -529,7 +529,9 @@ etikettenRest:
         End If
     End Sub
     Private Sub TabellenZeileZusammenstellen(ByVal FoundDs As Integer)
-        Feld = Db(FoundDs).Split(Chr(7))
+        ' A local Feld: the form's Feld holds the record on screen, whose fields a later save and
+        ' the other pages take from it.
+        Dim Feld As Array = Db(FoundDs).Split(Chr(7))
         Dim Datenausgabe As String = ""
         For i = 0 To SsF.Length - 2
             'Mit Zuweisung c nach der Position in der DB

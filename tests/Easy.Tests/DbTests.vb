@@ -124,6 +124,7 @@ Public Class DbTests
                    Taste(f, Keys.F1)
                    Assert.Equal(3, f.LsvTab.Items.Count)
                    Assert.StartsWith(" " & ChrW(7), f.LsvTab.Items(0).Text)
+                   f.LsvTab.Items(2).Selected = True
                    f.LsvTab.Visible = False
                    Taste(f, Keys.Shift Or Keys.Delete)
                    SetzeZeile(f, 5, "*münch")
@@ -131,6 +132,11 @@ Public Class DbTests
                    Assert.Equal(2, f.LsvTab.Items.Count)
                    Assert.Contains("Musterfrau", f.LsvTab.Items(0).Text & f.LsvTab.Items(1).Text)
                    Assert.Contains("Mustermann", f.RDS.Text)
+                   ' Enter on the new, shorter table's header row (not on the earlier table's row 2)
+                   ' shows the record as it was, not the table's last row.
+                   Rufe(f, "LsvTab_KeyDown", f.LsvTab, New KeyEventArgs(Keys.Enter))
+                   Assert.Contains("Mustermann", f.RDS.Text)
+                   Assert.DoesNotContain(CStr(ChrW(8)), f.RDS.Text)
                    Zu(f)
                End Sub)
     End Sub
