@@ -82,7 +82,7 @@ Wieder:
             Case FUmbenennen
                 Dim UmbennenKontaktDB As Boolean
                 If KontaktDBAktiv Then
-                    If " Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag".ToLower.Contains(" " & fName(Abfeld + Linie + 1).ToString.ToLower & " ") Then
+                    If (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag").ToLower.Contains(" " & fName(Abfeld + Linie + 1).ToString.ToLower & " ") Then
                         UmbennenKontaktDB = True
                     End If
                 End If

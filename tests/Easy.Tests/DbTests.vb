@@ -246,6 +246,15 @@ Public Class DbTests
                    Warte(f)
                    Assert.Contains(ChrW(7) & "Vorname" & ChrW(7) & "Kundennr" & ChrW(7) & "Anrede", Datei())
                    Assert.Contains("Kundennr", f.RDS.Text)
+                   ' In the Kontakte DB a field that is not one of its fixed ones may be renamed.
+                   Module1.KontaktDBAktiv = True
+                   f.RDS.SelectionStart = f.RDS.GetFirstCharIndexFromLine(3) + 20
+                   GetType(db).GetField("Linie", Bf).SetValue(f, 3)
+                   Ui.Eingabe = "Kdnr"
+                   Menü(f, "CMX_ItemClicked", "FUmbenennen")
+                   Warte(f)
+                   Module1.KontaktDBAktiv = False
+                   Assert.Contains(ChrW(7) & "Vorname" & ChrW(7) & "Kdnr" & ChrW(7) & "Anrede", Datei())
                    Zu(f)
                End Sub)
     End Sub
