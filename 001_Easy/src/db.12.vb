@@ -43,17 +43,20 @@ Partial Public Class db
                 If " Case CaseElse EndSelect ".Contains(Teil) Then FokusWort = SCConst
                 SteheImProgFenster = True
                 If FokusWort = "" Then FokusWort = "Programmierfenster"
+                Dim Länge As Integer = RPro.TextLength
                 mld.ShowDialog()
                 SteheImProgFenster = False
                 ' Restores the flags that were switched off while the help dialog was open.
                 SFIstSichtbar = SFS
                 Spielen = Spiel
                 If mld.DialogResult <> vbEmpty Then mld.Close()
-                OffsetimDS = RPro.SelectionStart - 1
-                ' This deletes the character left of the caret. The caret ends one place left of
-                ' where it was.
-                RPro.Text = RPro.Text.Remove(RPro.SelectionStart - 1, 1)
-                RPro.SelectionStart = OffsetimDS
+                ' Windows types the key's space into the box while the help is shown; it is
+                ' deleted again left of the caret. Mono types none, and nothing is deleted.
+                If RPro.TextLength > Länge Then
+                    OffsetimDS = RPro.SelectionStart - 1
+                    RPro.Text = RPro.Text.Remove(RPro.SelectionStart - 1, 1)
+                    RPro.SelectionStart = OffsetimDS
+                End If
             Case Keys.L Or Keys.Shift Or Keys.Control
                 Try : Process.Start(LautstärkeProgramm) : Catch : End Try
             Case Keys.M Or Keys.Shift Or Keys.Control

@@ -301,6 +301,13 @@ Public Class DbTests
                    Assert.Equal(28, f.RPro.SelectionStart)
                    Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.F1))
                    Assert.Equal(5, f.RPro.SelectionStart)
+                   ' Ctrl+Space (help) leaves the program as it was, also with the caret at its start.
+                   Dim t As String = f.RPro.Text
+                   For Each p In {0, 6}
+                       f.RPro.SelectionStart = p
+                       Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.Control Or Keys.Space))
+                   Next
+                   Assert.Equal(t, f.RPro.Text)
                    Zu(f)
                End Sub)
     End Sub
