@@ -54,7 +54,7 @@ Partial Public Class db
                 'Wir müssen die Dateiliste noch aufstellen 
                 Clipboard.Clear()
                 Dateiliste.Clear()
-                For Each FI In My.Computer.FileSystem.GetFiles(Ppp, FileIO.SearchOption.SearchTopLevelOnly, "*.smv")
+                For Each FI In My.Computer.FileSystem.GetFiles(Ppp, FileIO.SearchOption.SearchTopLevelOnly, "*.smv").OrderBy(Function(d) d)
                     Dateiliste.Add(FI)
                 Next
                 My.Computer.Clipboard.SetFileDropList(Dateiliste)
