@@ -18,6 +18,9 @@ Partial Public Class Form1
         Dim VertikalAbstand As String = ""
 
         rtfDruck = texte.rtf
+        ' Mono draws on the printer one 1/100 inch as one point (a page of 827 x 1169 on A4's 595 x 842
+        ' points), so the text came out 100/72 too large and ran off the page's right edge.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then e.Graphics.ScaleTransform(0.72F, 0.72F)
         ' Rich text is drawn in one call at a fixed position, without markup codes or paging.
         If RtfAktiv Then e.Graphics.DrawString(rtfDruck.Text, rtfDruck.SelectionFont, Brushes.Black, 10, 10) : Exit Sub
         Dim DruckArray As Array
