@@ -237,9 +237,9 @@ Wiederhol:
 
                     ' With no space after position 0 the line is cut at zZ.
                     If Xi <= 0 Then Xi = zZ
-                    DruckES = DruckES & Zeilenteil.Remove(Xi - 1) + vbLf
+                    DruckES = DruckES & Zeilenteil.Remove(Xi) + vbLf
                     SeitenZeile = SeitenZeile + 1
-                    DruckArray(i) = Steuerzeichen + txt.Remove(0, Xi - 1)
+                    DruckArray(i) = Steuerzeichen + txt.Remove(0, Xi).TrimStart
                     ' The rest is checked again for page end and length, so it may be split
                     ' several times.
                     GoTo Wiederhol
