@@ -362,6 +362,8 @@ Public Class KontenEinstellung
     Private Sub RefreshKontenListe()
         ' Clear removes items and columns alike before the folder is read again.
         LsvKonten.Clear()
+        ' Windows raises SelectedIndexChanged when Clear removes a selected item, Mono does not.
+        LsvKonten_SelectedIndexChanged(LsvKonten, EventArgs.Empty)
         For Each Element In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
             ' Lists only ".konto" and ".imap" files, in any case; other files in the folder are
             ' ignored.
