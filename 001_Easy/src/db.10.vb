@@ -171,6 +171,10 @@ SoWars:
                 If Liste = 1 Then LadeBefehle()
                 If Liste = 2 Then LadeFelder()
                 If Liste = 3 Then LadeVariablen()
+                ' The index was one of the list just replaced; the new list's element is taken as
+                ' when the list is shown.
+                LsvAdrIndex = 0
+                Lsv_GotFocus(Lsv, e)
             Case Keys.Space, Keys.Enter
                 Einrückung = 0
                 EinZeichen = ""

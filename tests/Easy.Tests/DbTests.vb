@@ -288,6 +288,24 @@ Public Class DbTests
                End Sub)
     End Sub
 
+    ' J33 a letter in the programming editor opens the command list; Right changes to the field list,
+    ' whose element Enter inserts, although the index was one of the command list.
+    <Fact>
+    Public Sub J33_FeldlisteNachBuchstabe()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   Menü(f, "cm_ItemClicked", "pdl")
+                   f.RPro.SelectionStart = 0
+                   Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.V))
+                   Assert.True(f.Lsv.Visible)
+                   GetType(db).GetField("LsvAdrIndex", Bf).SetValue(f, f.Lsv.Items.Count - 1)
+                   Rufe(f, "Lsv_KeyDown", f.Lsv, New KeyEventArgs(Keys.Right))
+                   Rufe(f, "Lsv_KeyDown", f.Lsv, New KeyEventArgs(Keys.Enter))
+                   Assert.StartsWith("Vorname ", f.RPro.Text)
+                   Zu(f)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub Kompilieren_LehntUnbekanntenBefehlAb()
         Ui.Run(Sub()
