@@ -490,6 +490,8 @@ Partial Public Class mails
         ' A non-empty Dateiliste switches OrdnerLöschenSub to collecting folders.
         If Dateiliste.Count > 0 Then OrdnerSammeln = True
         MailOrdnerLöschen = True
+        ' OrdnerLöschenSub deletes the module's AktPfad, which this form's own AktPfad hides.
+        Module1.AktPfad = AktPfad
         DateiEinfügen.OrdnerLöschenSub()
         OrdnerAnsicht()
     End Sub

@@ -328,6 +328,30 @@ Public Class MailTests
                End Sub)
     End Sub
 
+    ''' <summary>Ctrl+N makes a mail folder, Entf deletes it after the question (the folder the list shows, not the file manager's).</summary>
+    <Fact>
+    Public Sub J27_OrdnerAnlegenUndLöschen()
+        Dim o = "Weg" & Tag("J27d").Substring(5)
+        Ui.Run(Sub()
+                   Try
+                       Dim m = MailsÖffnen()
+                       Ui.Eingabe = o
+                       Taste(m.lsvOrdner, Keys.Control Or Keys.N)
+                       Assert.True(Directory.Exists(Module1.PpM & o))
+                       Dim it = m.lsvOrdner.Items.Cast(Of ListViewItem).First(Function(i) i.Text.StartsWith(o & ChrW(7)))
+                       it.Focused = True : it.Selected = True
+                       Ui.Antwort = DialogResult.Yes
+                       Ui.Vorher = Function(f2) TypeOf f2 Is kopieren   ' it closes itself when done
+                       Taste(m.lsvOrdner, Keys.Delete)
+                       Assert.False(Directory.Exists(Module1.PpM & o), String.Join(vbLf, Ui.Gezeigt))
+                       Assert.True(Directory.Exists(Module1.PpMPostEingang))
+                   Finally
+                       If Directory.Exists(Module1.PpM & o) Then Directory.Delete(Module1.PpM & o, True)
+                       Schließen()
+                   End Try
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J27_RegelnBehaltenZielordnerUndNamen()
         Dim o = "Archiv" & Tag("J27r").Substring(5)
