@@ -325,9 +325,10 @@ Endtry:
         lsvOrdner.Visible = False
         tv.Visible = True
         tv.Focus()
-        ' Types the inbox's server name into the focused tree so its keyboard search selects it.
-        ' This is empty if no inbox was recognised.
-        SendKeys.Send(ImapPosteingangsOrdner)
+        ' Selects the inbox, as typing its server name into the focused tree does on Windows (the
+        ' name is empty if no inbox was recognised). Mono's SendKeys types into the active window,
+        ' and right after a dialog (folder name, delete question) there is none yet.
+        If ImapPosteingangsOrdner <> "" Then tv.SelectedNode = tv.Nodes(ImapPosteingangsOrdner)
     End Sub
     Private Sub tv_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tv.AfterSelect
         If Dateiliste.Contains(tv.SelectedNode.Name) Then

@@ -456,7 +456,7 @@ Public Class MailTests
                        Dim m = ImapÖffnen("j29test.imap")
                        Dim namen = m.tv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToList
                        Assert.Subset(namen.ToHashSet, {"INBOX", "Drafts", "Sent", "Trash"}.ToHashSet)
-                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Assert.Equal("INBOX", m.tv.SelectedNode.Name)
                        Taste(m.tv, Keys.Right)
                        Dim i = m.LstImap.Items.Cast(Of String).ToList.FindIndex(Function(s) s.Contains(t))
                        m.LstImap.SelectedIndex = i
@@ -558,7 +558,7 @@ Public Class MailTests
                        Ui.Eingabe = o
                        Taste(m.tv, Keys.Control Or Keys.N)
                        Assert.NotNull(m.tv.Nodes(o))
-                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Assert.Equal("INBOX", m.tv.SelectedNode.Name)   ' the tree is built anew after the name dialog
                        Taste(m.tv, Keys.Right)
                        m.LstImap.SelectedIndex = m.LstImap.Items.Cast(Of String).ToList.FindIndex(Function(x) x.Contains(t))
                        Taste(m.LstImap, Keys.Space)
@@ -570,7 +570,7 @@ Public Class MailTests
                        Ui.Antwort = DialogResult.Yes
                        Taste(m.tv, Keys.Delete)
                        Assert.Null(m.tv.Nodes(o))
-                       m.tv.SelectedNode = m.tv.Nodes("INBOX")
+                       Assert.Equal("INBOX", m.tv.SelectedNode.Name)
                        Taste(m.tv, Keys.Delete)
                        Assert.StartsWith("Folgende Ordner können nicht gelöscht werden:", Ui.Gezeigt.Last)
                        Assert.NotNull(m.tv.Nodes("INBOX"))
