@@ -238,6 +238,10 @@ Public Class HauptfensterTests
                            Rufe(e.Tv, "OnKeyPress", New KeyPressEventArgs("o"c))
                            Assert.Equal(t, e.Tv.SelectedNode.Text)
                        Next
+                       ' characters typed within a second make one search text, as in Windows' incremental search
+                       Ui.Warte(1100)
+                       For Each z In "dr" : Rufe(e.Tv, "OnKeyPress", New KeyPressEventArgs(z)) : Next
+                       Assert.Equal("DruckschriftAuswahl und Größe", e.Tv.SelectedNode.Text)
                    Finally
                        e.Close()
                    End Try
