@@ -271,8 +271,9 @@ st:     Select Case e.ClickedItem.ToString
                 LstKonten.Items.Clear()
                 ' Lists all files, not only *.konto, so that accounts without that extension also
                 ' appear and can be switched back on. The single-account choice below offers only
-                ' *.konto files.
-                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
+                ' *.konto files. In name order, as Windows lists them, also after Space renamed one (Linux
+                ' lists a renamed file elsewhere, and the selection kept by index would be another account).
+                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*").OrderBy(Function(d) d)
                     LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(Konto).Name)
                 Next
                 NurEinKonto = True

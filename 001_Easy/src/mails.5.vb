@@ -205,7 +205,7 @@ Partial Public Class mails
                     End If
                     Dim k = LstKonten.SelectedIndex
                     LstKonten.Items.Clear()
-                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
+                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*").OrderBy(Function(d) d)
                         LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(FND).Name)
                     Next
                     LstKonten.SelectedIndex = k

@@ -258,6 +258,32 @@ Public Class MailTests
                End Sub)
     End Sub
 
+    ''' <summary>Space in "Wähle die abzurufenden Mailkonten..." switches the selected account off and on again: the list
+    ''' stays in name order, as on Windows, so the selection stays on the renamed account.</summary>
+    <Fact>
+    Public Sub J26_KontoAbschaltenBehältDieAuswahl()
+        Dim namen = {"j26k1.konto", "j26k2.konto", "j26k3.konto", "j26k4.imap", "j26k5.konto"}, d As New List(Of String)
+        Ui.Run(Sub()
+                   Try
+                       For Each n In namen : d.Add(Konto(n)) : d.Add(Module1.PpMKonten & n & " deaktiviert") : Next
+                       Dim m = MailsÖffnen()
+                       Menü(m, "Wähle die abzurufenden Mailkonten...")
+                       Dim l = Function() m.LstKonten.Items.Cast(Of String).ToList
+                       Assert.Equal(l().OrderBy(Function(x) x), l())
+                       For Each n In {"j26k2.konto", "j26k4.imap"}
+                           m.LstKonten.SelectedIndex = l().IndexOf(n)
+                           Taste(m.LstKonten, Keys.Space)
+                           Assert.Equal(n & " deaktiviert", m.LstKonten.SelectedItem)
+                           Taste(m.LstKonten, Keys.Space)
+                           Assert.Equal(n, m.LstKonten.SelectedItem)
+                       Next
+                       Assert.Equal(l().OrderBy(Function(x) x), l())
+                   Finally
+                       Schließen(d.ToArray)
+                   End Try
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J27_LokaleMailLesenAnlageSpeichernUndLöschen()
         Dim t = Tag("J27"), p = ""
