@@ -37,6 +37,10 @@ Public Class quickies
                 Process.Start(LautstärkeProgramm)
         End Select
     End Sub
+    Private Sub lsv_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles lsv.PreviewKeyDown
+        ' Mono's ListView goes on from the first entry; with none selected Down selects the first, as on Windows.
+        If e.KeyData = Keys.Down AndAlso lsv.SelectedIndices.Count = 0 AndAlso lsv.Items.Count > 0 Then e.IsInputKey = True : lsv.Items(0).Selected = True
+    End Sub
     Private Sub Laden()
         ' Stays -1 until an entry is selected.
         LBoxIndex = -1
@@ -103,7 +107,6 @@ Public Class quickies
             If ip > -1 Then
                 Dim Datei As String = lsv.Items(LBoxIndex).Text.Substring(ip + 1)
                 If Datei.ToLower.EndsWith(".htm") Or Datei.ToLower.EndsWith(".html") Or Datei.ToLower.EndsWith(".php") Then HtmlAusQuickstartOhneDoppelklick = True
-                Me.Close()
                 Gießkanne(Datei)
             End If
         End If
