@@ -268,6 +268,8 @@ FormatierenEnde:
         End If
         ' Every "%" becomes the drive letter of the program's start path.
         If Los.ToString.StartsWith("%") Then Los = Los.ToString.Replace("%", Application.StartupPath.Substring(0, 1))
+        ' A Linux folder path typed with "/" gets the separators the file list reads ("/tmp\a\").
+        If Los.StartsWith("/") And Los.EndsWith("/") Then Los = "/" & Los.Substring(1).Replace("/", "\")
         If Los.EndsWith("\") Or Los.Contains("*") Then
             DirektOrdner = Los
             ' A trailing backslash limits the browser to folders.
