@@ -51,7 +51,7 @@ Partial Public Class Form1
             ' ignored; otherwise the built-in browser opens it.
             If NimmInstallBrowserI = 1 Then
                 Try
-                    Process.Start(iSeite)
+                    Process.Start("explorer.exe", """" & iSeite & """")
                 Catch
                 End Try
             Else
@@ -153,7 +153,7 @@ Partial Public Class Form1
 
                     If NimmInstallBrowserI = 1 Then
                         Try
-                            Process.Start(öD)
+                            Process.Start("explorer.exe", """" & öD & """")
                         Catch
                         End Try
                     Else

@@ -317,7 +317,7 @@ FormatierenEnde:
             iSeite = Los.ToString
             If NimmInstallBrowserI = 1 Then
                 Try
-                    System.Diagnostics.Process.Start(iSeite)
+                    System.Diagnostics.Process.Start("explorer.exe", """" & iSeite & """")
                 Catch
                 End Try
             Else
