@@ -773,6 +773,7 @@ L0:
         If EingabeES.Trim = Nothing Then
             Me.DialogResult() = System.Windows.Forms.DialogResult.OK
             LstNw.Visible = True
+            LstNw.Focus()
             Exit Sub
 
         End If
