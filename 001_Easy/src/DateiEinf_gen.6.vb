@@ -105,7 +105,7 @@ Partial Public Class DateiEinfügen
         Dim Ziel As String = OrdnerPfad()
         EinfügenNach(Ziel)
         If Tv.Visible Then
-            RichtigerOrdner = Ziel.Substring(Ziel.LastIndexOf("\") + 1)
+            RichtigerOrdner = Ziel.Substring(Ziel.LastIndexOfAny("\/") + 1)
             ZeigAktuellenOrdner(Pfad)
         End If
     End Sub
@@ -199,7 +199,7 @@ Partial Public Class DateiEinfügen
 
     Private Sub OrdnerUmbenennenSub()
         Dim Ordner As String = OrdnerPfad()
-        Dim AlterName As String = Ordner.Substring(Ordner.LastIndexOf("\") + 1)
+        Dim AlterName As String = Ordner.Substring(Ordner.LastIndexOfAny("\/") + 1)
         EingabeES = "        Ordnername: " & AlterName
         WortEingabe.ShowDialog()
         EingabeES = EingabeES.Trim
@@ -251,7 +251,7 @@ Partial Public Class DateiEinfügen
         End If
         ZipPasswort = ""
         Dim n As String = Dateiliste(0).TrimEnd("\"c)
-        EingabeES = "  Archivname (pw:)? " & n.Substring(n.LastIndexOf("\") + 1)
+        EingabeES = "  Archivname (pw:)? " & n.Substring(n.LastIndexOfAny("\/") + 1)
         WortEingabe.ShowDialog()
         EingabeES = EingabeES.Trim
         If EingabeES = "" Or WortEingabe.DialogResult = DialogResult.Cancel Then Exit Sub

@@ -278,7 +278,7 @@ enr:
                                 Else
                                     ' Anhang keeps its leading backslash, so AktPfad is joined
                                     ' directly without a separator.
-                                    Dim Anhang As String = dat.Substring(dat.LastIndexOf("\"))
+                                    Dim Anhang As String = dat.Substring(dat.LastIndexOfAny("\/"))
                                     If Ausgeschnitten = False Then
                                         My.Computer.FileSystem.CopyDirectory(dat, AktPfad & Anhang, True)
                                     Else
