@@ -229,6 +229,7 @@ L1:
           ' appear, it is read again as UTF-7.
           Dim s As String = File.ReadAllText(EDatei, System.Text.Encoding.GetEncoding(1252))
           If s.Contains("�") Then s = My.Computer.FileSystem.ReadAllText(EDatei, System.Text.Encoding.UTF7)
+          GeheNichtÜberRtfGotfokus = True
           rtf.Text = rtf.Text.Insert(RtfB, s)
           Geändert = True
           Xk()
