@@ -228,7 +228,7 @@ FormatierenEnde:
         Prompt = ""
         Try
             ' A path without a backslash makes Remove throw, and the Catch reports it.
-            zOrdner = zOrdner.Remove(zOrdner.LastIndexOf("\"))
+            zOrdner = zOrdner.Remove(zOrdner.LastIndexOfAny("\/"))
             With My.Computer.FileSystem
                 If Not .DirectoryExists(zOrdner) Then
                     .CreateDirectory(zOrdner)
