@@ -300,8 +300,10 @@ Raus:
         End If
         If Jaws = False Then
             ' Down and Up bring the caret back to its column on Windows, not under Mono: the caret
-            ' is put back where Find put it, with nothing selected, as Down and Up leave it.
-            Dim t = TryCast(ActiveForm?.ActiveControl, TextBoxBase), a = t?.SelectionStart
+            ' is put back where Find put it, with nothing selected, as Down and Up leave it, on the
+            ' line of the found text (past a line break it begins with, "\n# " of a heading). Mono
+            ' has no ActiveForm for a dialog shown a second time.
+            Dim t = TryCast(If(ActiveForm, Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.ContainsFocus))?.ActiveControl, TextBoxBase), a = t?.SelectionStart + t?.SelectedText.Length - t?.SelectedText.TrimStart(vbLf).Length
             SendKeys.SendWait("{DOWN}{UP}")
             t?.Select(a, 0)
         End If
