@@ -1732,6 +1732,7 @@ ho:
                     Form1.ÖffneDatei(Prompt)
                 End If
             Case Keys.Delete Or Keys.Shift Or Keys.Control
+                e.SuppressKeyPress = True
                 DokumentLöschen()
             Case Keys.M Or Keys.Shift Or Keys.Control
                 e.SuppressKeyPress = True
@@ -1804,7 +1805,9 @@ ho:
             Case Keys.L Or Keys.Control
                 WechselInDieTabelle()
             Case Keys.M Or Keys.Control
-                AlsMailversenden()
+                e.SuppressKeyPress = True
+                ' After the key's WM_CHAR: the loop of sna or mld would put Ctrl+M's line break into the text.
+                BeginInvoke(New MethodInvoker(AddressOf AlsMailversenden))
             Case Keys.M Or Keys.Shift Or Keys.Control Or Keys.Alt
                 e.SuppressKeyPress = True
                 DokumentAlsAnlageInMail = True
