@@ -122,7 +122,7 @@ Public Class Dokumente
     End Sub
 
     Private Sub AlsMailversenden()
-        If dMName.ToLower = PpDokumente.ToLower & "gesendetemails.esd" Then
+        If dMName.ToLower.Replace("/", "\") = PpDokumente.ToLower.Replace("/", "\") & "gesendetemails.esd" Then
             DokumentAlsAnlageInMail = False
             Prompt = "In der Dokumentmappe ""Gesendete Mails"" steht diese Funktion nicht zur Verfügung!"
             mld.ShowDialog()
