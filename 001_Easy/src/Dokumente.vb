@@ -397,7 +397,8 @@ ho:
         If Wahl = DateiGruppeEinfügen Then
             Dim AnzTXt As Integer
             Dim datteils As String
-            FolderDialog.SelectedPath = ""
+            ' A new dialog each time: Mono's keeps the node chosen last, which the rebuilt tree no longer holds, so no key moves in it.
+            FolderDialog = New FolderBrowserDialog With {.RootFolder = Environment.SpecialFolder.MyComputer, .ShowNewFolderButton = False}
             FolderDialog.ShowDialog()
             Dim istOK As Boolean = True
             If FolderDialog.SelectedPath = "" Then Exit Sub
