@@ -27,6 +27,11 @@ Public Class SpeicherInEinerDM
         End Select
     End Sub
 
+    Private Sub LsvDm_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles LsvDm.PreviewKeyDown
+        ' Mono's ListView goes on from the first entry; with none selected Down selects the first, as on Windows.
+        If e.KeyData = Keys.Down AndAlso LsvDm.SelectedIndices.Count = 0 AndAlso LsvDm.Items.Count > 0 Then e.IsInputKey = True : LsvDm.Items(0).Selected = True
+    End Sub
+
     Private Sub LsvDm_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LsvDm.SelectedIndexChanged
         Dim xlsv As ListView = CType(sender, ListView)
         If xlsv.SelectedIndices.Count > 0 Then
@@ -40,7 +45,8 @@ Public Class SpeicherInEinerDM
         LsvDm.Items.Clear()
         With My.Computer.FileSystem
             ' alle dms laden
-            For Each SFileDM As String In .GetFiles(PpDokumente, FileIO.SearchOption.SearchTopLevelOnly, "*.esd")
+            ' In name order, as Windows lists them; Linux gives the order of the folder entries.
+            For Each SFileDM As String In .GetFiles(PpDokumente, FileIO.SearchOption.SearchTopLevelOnly, "*.esd").OrderBy(Function(d) d)
                 ' die Datei selbst nicht anzeigen
                 If SFileDM.ToLower.Replace("/", "\") <> dMName.ToLower.Replace("/", "\") Then
                     ' Keep this separator format, since CmdOK_Click cuts the name at it.
