@@ -151,7 +151,22 @@ EINLESEN:
         If NachPdfScannen Then WievieleBlätter += 1
         If JaNein.DialogResult = DialogResult.Yes Then
             WarteBisAktiv(Me)
-            If NachPdfScannen = False Then SendKeys.Send("fn") Else SendKeys.Send("q")
+            ' Mono sends keys to the window focused when they are sent, so the question that "f" asks
+            ' dropped the "n" sent with it to the main window: the "n" follows once the question is
+            ' active and has its German buttons ("&Nein").
+            If NachPdfScannen = False Then
+                SendKeys.Send("f")
+                Dim t As New Windows.Forms.Timer With {.Interval = 100}, bis As Date = Now.AddSeconds(2)
+                AddHandler t.Tick, Sub()
+                                       If (ActiveForm Is Nothing Or ActiveForm Is Me) And Now < bis Then Exit Sub
+                                       t.Dispose()
+                                       MenüsAnschließen(Nothing, Nothing)
+                                       SendKeys.Send("n")
+                                   End Sub
+                t.Start()
+            Else
+                SendKeys.Send("q")
+            End If
         ElseIf NachPdfScannen Then
             ' PdfDateikette begins with a space, so each name is a separate argument. Ghostscript
             ' merges the files in scan order.
