@@ -25,7 +25,7 @@ Public Class internet
                 Web.Navigate(EingabeES)
             Case "Quickstartverknüpfung erstellen   Strg+Umschalt+Q"
                 IgnorEnter = True
-                EingabeES = Web.Url.ToString
+                EingabeES = If(Web.Url?.ToString, iSeite)
                 QDialog.ShowDialog()
             Case CmSpeichern
                 SichereWebSeite()
@@ -118,7 +118,8 @@ Public Class internet
                 quickies.ShowDialog()
             Case Keys.Control Or Keys.Shift Or Keys.Q
                 IgnorEnter = True
-                EingabeES = Web.Url.ToString
+                ' Mono's WebBrowser has no engine and no Url (Nothing ended the program): the page it was sent to.
+                EingabeES = If(Web.Url?.ToString, iSeite)
                 QDialog.ShowDialog()
             Case Keys.Control Or Keys.S
                 SichereWebSeite()
