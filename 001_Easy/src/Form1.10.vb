@@ -340,7 +340,7 @@ InternetÖffnen:
         iSeite = "https://homepage.example"
         If NimmInstallBrowserI = 1 And Not MitEasysInsNetz Then
             Try
-                System.Diagnostics.Process.Start(iSeite)
+                System.Diagnostics.Process.Start("explorer.exe", """" & iSeite & """")
             Catch
             End Try
         Else
