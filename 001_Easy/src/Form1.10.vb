@@ -432,7 +432,8 @@ ScanPrüfen:
         Me.Focus()
         ' The image is saved as PpTif and then disposed, so MyImage cannot be used after this
         ' point.
-        MyImage.Save(PpTif)
+        ' Mono's GDI+ takes the path as it is, not mapped by MONO_IOMAP: "\" made a file named "...\scan.tif".
+        MyImage.Save(PpTif.Replace("\", IO.Path.DirectorySeparatorChar))
         MyImage.Dispose()
 ScannerAufruf:
         If scannerZugriffI = 1 Then
