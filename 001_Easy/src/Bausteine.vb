@@ -284,11 +284,6 @@ Public Class Bausteine
     End Select
   End Sub 'LsvTbs_KeyDown
 
-  Private Sub LsvTbs_PreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles LsvTbs.PreviewKeyDown
-    ' Mono's ListView goes on from the first snippet; with none selected Down selects the first, as on Windows.
-    If e.KeyData = Keys.Down AndAlso LsvTbs.SelectedIndices.Count = 0 AndAlso LsvTbs.Items.Count > 0 Then e.IsInputKey = True : LsvTbs.Items(0).Selected = True
-  End Sub
-
   Private Sub lsv_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles lsv.KeyDown
     Select Case e.KeyData
       Case Keys.Space, Keys.Enter, Keys.Tab

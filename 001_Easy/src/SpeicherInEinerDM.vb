@@ -27,11 +27,6 @@ Public Class SpeicherInEinerDM
         End Select
     End Sub
 
-    Private Sub LsvDm_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles LsvDm.PreviewKeyDown
-        ' Mono's ListView goes on from the first entry; with none selected Down selects the first, as on Windows.
-        If e.KeyData = Keys.Down AndAlso LsvDm.SelectedIndices.Count = 0 AndAlso LsvDm.Items.Count > 0 Then e.IsInputKey = True : LsvDm.Items(0).Selected = True
-    End Sub
-
     Private Sub LsvDm_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LsvDm.SelectedIndexChanged
         Dim xlsv As ListView = CType(sender, ListView)
         If xlsv.SelectedIndices.Count > 0 Then

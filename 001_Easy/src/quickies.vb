@@ -37,10 +37,6 @@ Public Class quickies
                 Process.Start(LautstärkeProgramm)
         End Select
     End Sub
-    Private Sub lsv_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles lsv.PreviewKeyDown
-        ' Mono's ListView goes on from the first entry; with none selected Down selects the first, as on Windows.
-        If e.KeyData = Keys.Down AndAlso lsv.SelectedIndices.Count = 0 AndAlso lsv.Items.Count > 0 Then e.IsInputKey = True : lsv.Items(0).Selected = True
-    End Sub
     Private Sub Laden()
         ' Stays -1 until an entry is selected.
         LBoxIndex = -1
