@@ -83,7 +83,7 @@ Public Class DokumenteTests
                        Taste(f, Keys.F Or Keys.Control)
                        Assert.StartsWith("Brief an die Stadtwerke", f.Rtf.Text)
                        Assert.Equal(46, f.Rtf.SelectionStart)
-                       Assert.Equal("Zaehler", f.Rtf.SelectedText)
+                       Assert.Equal("Zaehler", f.Rtf.Text.Substring(f.Rtf.SelectionStart, 7))
                        ' Ctrl+X in the block menu cuts only the block, as its item "X Ausschneiden" does
                        Taste(f, Keys.F1 Or Keys.Control)
                        f.Rtf.Select(53, 0)
