@@ -164,8 +164,8 @@ Partial Public Class Form1
         Dim STunde As Integer = Hour(TimeOfDay)
         Dim StundeMitNull As String = ""
         If STunde < 10 Then StundeMitNull = "0"
-        If StundeMitNull.ToString & STunde.ToString & ":" & aktuelleMinute.ToString = SonnenAufGangsZeit Then Snd("saa.wav")
-        If StundeMitNull.ToString & STunde.ToString & ":" & aktuelleMinute.ToString = SonnenUnterGangsZeit Then Snd("sua.wav")
+        If StundeMitNull.ToString & STunde.ToString & ":" & aktuelleMinute.ToString("00") = SonnenAufGangsZeit Then Snd("saa.wav")
+        If StundeMitNull.ToString & STunde.ToString & ":" & aktuelleMinute.ToString("00") = SonnenUnterGangsZeit Then Snd("sua.wav")
         If aktuelleMinute = 30 Then
             If HalbStundeI = 0 Then
                 If AnsageHalbI = 1 Then Snd(StundeMitNull & STunde.ToString & aktuelleMinute.ToString & ".wav")
