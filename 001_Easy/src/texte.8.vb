@@ -189,9 +189,7 @@ SchonWied:
                     If RskAktiv = 1 Or SilbTrennI = 1 Then
                         WortII = WortII + 1
                     End If
-                    UndoCount -= 1
                     rtf.Text = rtf.Text.Remove(AtBI + EinsDazu, 1)
-                    UndoCount -= 1
                     rtf.Text = rtf.Text.Insert(AtBI + EinsDazu, Prompt)
                     rtf.SelectionStart = WortII
                 End If

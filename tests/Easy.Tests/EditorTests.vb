@@ -232,6 +232,10 @@ Public Class EditorTests
                    Ui.Antwort = DialogResult.Cancel
                    tippe("Quaxelino")
                    Assert.EndsWith("Quaxel Quaxelino ", t.rtf.Text)
+                   ' Sentences in a row: each capital at a sentence start keeps the undo count in range
+                   Ui.Antwort = DialogResult.No
+                   For Each w In "Ab. cd. ef. gh. ij. kl. mn. op. qr. st. uv. wx.".Split : tippe(w) : Next
+                   Assert.EndsWith("Uv. Wx. ", t.rtf.Text)
                    t.rtf.Text = "Maedchen" & vbLf & "aergern"
                    Taste(t, Keys.Control Or Keys.Alt Or Keys.U)
                    Assert.Equal("Mädchen" & vbLf & "ärgern", t.rtf.Text)
