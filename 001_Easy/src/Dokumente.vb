@@ -2123,9 +2123,6 @@ nachÜ:
             Case Keys.V Or Keys.Control
                 BereinigeTextInZWA()
                 Xk()
-            ' Mono's form takes Alt+arrow as an arrow key and moves the focus on; Windows leaves it to KeyDown.
-            Case Keys.Left Or Keys.Alt, Keys.Right Or Keys.Alt
-                e.IsInputKey = True
         End Select
     End Sub
     Private Sub Rtf_SelectionChanged(sender As Object, e As EventArgs) Handles Rtf.SelectionChanged

@@ -489,11 +489,6 @@ Partial Public Class db
 
     End Sub
 
-    Private Sub RDS_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles RDS.PreviewKeyDown
-        ' Mono's form takes Alt+arrow as an arrow key and moves the focus on; Windows leaves it to KeyDown.
-        If e.KeyData = (Keys.Left Or Keys.Alt) Or e.KeyData = (Keys.Right Or Keys.Alt) Then e.IsInputKey = True
-    End Sub
-
     Private Sub RDS_KeyPress(sender As Object, e As KeyPressEventArgs) Handles RDS.KeyPress
         TxtStatus.Text = ""
         TxtStatus.Visible = False
