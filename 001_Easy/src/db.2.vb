@@ -373,6 +373,7 @@ Partial Public Class db
         If MarkeEins = BisI Then
             RDS.Text = RDS.Text.Remove(ImFeldStart, ImFeldLänge)
             RDS.SelectionStart = ImFeldStart
+            RDS.SelectionLength = 0
         Else
             AlleFeldinhalteLöschen = True
             LöschAnfang = MarkeEins

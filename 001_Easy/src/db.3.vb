@@ -438,6 +438,7 @@ Partial Public Class db
                 If MarkeEins = BisI Then
                     RDS.Text = RDS.Text.Remove(ImFeldStart, ImFeldLänge)
                     RDS.SelectionStart = ImFeldStart
+                    RDS.SelectionLength = 0
                 Else
                     ' Across fields the text is not edited directly. ZeigDs is called with the
                     ' delete flags and range LöschAnfang..LöschEnde set.

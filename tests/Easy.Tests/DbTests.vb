@@ -107,6 +107,15 @@ Public Class DbTests
                    Ui.Eingabe = "xyzqq"
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Equal(0, Wert(f, "Abfeld"))
+                   ' A block deleted inside a field leaves nothing selected: the next key goes in at the caret.
+                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                   f.RDS.Select(20, 0)
+                   Taste(f, Keys.Control Or Keys.F1)
+                   f.RDS.Select(23, 0)
+                   Taste(f, Keys.Control Or Keys.F2)
+                   Rufe(f, "CmBlock_ItemClicked", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Y Löschen   Entf.")))
+                   Assert.Equal(0, f.RDS.SelectionLength)
+                   Assert.StartsWith("terfrau", f.RDS.Text.Substring(20))
                    Zu(f)
                    Assert.Contains("Mustermann", Datei())
                End Sub)
