@@ -344,9 +344,9 @@ Partial Module Module1
             If SuffixI = 2 Then If Not TxtName.ToLower.EndsWith(".txt") Then TxtName = TxtName & ".txt"
             If SuffixI = 3 Then If Not TxtName.ToLower.EndsWith(".md") Then TxtName = TxtName & ".md"
         End If
-        ' Names without a drive or root and not starting with C2 are placed under ppEditor, and on
-        ' Windows the whole path is then lowercased.
-        If Not TxtName.Contains(":\") And Not TxtName.StartsWith(C2) And Not TxtName.StartsWith("/") Then TxtName = ppEditor & TxtName
+        ' Names without a drive or root and not starting with C (a C2 share, or the root that stands
+        ' for the drive "/" on Linux) are placed under ppEditor, and on Windows the whole path is then lowercased.
+        If Not TxtName.Contains(":\") And Not TxtName.StartsWith(C) And Not TxtName.StartsWith("/") Then TxtName = ppEditor & TxtName
         If IO.Path.DirectorySeparatorChar = C Then TxtName = TxtName.ToLower
     End Sub
 

@@ -77,6 +77,12 @@ Public Class EditorTests
                    Taste(t, Keys.Escape)
                    Assert.False(t.Visible)
                    Assert.EndsWith("Zweite Zeile geändert", Datei("j13neu.txt"))
+                   ' Opened from the file manager's drive "/", the path begins with the root "\": saved where it is.
+                   F.Form1.ÖffneDatei((Module1.ppEditor & "j13.txt").Replace("/", "\"))
+                   Ui.Warte(800)
+                   F.texte.rtf.Text &= " Wurzel"
+                   Taste(F.texte, Keys.Control Or Keys.S)
+                   Assert.EndsWith("Zweite Zeile Wurzel", Datei("j13.txt"))
                    Schließe()
                End Sub)
     End Sub
