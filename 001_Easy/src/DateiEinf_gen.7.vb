@@ -81,7 +81,7 @@
     Private TvSuche As String = "", TvSucheBis As Date
     Private Sub Tv_KeyDown2(sender As Object, e As KeyEventArgs) Handles Tv.KeyDown
         Dim z = Zeichen(e.KeyCode)
-        If e.Modifiers <> Keys.None Or Tv.Nodes.Count = 0 Or z.Trim = "" OrElse Char.IsControl(z(0)) Then Exit Sub
+        If (e.Modifiers And Not Keys.Shift) <> Keys.None Or Tv.Nodes.Count = 0 Or z.Trim = "" OrElse Char.IsControl(z(0)) Then Exit Sub
         If Now > TvSucheBis Then TvSuche = ""
         TvSuche &= z : TvSucheBis = Now.AddSeconds(1)
         Dim n As TreeNode = Tv.Nodes(0)

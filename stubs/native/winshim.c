@@ -104,11 +104,17 @@ static long wavinfo(const char *f, const char *what)
     FILE *fp = fopen(f, "rb");
     if (!fp) return 0;
     size_t n = fread(h, 1, 44, fp);
-    fclose(fp);
-    if (n < 44 || memcmp(h, "RIFF", 4) || memcmp(h + 8, "WAVE", 4)) return 0;
+    if (n < 44 || memcmp(h, "RIFF", 4) || memcmp(h + 8, "WAVE", 4)) { fclose(fp); return 0; }
     long ch = h[22] | h[23] << 8, bps = h[34] | h[35] << 8;
     long bytes = h[28] | h[29] << 8 | h[30] << 16 | (long)h[31] << 24;
-    long data = h[40] | h[41] << 8 | h[42] << 16 | (long)h[43] << 24;
+    /* the "data" chunk need not follow "fmt " at once: ffmpeg writes a LIST chunk between */
+    long data = 0, at = 12, k;
+    while (!fseek(fp, at, SEEK_SET) && fread(h, 1, 8, fp) == 8) {
+        k = h[4] | h[5] << 8 | h[6] << 16 | (long)h[7] << 24;
+        if (!memcmp(h, "data", 4)) { data = k; break; }
+        at += 8 + k + (k & 1);
+    }
+    fclose(fp);
     if (!strcmp(what, "channels")) return ch;
     if (!strcmp(what, "bitspersample")) return bps;
     if (!strcmp(what, "bytespersec")) return bytes;
