@@ -5,6 +5,7 @@ Namespace My
             Me.MainForm = Global.Easy.Form1
             AddHandler System.Windows.Forms.Application.Idle, AddressOf MenüsAnschließen
             AppsTaste()
+            System.Windows.Forms.Application.AddMessageFilter(New UnterdrücktesZeichen)
         End Sub
     End Class
 End Namespace
