@@ -356,7 +356,7 @@ Public Class Bausteine
 
   Private Sub rtf_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles rtf.KeyDown
     Select Case e.KeyData
-      Case Keys.Alt Or Keys.Oemplus
+      Case Keys.Alt Or Keys.Oemplus, Keys.Alt Or Keys.OemCloseBrackets
         e.SuppressKeyPress = True
         ZeigDSB()
       Case Keys.Control Or Keys.F11  'Befehl ins Testprotokoll aufnehmen

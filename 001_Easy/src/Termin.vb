@@ -823,10 +823,10 @@ Public Class Termin
             Case Keys.H + Keys.Shift + Keys.Control
                 e.SuppressKeyPress = True
                 Gießkanne(Handbuch)
-            Case Keys.O, Keys.Oemplus
+            Case Keys.O, Keys.Oemplus, Keys.OemCloseBrackets
                 MÜbersicht = False
                 PlusSieben()
-            Case Keys.OemMinus
+            Case Keys.OemMinus, Keys.OemQuestion
                 MÜbersicht = False
                 MinusSieben = True
                 PlusSieben()

@@ -469,7 +469,7 @@ strgShiftF4:
                     mld.ShowDialog()
                 End If
 
-            Case Keys.Shift Or Keys.Control Or Keys.OemMinus
+            Case Keys.Shift Or Keys.Control Or Keys.OemMinus, Keys.Shift Or Keys.Control Or Keys.OemQuestion
                 e.SuppressKeyPress = True
                 If IchBins Then
                     MsgBox("Doppeleinträge werden gelöscht und RSK.exe neu gespeichert!")
@@ -502,7 +502,7 @@ Pruefe:             For Each Zeile In RCheck
                     mld.ShowDialog()
                 End If
 
-            Case Keys.Alt Or Keys.Oemplus
+            Case Keys.Alt Or Keys.Oemplus, Keys.Alt Or Keys.OemCloseBrackets
                 e.SuppressKeyPress = True
                 If NaviMdAktiv Then Exit Sub
                 ZeigDSB()

@@ -276,9 +276,9 @@ Public Class video
                 ButReview.PerformClick()
             Case Keys.V
                 ButCue.PerformClick()
-            Case Keys.OemMinus
+            Case Keys.OemMinus, Keys.OemQuestion
                 Leiser()
-            Case Keys.Oemplus
+            Case Keys.Oemplus, Keys.OemCloseBrackets
                 Lauter()
             Case Keys.S, Keys.Escape
                 e.SuppressKeyPress = True 'Suppress damit man keinen Ton im Sonst Fall hat (der kommt weil ja hier auch nochmal ESCAPE der MPLayerproperties übergeben wird)
