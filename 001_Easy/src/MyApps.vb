@@ -179,6 +179,8 @@ Public Class MyApps
 
     Private Sub MyApps_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         KommtVonRskZurück = False
+        ' Only the action chosen now hands a value back (an insert chosen from the start menu is not kept).
+        GibMyAppsVarAus = False
         ' The tree is filled only once, so loading again does not duplicate the entries.
         If Tv.Nodes.Count = 0 Then
             Tv.Update()
