@@ -303,7 +303,7 @@ SchonWied:
             GibtEsDenOrdner(TxtName)
             If Prompt <> "" Then Exit Sub
 
-            GeladeneDatei = TxtName
+            GeladeneDatei = TxtName.ToLower
 
 
             Dim RtfText As String = rtf.Text
