@@ -6,6 +6,7 @@ Namespace My
             AddHandler System.Windows.Forms.Application.Idle, AddressOf MenüsAnschließen
             AppsTaste()
             System.Windows.Forms.Application.AddMessageFilter(New UnterdrücktesZeichen)
+            System.Windows.Forms.Application.AddMessageFilter(New FremdeLeertaste)
         End Sub
     End Class
 End Namespace
