@@ -82,7 +82,7 @@ Wieder:
             Case FUmbenennen
                 Dim UmbennenKontaktDB As Boolean
                 If KontaktDBAktiv Then
-                    If (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag").ToLower.Contains(" " & fName(Abfeld + Linie + 1).ToString.ToLower & " ") Then
+                    If (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag ").ToLower.Contains(" " & fName(Abfeld + Linie + 1).ToString.ToLower & " ") Then
                         UmbennenKontaktDB = True
                     End If
                 End If
@@ -95,7 +95,7 @@ Wieder:
                 If UmbennenKontaktDB Then
                     ' A renamed contact field must keep one of the contact DB names. The spaces
                     ' around the name allow only whole entries to match.
-                    If Not (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag").ToLower.Contains(" " & EingabeES.Trim.ToLower & " ") Then
+                    If Not (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & vbCrLf & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag ").ToLower.Contains(" " & EingabeES.Trim.ToLower & " ") Then
                         Prompt = "Dies ist ein Pflichtfeld der Kontakte-DB. Umbenennen ist nicht möglich!"
                         mld.ShowDialog()
                         Exit Sub

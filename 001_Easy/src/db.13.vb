@@ -457,7 +457,7 @@ etikettenRest:
             If KontaktDBAktiv And Not F4Gedrückt Then
                 ' A name matches only with spaces on both sides, so part of a standard field name
                 ' does not hide a field.
-                If (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & ChrW(13) & ChrW(10) & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag").Contains(" " & fName(i).ToString & " ") Then Continue For
+                If (" Anrede Vorname Zuname Telefon-Privat Telefon-Büro " & ChrW(13) & ChrW(10) & " Fax Mobil Mail Geburtstag Hochzeitstag Gedenktag ").Contains(" " & fName(i).ToString & " ") Then Continue For
             End If
 
             LstFNamen.Items.Add(fName(i) & RichText0)

@@ -144,7 +144,7 @@ Partial Public Class db
             ' again. A search without a hit goes back to the record, its fields and its page as
             ' they were before.
             Dim MerkR As Long = R, MerkFeld As Array = Feld, MerkAbfeld As Integer = Abfeld
-            If R < Total Then R += 1   ' für Äktschn1 Dsn von 12 auf 13 14-04-99
+            If R < Total Then R += 1 Else R = 1   ' für Äktschn1 Dsn von 12 auf 13 14-04-99
             TrefferFeld = -1
             TrefferFeldOffset = -1
 Endlose:
