@@ -1595,8 +1595,7 @@ ho:
                 HolFokuswort(Rtf.Text, Rtf.SelectionStart)
                 ÖffneDieDatei = FokusWort
                 If Rtf.SelectionLength > 0 Then ÖffneDieDatei = Rtf.SelectedText
-                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
-                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
+                öffnen.ShowDialog()
             Case Keys.OemPeriod Or Keys.Control
                 e.SuppressKeyPress = True
                 AktDMInBeliebDM()
@@ -1807,8 +1806,7 @@ ho:
                 WechselInDieTabelle()
             Case Keys.M Or Keys.Control
                 e.SuppressKeyPress = True
-                ' After the key's WM_CHAR: the loop of sna or mld would put Ctrl+M's line break into the text.
-                BeginInvoke(New MethodInvoker(AddressOf AlsMailversenden))
+                AlsMailversenden()
             Case Keys.M Or Keys.Shift Or Keys.Control Or Keys.Alt
                 e.SuppressKeyPress = True
                 DokumentAlsAnlageInMail = True

@@ -248,13 +248,10 @@ Partial Module Module1
                     If RskAktiv = 0 Then Exit Sub
                     xf()
                     SollWortInRsk = True
-                    Dim Loslassen As New LeertasteLoslassen
-                    Application.AddMessageFilter(Loslassen)
                     Dim ergebnis As DialogResult = MessageBox.Show("Das Wort " & RSPAnfang2 & " der RSP zufügen?", AbFrage,
                         MessageBoxButtons.YesNoCancel,
                         MessageBoxIcon.None,
                         MessageBoxDefaultButton.Button1)
-                    Application.RemoveMessageFilter(Loslassen)
                     If ergebnis = DialogResult.Yes Then
                         ' A newly added word is stored with class 9, so its typed spelling is kept
                         ' exactly from then on.

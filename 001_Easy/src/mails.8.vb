@@ -53,8 +53,7 @@ Partial Public Class mails
                 If RtfBody.SelectionLength > 0 Then
                     ÖffneDieDatei = RtfBody.SelectedText
                 End If
-                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
-                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
+                öffnen.ShowDialog()
             Case Keys.G Or Keys.Control
                 'Im Browser und in thunderbird suchen.
                 e.SuppressKeyPress = True

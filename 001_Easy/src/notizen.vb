@@ -459,8 +459,7 @@ w:
                 If rtf.SelectionLength > 0 Then
                     ÖffneDieDatei = rtf.SelectedText
                 End If
-                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
-                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
+                öffnen.ShowDialog()
 
             Case Keys.Control Or Keys.G
                 e.SuppressKeyPress = True

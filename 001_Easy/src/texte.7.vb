@@ -235,8 +235,7 @@ strgShiftF4:
                 HolFokuswort(rtf.Text, rtf.SelectionStart)
                 ÖffneDieDatei = FokusWort
                 If rtf.SelectionLength > 0 Then ÖffneDieDatei = rtf.SelectedText
-                ' Shown after the key's WM_CHAR: Mono types ö with Ctrl+Ö, which the dialog's loop would put in the text.
-                BeginInvoke(New MethodInvoker(Sub() öffnen.ShowDialog()))
+                öffnen.ShowDialog()
 
             Case Keys.Control Or Keys.G
                 e.SuppressKeyPress = True
