@@ -88,6 +88,7 @@ Public Class internet
         TxtName = TxtName.ToLower
         If Not TxtName.EndsWith(".htm") And
         Not TxtName.EndsWith(".html") Then TxtName &= ".html"
+        If Not TxtName.Contains("\") Then TxtName = PpI & TxtName
         Prompt = TxtName
         TauscheOrdnerKurzangaben()
         ' 6 is the Yes result of MsgBox, so a file that does not exist yet is written without
