@@ -215,7 +215,7 @@ Public Class CdPlayer
         End If
         cmdText = "status cdaudio position track " & titelWert
         lokalesActivehandle = mciSendString(cmdText, returnstring, 128, lokalesPosition)
-        titelWert = Val(returnstring) - 1
+        titelWert = Val(returnstring)
         If titelWert = 0 Then Exit Sub
         cmdText = "play cdaudio from " & titelWert
         lokalesActivehandle = mciSendString(cmdText, returnstring, 128, lokalesPosition)

@@ -348,7 +348,7 @@
                 DiaSchau = True
                 grafik.Close()
                 grafik.ShowDialog()
-                DiaSchau = False
+                DiaSchau = False : GDateienMax = 0
             Case DateiListeSpeichernC
                 DateiListeSpeichern()
             Case OCRC

@@ -154,7 +154,9 @@ Public Class grafik
                 Module1.Prompt = "## Bilder"
                 If Module1.DiaSchau Then Module1.Prompt = "## Diaschau"
 
-                mld.ShowDialog()
+                ' Shown once the key has gone by: Mono's focused button took the Space release, read
+                ' after the help had closed, as a click and closed this window.
+                BeginInvoke(New MethodInvoker(Sub() mld.ShowDialog()))
         End Select
     End Sub
 
