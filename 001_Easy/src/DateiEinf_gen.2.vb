@@ -485,10 +485,12 @@ Partial Public Class DateiEinfügen
                         x.Close()
                     End Using
                     dBName = PpDaten & EingabeES
+                    ' Closed before the database is shown: Mono ignores Close on a form that a
+                    ' dialog disables, so db_FormClosed could not show the database folder anew.
+                    Close()
                     ' Closing first makes ShowDialog open the db form again with the new dBName.
                     My.Forms.db.Close()
                     My.Forms.db.ShowDialog()
-                    Close()
                 Catch
                     Prompt = "Das Schreiben auf den Datenträger ist leider nicht möglich!"
                     My.Forms.mld.ShowDialog()

@@ -120,7 +120,8 @@ Partial Public Class db
                 Next
                 LstSpalten.Visible = False
                 ' Two rows are appended. The second-last becomes the separator line after the
-                ' columns are aligned, and the last holds the data row.
+                ' columns are aligned, and the last holds the data row; unsorted, so they stay last.
+                LsvTab.Sorting = SortOrder.None
                 LsvTab.Items.Add(Chr(255))
                 LsvTab.Items.Add(Chr(255))
                 LsvTab.Items(LsvTab.Items.Count - 1).Text = ErgebnisS & "."
