@@ -5,7 +5,9 @@ Partial Public Class Form1
         CmExtras.Close()
         Select Case e.ClickedItem.Text
             Case "Einstellungsverwaltung"
-                My.Forms.einstellungen.ShowDialog()
+                ' A new window each time: Mono does not repaint the tree that the shown-again window
+                ' builds anew, so it stayed collapsed with nothing selected on screen.
+                My.Forms.einstellungen.ShowDialog() : My.Forms.einstellungen.Dispose()
             Case Mailkonten
                 My.Forms.KontenEinstellung.ShowDialog()
             Case CloudC
