@@ -7,6 +7,7 @@ Namespace My
             AppsTaste()
             System.Windows.Forms.Application.AddMessageFilter(New UnterdrücktesZeichen)
             System.Windows.Forms.Application.AddMessageFilter(New FremdeLeertaste)
+            System.Windows.Forms.Application.AddMessageFilter(New OrdnerbaumStern)
         End Sub
     End Class
 End Namespace
