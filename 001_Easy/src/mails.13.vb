@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Net.Mail
+Imports System.Text.RegularExpressions
 Imports OpenPop.Mime
 
 Partial Public Class mails
@@ -160,5 +161,21 @@ Partial Public Class mails
         For i = 0 To MaxAdr : m.To.Add(AdressenSchwung(i)) : Next
         For i = 0 To MaxAdrCc : m.CC.Add(AdressenSchwungCc(i)) : Next
         Return m
+    End Function
+End Class
+
+Partial Public Class mails
+    ''' <summary>The text of the HTML view: of the page's first element, or of the second when that has
+    ''' fewer than 10 characters. Mono's WebBrowser has no engine and no Document (nor Url, nor a print
+    ''' dialog): the text is then taken from the page file the view shows (mail.html), without its tags.</summary>
+    Private Function HtmlText() As String
+        If WebBrowser1.Document IsNot Nothing Then
+            HtmlText = WebBrowser1.Document.All.Item(0).InnerText
+            If HtmlText.Length < 10 And WebBrowser1.Document.All.Count > 0 Then HtmlText = WebBrowser1.Document.All.Item(1).InnerText
+            Exit Function
+        End If
+        Dim h = Regex.Replace(File.ReadAllText(Ppp & mHtml), "<(head|script|style)\b[\s\S]*?</\1\s*>", "", RegexOptions.IgnoreCase)
+        h = Regex.Replace(h, "<br\s*/?>|</(p|div|h\d|li|tr)\s*>", vbCrLf, RegexOptions.IgnoreCase)
+        Return Net.WebUtility.HtmlDecode(Regex.Replace(h, "<[^>]*>", "")).Trim
     End Function
 End Class

@@ -359,8 +359,7 @@ Doppelt:
         ' For HTML mail the text comes from the browser; if the first element yields fewer than 10
         ' characters, the second is used.
         If WebBrowser1.Visible Then
-            RtfBody.Text = WebBrowser1.Document.All.Item(0).InnerText
-            If RtfBody.Text.Length < 10 And WebBrowser1.Document.All.Count > 0 Then RtfBody.Text = WebBrowser1.Document.All.Item(1).InnerText
+            RtfBody.Text = HtmlText()
         End If
         Dim x As String = AktPfad.Remove(AktPfad.LastIndexOf("\"))
         If ThemenWahl = True Then x = x.Remove(x.LastIndexOf("\"))
@@ -379,8 +378,7 @@ Doppelt:
 
     Private Sub ArchiviereMailInEinerDm()
         If WebBrowser1.Visible Then
-            RtfBody.Text = WebBrowser1.Document.All.Item(0).InnerText
-            If RtfBody.Text.Length < 10 And WebBrowser1.Document.All.Count > 0 Then RtfBody.Text = WebBrowser1.Document.All.Item(1).InnerText
+            RtfBody.Text = HtmlText()
         End If
         GibtEsAnlagen()
         Rein = betreff : BetreffBereinigen()
@@ -428,7 +426,7 @@ Doppelt:
     Private Sub AusDruck()
         DruckES = vbCrLf & "Von:         " & Von & vbCrLf &
             "Gesendet am: " & SendeDatum & vbCrLf &
-            "An:          " & GesendetAn & "Betreff:     " & betreff & vbCrLf & vbCrLf & RtfBody.Text
+            "An:          " & GesendetAn & "Betreff:     " & betreff & vbCrLf & vbCrLf & If(WebBrowser1.Visible, HtmlText(), RtfBody.Text)
         TauscheEasysDruckbefehle()
         Form1.Druck()
     End Sub

@@ -120,7 +120,7 @@ Partial Public Class mails
 ' DoEvents lets the control show it before BeantworteMail runs.
 b:              If WebBrowser1.Visible Then
                     WebBrowser1.Visible = False
-                    RtfBody.Text = (WebBrowser1.Document.All(0).InnerText)
+                    RtfBody.Text = HtmlText()
                     RtfBody.ReadOnly = True
                     Application.DoEvents()
                 End If
@@ -131,7 +131,7 @@ b:              If WebBrowser1.Visible Then
             Case CmBodyGruppenAntwort
                 If WebBrowser1.Visible Then
                     WebBrowser1.Visible = False
-                    RtfBody.Text = (WebBrowser1.Document.All(0).InnerText)
+                    RtfBody.Text = HtmlText()
                     RtfBody.ReadOnly = True
                     Application.DoEvents()
                 End If
@@ -152,7 +152,7 @@ b:              If WebBrowser1.Visible Then
             Case LeseModusC
                 If WebBrowser1.Visible Then
                     WebBrowser1.Visible = False
-                    EingabeES = WebBrowser1.Document.All(0).InnerText
+                    EingabeES = HtmlText()
                 Else : EingabeES = RtfBody.Text
                 End If
 ' A single Replace pass is not enough. Four line breaks become two plus one, which is three again,

@@ -90,7 +90,7 @@ Partial Public Class mails
                         WebBrowser1.Visible = False
                         ' The plain text of the first document element replaces the HTML view.
                         ' DoEvents lets the controls update before BeantworteMail runs.
-                        RtfBody.Text = WebBrowser1.Document.All.Item(0).InnerText
+                        RtfBody.Text = HtmlText()
                         RtfBody.ReadOnly = True
                         Application.DoEvents()
                     End If
@@ -139,7 +139,7 @@ LabelRechenergebnis:
                 'Taschenrechnerergebnis einfügen.
                 If WebBrowser1.Visible Then
                     WebBrowser1.Visible = False
-                    RtfBody.Text = WebBrowser1.Document.All.Item(0).InnerText
+                    RtfBody.Text = HtmlText()
                     RtfBody.ReadOnly = True
                     Application.DoEvents()
                 End If

@@ -281,7 +281,7 @@ Partial Public Class mails
         'Previewkeydown
         Dim MText$ = RtfBody.Text
         If WebBrowser1.Visible Then
-            MText = WebBrowser1.Document.All(0).InnerText
+            MText = HtmlText()
         End If
         MText = "Von:         " & Von & vbCrLf &
                 "Gesendet am: " & SendeDatum & vbCrLf &
@@ -472,7 +472,7 @@ weiter:
                 If HtmlFensterIstAn Then
                     With WebBrowser1
 
-                        If .Url.ToString.ToLower = "file:///" & Ppp.Replace("\", "/").ToLower & mHtml Then
+                        If .Url Is Nothing OrElse .Url.ToString.ToLower = "file:///" & Ppp.Replace("\", "/").ToLower & mHtml Then
                             HtmlFensterIstAn = False
 
                             RtfBody.ReadOnly = True
@@ -500,7 +500,7 @@ weiter:
 
 
             Case Keys.Control Or Keys.P
-                WebBrowser1.ShowPrintDialog()
+                If WebBrowser1.Document Is Nothing Then AusDruck() Else WebBrowser1.ShowPrintDialog()
             Case Keys.Control Or Keys.W, Keys.Control Or Keys.B
                 CmBody.Show()
             Case Keys.Control Or Keys.Shift Or Keys.S
