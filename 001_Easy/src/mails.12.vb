@@ -67,7 +67,7 @@ Partial Public Class mails
                 Exit For
             End If
         Next
-        If Prompt <> "" Then Prompt &= "!" : mld.ShowDialog()
+        If Prompt <> "" Then Prompt &= "!" : mld.ShowDialog() : Exit Sub
 
         'Hier wird der Eingabetext als Ordnername auf dem Server übergeben und 
         'so der Ordner erstellt

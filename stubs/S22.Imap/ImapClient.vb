@@ -53,8 +53,20 @@ Namespace S22.Imap
             Return C.GetFolders(C.PersonalNamespaces(0)).Select(Function(f) f.FullName).OrderBy(Function(n) n, StringComparer.Ordinal).ToList
         End Function
 
+        ' As S22's CREATE: a name with the server's separator ("Archiv.2024") is a path, missing parents are made.
         Public Sub CreateMailbox(mailbox As String)
-            C.GetFolder(C.PersonalNamespaces(0)).Create(mailbox, True)
+            Dim sep = C.PersonalNamespaces(0).DirectorySeparator
+            Dim f = C.GetFolder(C.PersonalNamespaces(0))
+            Dim teile = mailbox.Split(sep)
+            For i = 0 To teile.Length - 1
+                If i < teile.Length - 1 Then
+                    Try
+                        f = C.GetFolder(String.Join(sep, teile, 0, i + 1)) : Continue For
+                    Catch ex As FolderNotFoundException
+                    End Try
+                End If
+                f = f.Create(teile(i), True)
+            Next
         End Sub
 
         Public Sub DeleteMailbox(mailbox As String)
