@@ -20,12 +20,13 @@ Partial Module Module1
     Public Sub FormatierSubModule1()
         NichtTrennbareWorte = ""
         ' A block reaching past the text end is cut to the end. Otherwise the block and the
-        ' character before it are removed, except when the block starts at position 0.
+        ' character before it are removed, except when the block starts at position 0; a line break
+        ' that ends the block stays, as the formatted block is put in before it.
         If BlockInhalt.Length + BlockAnfang > GanzerTextES.Length Then
             GanzerTextES = GanzerTextES.Remove(BlockAnfang)
         Else
             Dim je As Integer = 1
-            If BlockAnfang = 0 Then je = 0
+            If BlockAnfang = 0 Then je = 0 Else BlockInhalt = BlockInhalt.TrimEnd(ChrW(10))
             GanzerTextES = GanzerTextES.Remove(BlockAnfang - je, BlockInhalt.Length + je)
         End If
         ' Replace does not rescan its own output, so a run of spaces before an LF needs the loop.
@@ -48,7 +49,7 @@ Partial Module Module1
         GanzerTextES = GanzerTextES.Insert(BlockAnfang, DruckES.Trim + vbLf)
         ' This is a single pass, turning four LFs into two.
         GanzerTextES = GanzerTextES.Replace(vbLf + vbLf + vbLf + vbLf, vbLf + vbLf)
-        Do : GanzerTextES = GanzerTextES.Remove(GanzerTextES.LastIndexOf(vbLf)) : Loop Until Not GanzerTextES.EndsWith(vbLf)
+        Do While GanzerTextES.EndsWith(vbLf) : GanzerTextES = GanzerTextES.Remove(GanzerTextES.Length - 1) : Loop
         Application.DoEvents()
         If NichtTrennbareWorte <> "" Then
             Prompt = "Formatierungsprobleme, da folgende Worte nicht in der RSK enthalten sind:" + vbCrLf + NichtTrennbareWorte

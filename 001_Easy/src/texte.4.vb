@@ -313,6 +313,7 @@ L1:
           rtf.Text += tZ(i).ToString
         Next
         rtf.Visible = True
+        LblMoment.Visible = False
         rtf.Focus()
         Xk()
         Geändert = True
@@ -610,6 +611,7 @@ L4:
             rtf.Text += vbLf
           Next
           rtf.Visible = True
+          LblMoment.Visible = False
           rtf.Focus()
           Geändert = True
           Xk()

@@ -22,7 +22,7 @@ Partial Public Class texte
                 Clipboard.SetText(BlockInhalt)
                 ' After copying, the caret moves to the end of the block and the selection is
                 ' cleared.
-                rtf.SelectionStart = rtf.SelectionStart + rtf.SelectionLength
+                rtf.SelectionStart = rtf.SelectionStart + rtf.SelectedText.Length
                 rtf.SelectionLength = 0
             Case "Drucken   Strg+P"
                 DruckES = rtf.SelectedText

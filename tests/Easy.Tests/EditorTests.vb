@@ -188,6 +188,15 @@ Public Class EditorTests
                    Assert.Equal("Anfang neu", t.rtf.Text)
                    drücke(Keys.Y)
                    Assert.Equal("Anfang ", t.rtf.Text)
+                   ' Formatieren of whole lines (the block ends with the line break) keeps the lines around it
+                   t.rtf.Text = "Eins" & vbLf & "Zwei drei" & vbLf & "Vier"
+                   t.rtf.SelectionStart = 5
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 15
+                   Taste(t, Keys.Control Or Keys.F2)
+                   Ui.Eingabe = "40"
+                   Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Formatieren")
+                   Assert.Equal("Eins" & vbLf & "Zwei drei" & vbLf & "Vier", t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
