@@ -426,8 +426,10 @@ Partial Public Class mails
     Private Sub OrdnerAnsicht()
 
         LstAnlagen.Visible = False : LblAnlagen.Visible = False
-        Lsv.Visible = False : LsvMails.Visible = False : RtfBody.Visible = False
-        WebBrowser1.Visible = False
+        ' The mail shown beside the list goes first: hiding the focused list would otherwise hand the
+        ' focus on to it, and the HTML view's GotFocus marks an unread mail read.
+        WebBrowser1.Visible = False : RtfBody.Visible = False
+        Lsv.Visible = False : LsvMails.Visible = False
         ' x remembers the inbox position so it can be preselected.
         x = 0
         lsvOrdner.Clear()
