@@ -137,6 +137,11 @@ Public Class Termin
     End Sub
 
     Private Sub BearbeiteEwigeTermine()
+        If GelTerminAnzeige = True Then
+            Prompt = GehtNicht
+            mld.ShowDialog()
+            Exit Sub
+        End If
         'new
         EwigSuche = True
         ZeigTerminZumDatum("24.06.2079")

@@ -605,6 +605,7 @@ Weiter:
 
             Case Keys.Escape
                 IgnorSubAlleFelderSammeln = False
+                FeldSprung = False
                 LstFNamen.Items.Clear()
                 LstFNamen.Visible = False
                 ListenElementNichtZeigen()
