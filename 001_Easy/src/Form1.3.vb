@@ -245,7 +245,7 @@ Partial Public Class Form1
             Loop
         Next
         Prompt = "cloud"
-        File.WriteAllText(ppVMakros & "makro-" & Prompt & ".txt", macro)
+        File.WriteAllText(ppVMakros & "makro-" & Prompt & ".txt", macro, System.Text.Encoding.GetEncoding(1252))
         MakroEinlesenUndStarten()
 
     End Sub

@@ -177,7 +177,10 @@ Public Class Lesemodus
     Private Sub SichernUnter()
         ' 6 equals vbYes, so a file that doesn't exist yet is written without asking.
         Dim Mb As Integer = 6
+        ' texte.SichernUnter sets the editor's TxtName; the editor keeps its own file.
+        Dim EditorDatei As String = TxtName
         texte.SichernUnter()
+        If EingabeES = "" Then TxtName = EditorDatei : Exit Sub
         SuffixundOrdnerDran()
         If TxtName.ToLower.EndsWith(".rtf") Then TxtName = TxtName.Substring(0, TxtName.Length - 3) + "txt"
         BlockInhalt = rtf.Text
@@ -193,6 +196,7 @@ Public Class Lesemodus
             My.Computer.FileSystem.WriteAllText(TxtName, BlockInhalt, False, System.Text.Encoding.GetEncoding(1252))
             Xk()
         End If
+        TxtName = EditorDatei
     End Sub
 
     Private Sub TSpaltenAngleichenSub()

@@ -10,7 +10,7 @@ Public Class MakroausListeStarten
     Private Sub MakroausListeStarten_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Lst.Items.Clear() : LöscheLeereMakros()
         For Each File As String In My.Computer.FileSystem.GetFiles(ppVMakros, FileIO.SearchOption.SearchTopLevelOnly, "makro*.txt")
-            Prompt = My.Computer.FileSystem.ReadAllText(File)
+            Prompt = My.Computer.FileSystem.ReadAllText(File, System.Text.Encoding.GetEncoding(1252))
             Dim U As Integer
             If Prompt.StartsWith("'") Then
                 U = InStr(Prompt, ControlChars.Cr)

@@ -74,7 +74,7 @@ Partial Module Module1
     Public Sub MakroEinlesenUndStarten()
         Dim Datei As String
         Datei = ppVMakros & "makro-" & Prompt & ".txt"
-        MakroStr = My.Computer.FileSystem.ReadAllText(Datei)
+        MakroStr = My.Computer.FileSystem.ReadAllText(Datei, System.Text.Encoding.GetEncoding(1252))
         MakroStr = MakroStr.Replace(vbCr, "")
         MakroStr = MakroStr.Replace(vbLf, Chr(7))
         If Not MakroStr.EndsWith(Chr(7)) Then MakroStr += Chr(7)

@@ -1,7 +1,7 @@
 /* Stand-in for the Windows DLLs Easys calls through P/Invoke (kernel32, winmm, shell32).
    Mapped by the <dllmap> entries of 001_Easy/src/app.config (Easy.exe.config) under Mono.
    Exports: Beep, GetShortPathNameA, GetDriveTypeA, GetDiskFreeSpaceEx(A/W), mciSendStringA,
-   waveOutGetNumDevs, SHFormatDrive. MCI: open/status/play/stop/close/record/save, played with
+   waveOutGetNumDevs, SHFormatDrive. MCI: open/status/play/stop/close/record/pause/resume/save, played with
    ffplay and recorded with arecord where there is a sound card (/dev/snd); without one (ALSA's null
    device gives its frames at no pace, not silent) or without arecord, a silent WAV as long as the
    recording is saved.
@@ -26,7 +26,8 @@
 
 static char wavfile[64];
 static pid_t player, recorder;
-static struct timespec recstart;
+static struct timespec recstart, pausestart;
+static int recording, paused;
 
 static void unixpath(char *s) { for (; *s; s++) if (*s == '\\') *s = '/'; }
 
@@ -142,7 +143,7 @@ static pid_t run(char *const argv[])
 
 static void halt(pid_t *p)
 {
-    if (*p > 0) { kill(*p, SIGTERM); waitpid(*p, NULL, 0); }
+    if (*p > 0) { kill(*p, SIGTERM); kill(*p, SIGCONT); waitpid(*p, NULL, 0); }
     *p = 0;
 }
 
@@ -278,7 +279,23 @@ int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
         halt(&recorder);
         remove(wavfile);
         clock_gettime(CLOCK_MONOTONIC, &recstart);
+        recording = 1; paused = 0;
         if (access("/dev/snd", F_OK) == 0) recorder = run(a);
+        return 0;
+    }
+    if (!strcasecmp(c, "pause") && recording && !paused) {
+        clock_gettime(CLOCK_MONOTONIC, &pausestart);
+        paused = 1;
+        if (recorder > 0) kill(recorder, SIGSTOP);
+        return 0;
+    }
+    if (!strcasecmp(c, "resume") && recording && paused) {
+        struct timespec t;
+        clock_gettime(CLOCK_MONOTONIC, &t);
+        recstart.tv_sec += t.tv_sec - pausestart.tv_sec;   /* the paused time is not recorded */
+        recstart.tv_nsec += t.tv_nsec - pausestart.tv_nsec;
+        paused = 0;
+        if (recorder > 0) kill(recorder, SIGCONT);
         return 0;
     }
     if (!strcasecmp(c, "stop")) { halt(&player); halt(&recorder); return 0; }
@@ -296,10 +313,11 @@ int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
             fclose(out);
         } else {
             struct timespec t;
-            clock_gettime(CLOCK_MONOTONIC, &t);
+            if (paused) t = pausestart; else clock_gettime(CLOCK_MONOTONIC, &t);
             silentwav(f, ((t.tv_sec - recstart.tv_sec) * 1000 + (t.tv_nsec - recstart.tv_nsec) / 1000000) * 441 / 10 & ~1L);
         }
         if (in) { fclose(in); remove(wavfile); }
+        recording = paused = 0;
         return 0;
     }
     if (!strcasecmp(c, "close")) { halt(&player); halt(&recorder); *opened = 0; return 0; }
