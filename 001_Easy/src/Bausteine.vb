@@ -246,7 +246,7 @@ Public Class Bausteine
         Laden()
         If LsvTbsAdrIndex + 1 = LsvTbs.Items.Count Then LsvTbsAdrIndex -= 1
         If LsvTbsAdrIndex = LsvTbs.Items.Count Then LsvTbsAdrIndex = 0
-        LsvTbs.Items(0).Focused = True
+        If LsvTbs.Items.Count > 0 Then LsvTbs.Items(0).Focused = True
         LsvTbsAdrIndex = 0
         Xk()
       End If
@@ -487,6 +487,7 @@ Public Class Bausteine
   Private Sub ZeigDSB()
     ' The first character is skipped, the text is split on ChrW(7), and the last two pieces are
     ' never listed. Empty pieces are skipped as well.
+    lsv.Items.Clear()
     Dim Zeilen As Array = FeldNamenFürSerienBrief.ToString.Substring(1).Split(ChrW(7))
     For zähler = 0 To Zeilen.Length - 3
       If Zeilen(zähler).ToString <> "" Then lsv.Items.Add(Zeilen(zähler).ToString & " = Feldname")
