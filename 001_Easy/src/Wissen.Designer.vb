@@ -46,6 +46,7 @@ Partial Class Wissen
         'Rtf
         '
         Me.Rtf.AccessibleName = "Ergebnisse"
+        Me.Rtf.AcceptsTab = True
         Me.Rtf.AutoWordSelection = True
         Me.Rtf.BackColor = System.Drawing.SystemColors.ControlText
         Me.Rtf.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle

@@ -571,6 +571,7 @@ L0:
         End Select
         ' x lets Zurück and Ctrl+S reopen the input dialog for the same work.
         x = CInt(SdNr)
+        LstNw.Visible = False
         WBD = Ppp + Tmp + ".nsw"
         EingabeES = LabelEingabe
         WortEingabe.ShowDialog()
