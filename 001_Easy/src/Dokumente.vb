@@ -2263,8 +2263,9 @@ nachÜ:
             MLänge = SuchWort.Length
             Dim SicherR As Long = R
             ' The search starts two characters past the caret, so the hit under the caret is not
-            ' found again by F3. Later documents are searched from 0.
-            Dim OffsAlt As Integer = Rtf.SelectionStart + 2
+            ' found again by F3. Later documents are searched from 0. An unsaved edit can make the
+            ' text on screen longer than the stored one, whose end is then the start.
+            Dim OffsAlt As Integer = Math.Min(Rtf.SelectionStart + 2, dm(R).Length)
             Dim DzA As Long = 0
             Dim KlopfAuf As Boolean
 lerNochMal:
