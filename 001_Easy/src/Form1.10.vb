@@ -5,6 +5,16 @@ Imports System.Net
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    ' Up and Down wrap around the root nodes here, before the tree moves its selection: Mono's
+    ' TreeView moves the selection before it raises KeyDown, so Tv_KeyDown saw the new node.
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+        If tv.Focused AndAlso tv.SelectedNode IsNot Nothing Then
+            If keyData = Keys.Down AndAlso tv.SelectedNode.Index + 1 = tv.Nodes.Count Then tv.SelectedNode = tv.Nodes(0) : Return True
+            If keyData = Keys.Up AndAlso tv.SelectedNode.Index = 0 Then tv.SelectedNode = tv.Nodes.Find("x", True)(0) : Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub Tv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tv.KeyDown
         ' KeyData includes the modifiers, so each Case matches one exact combination: plain F8 and
         ' Shift+F8 are separate entries, and a plain letter case does not fire when Shift or
@@ -89,16 +99,6 @@ Partial Public Class Form1
                 My.Forms.quickies.ShowDialog()
             Case Keys.W Or Keys.Shift Or Keys.Control
                 My.Forms.Wissen.Show()
-            Case Keys.Down
-                ' On the last root node, selection wraps to the first root node.
-                If tv.SelectedNode.Index + 1 = tv.Nodes.Count Then tv.SelectedNode = tv.Nodes(0) : e.SuppressKeyPress = True
-            Case Keys.Up
-                If tv.SelectedNode.Index = 0 Then
-                    e.SuppressKeyPress = True
-                    ' The key is suppressed so the tree's own Up handling does not move the
-                    ' selection away from the node found by key "x".
-                    tv.SelectedNode = tv.Nodes.Find("x", True)(0)
-                End If
             Case Keys.H Or Keys.Shift Or Keys.Control
                 e.SuppressKeyPress = True
                 Gießkanne(Handbuch)

@@ -337,7 +337,7 @@ Weiter:
                     Case N8MakroC
                         Achtgedrückt = True : makros.Show()
                     Case NTbsC
-                        TBSAufrufAusStart = True : NTBSAnlegen = True : Bausteine.ShowDialog()
+                        TBSAufrufAusStart = True : NTBSAnlegen = True : Bausteine.ShowDialog() : tv.Focus()
                     Case NDBC
                         NDBAnlegen = True : DirektOrdner = PpDaten : DatenbankOrdner = "" : Explorer = False : JokerES = "*.daten" : DateiEinfügen.Show()
                     Case NDMC
@@ -359,7 +359,7 @@ Weiter:
                 End Select
             Case Keys.Escape : TBSAufrufAusStart = False : tv.Visible = True : tv.Focus()
             Case Keys.D8 : e.SuppressKeyPress = True : Achtgedrückt = True : makros.Show()
-            Case Keys.B : TBSAufrufAusStart = True : NTBSAnlegen = True : Bausteine.ShowDialog()
+            Case Keys.B : TBSAufrufAusStart = True : NTBSAnlegen = True : Bausteine.ShowDialog() : tv.Focus()
             Case Keys.D : NDBAnlegen = True : DirektOrdner = PpDaten : DatenbankOrdner = "" : Explorer = False
                 JokerES = "*.daten" : DateiEinfügen.Show()
             Case Keys.K : NDMAnlegen = True : DirektOrdner = PpDokumente : DokumentOrdner = "" : Explorer = False
