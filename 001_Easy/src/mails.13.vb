@@ -162,9 +162,7 @@ Partial Public Class mails
         For i = 0 To MaxAdrCc : m.CC.Add(AdressenSchwungCc(i)) : Next
         Return m
     End Function
-End Class
 
-Partial Public Class mails
     ''' <summary>The text of the HTML view: of the page's first element, or of the second when that has
     ''' fewer than 10 characters. Mono's WebBrowser has no engine and no Document (nor Url, nor a print
     ''' dialog): the text is then taken from the page file the view shows (mail.html), without its tags.</summary>
