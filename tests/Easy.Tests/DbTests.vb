@@ -110,6 +110,8 @@ Public Class DbTests
                    ' A block deleted inside a field leaves nothing selected: the next key goes in at the caret.
                    Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
                    f.RDS.Select(20, 0)
+                   ' The field under the caret (Linie) is taken at KeyUp of Up, as the user reaches the line.
+                   Rufe(f, "RDS_KeyUp", f.RDS, New KeyEventArgs(Keys.Up))
                    Taste(f, Keys.Control Or Keys.F1)
                    f.RDS.Select(23, 0)
                    Taste(f, Keys.Control Or Keys.F2)
