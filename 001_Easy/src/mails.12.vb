@@ -18,7 +18,7 @@ Partial Public Class mails
         LstKonten.Items.Clear()
         With My.Computer.FileSystem
             For Each File As String In .GetFiles(
-                  PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap")
+                  PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap").OrderBy(Function(d) d)
                 Me.LstKonten.Items.Add(.GetFileInfo(File).Name)
             Next
         End With
