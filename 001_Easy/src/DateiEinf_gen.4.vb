@@ -220,7 +220,8 @@ Partial Public Class DateiEinfügen
         Dim I0 As Integer = -1
         Tv.Update()
 
-        For Each JOrdner In FileIO.FileSystem.GetDirectories(AktOrd)
+        ' In name order, as Windows lists them; Linux keeps the folder's own order.
+        For Each JOrdner In FileIO.FileSystem.GetDirectories(AktOrd).OrderBy(Function(d) d)
             I0 = I0 + 1
             Tv.Nodes.Add(FileIO.FileSystem.GetDirectoryInfo(JOrdner).Name)
             ' With no folder requested, the first listed folder becomes the one to select.
