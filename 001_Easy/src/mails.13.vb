@@ -112,10 +112,10 @@ Partial Public Class mails
         If Not ImapAktiv Then OrdnerAnsicht()
     End Sub
 
-    ''' <summary>LstKonten: the POP3 accounts in GetFiles order. Lsv: "Vorname Zuname address" of each contact with a mail address.</summary>
+    ''' <summary>LstKonten: the POP3 accounts in name order. Lsv: "Vorname Zuname address" of each contact with a mail address.</summary>
     Private Sub LadeMailadressen()
         LstKonten.Items.Clear()
-        For Each k In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto")
+        For Each k In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
             LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(k).Name)
         Next
         LadeKontakte()

@@ -287,7 +287,7 @@ st:     Select Case e.ClickedItem.ToString
                 EinzelKonto = ""
                 lsvOrdner.Visible = False
                 LstKonten.Items.Clear()
-                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto")
+                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
                     LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(Konto).Name)
                 Next
                 NurEinKonto = True

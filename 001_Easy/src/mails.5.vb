@@ -283,7 +283,7 @@ Partial Public Class mails
                 e.SuppressKeyPress = True
                 LstKonten.Items.Clear()
                 With My.Computer.FileSystem
-                    For Each imap As String In .GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap")
+                    For Each imap As String In .GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap").OrderBy(Function(d) d)
                         LstKonten.Items.Add(.GetFileInfo(imap).Name)
                     Next
 
@@ -421,7 +421,7 @@ Partial Public Class mails
                     ' only while LstKonten lists the same files in the same order. Each LadeKonto
                     ' overwrites the loaded account data, and the loop stops at the account whose
                     ' address matches.
-                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto")
+                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
                         mein += 1 : LadeKonto(FND)
                         If mEigeneMailadresse.ToLower = Anempfänger.ToLower Then LstKonten.SelectedIndex = mein : Exit For
                     Next
