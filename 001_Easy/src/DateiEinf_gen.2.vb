@@ -318,6 +318,7 @@ Partial Public Class DateiEinfügen
         ' an item text must be made here as well.
         Select Case a
             Case Brennen
+                BrennerVon = Tv
                 Tv.Visible = False
                 Bereich = 2
                 LstBrenner.Visible = True
