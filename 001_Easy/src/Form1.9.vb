@@ -207,8 +207,10 @@ Restart:
             Dim posI = InStr(MakroStr, Chr(7))
             MsgBox(MakroStr.Substring(4, posI - 5))
             MakroStr = MakroStr.Substring(posI)
+            ' The next line goes out on the next tick: Mono gives the form the keyboard back only after
+            ' the message box has returned, Windows before.
             TimerMakro.Enabled = True
-            GoTo Restart
+            Exit Sub
         End If
         If MakroStr.StartsWith("{ABBRUCH}") Then
             MakroStr = ""

@@ -128,6 +128,8 @@ Public Class MakroTests
                    F.TimerMakro.Enabled = True
                    F.TimerMakro_Tick(Nothing, EventArgs.Empty)
                    Assert.Equal("Hallo", text)
+                   ' The line after the message goes out on the next tick.
+                   F.TimerMakro_Tick(Nothing, EventArgs.Empty)
                    Assert.Equal("", Module1.MakroStr)
                    Assert.False(F.TimerMakro.Enabled)
                End Sub)
