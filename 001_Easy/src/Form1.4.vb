@@ -154,7 +154,8 @@ Partial Public Class Form1
                         e.Graphics.DrawString(PrinterText, pFont, Brushes.Black, XPos, YPos)
                         ' XPos moves past the drawn text, so the next segment continues on the
                         ' same line.
-                        Dim XHüpf As Integer = e.Graphics.MeasureString(PrinterText, pFont).Width
+                        ' A space before a print code counts: Windows pads the measured width, Mono does not.
+                        Dim XHüpf As Integer = e.Graphics.MeasureString(PrinterText, pFont, New PointF(0, 0), New StringFormat(StringFormatFlags.MeasureTrailingSpaces)).Width
                         XPos += XHüpf
                         pHHight = Int(e.Graphics.MeasureString(PrinterText.Substring(0, 1), pFont).Height)
 
