@@ -556,6 +556,7 @@ ho:
             Dim UmWie As DialogResult = MessageBox.Show("Soll zwischen die Dokumente ein Trennzeichen eingefügt werden?", "Abfrage", MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button2)
             Dim DateiName As String = My.Computer.FileSystem.GetFileInfo(dMName).Name
             DateiName = ppEditor & DateiName & ".txt"
+            Dim SicherR As Integer = R, SicherOff As Long = Rtf.SelectionStart
             Using writer As New System.IO.StreamWriter(DateiName)
                 For i = 1 To Total
                     ' This strips the DSN and restores line breaks inside dm itself. DmLaden below
@@ -573,6 +574,8 @@ ho:
                 writer.Close()
             End Using
             DmLaden()
+            OffsetimDS = SicherOff
+            ZeigDs(SicherR)
             Prompt = "Der Export ist fertig. Die Textdatei hat den Namen:" & vbCrLf &
                 DateiName
             mld.ShowDialog()
@@ -2392,6 +2395,7 @@ lerNochMal:
                 eins = eins.Remove(0, eins.LastIndexOf(":") + 1)
                 TxtTabelle.Visible = False
                 GibtsDieDsn(CInt(Val(eins)))
+                OffsetimDS = 0
                 ZeigDs(R)
         End Select
     End Sub
