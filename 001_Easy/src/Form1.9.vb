@@ -265,7 +265,7 @@ Raus:
     Private Sub TimerNotification_Tick(sender As Object, e As EventArgs) Handles TimerNotification.Tick
         If NotifyMailMengeI = 0 Then
             KreislaufNotifyI += 1
-            If KreislaufNotifyI + 1 >= NKontos.Count Then
+            If KreislaufNotifyI >= NKontos.Count Then
                 KreislaufNotifyI = 0
             End If
             LadeKonto(NKontos(KreislaufNotifyI).ToString)

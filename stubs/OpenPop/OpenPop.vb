@@ -17,7 +17,9 @@ Namespace OpenPop.Pop3
             C.Connect(hostname, port, If(useSsl, MailKit.Security.SecureSocketOptions.SslOnConnect, MailKit.Security.SecureSocketOptions.None))
         End Sub
 
+        ''' <summary>One login with USER/PASS (APOP where the server offers it), as OpenPop does; MailKit would try each SASL mechanism in turn.</summary>
         Public Sub Authenticate(username As String, password As String)
+            C.AuthenticationMechanisms.Clear()
             C.Authenticate(username, password)
         End Sub
 
