@@ -31,6 +31,8 @@ Namespace S22.Imap
         ''' <summary>Connects and logs in; throws on failure. ssl = TLS from the start.</summary>
         Public Sub New(host As String, port As Integer, user As String, password As String, method As AuthMethod, ssl As Boolean)
             C.Connect(host, port, If(ssl, SecureSocketOptions.SslOnConnect, SecureSocketOptions.None))
+            ' One login, as S22 does; MailKit would try each SASL mechanism in turn.
+            C.AuthenticationMechanisms.Clear()
             C.Authenticate(user, password)
         End Sub
 
