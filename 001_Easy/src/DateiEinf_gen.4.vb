@@ -307,7 +307,7 @@ Partial Public Class DateiEinfügen
                 End If
             End If
 
-            TxtStatus.Text = LBoxIndex.ToString() & " von " & (Lsv.Items.Count - OilI).ToString() & " Elemente  " & AktPfad
+            TxtStatus.Text = (LBoxIndex + 1).ToString() & " von " & (Lsv.Items.Count - OilI).ToString() & " Elemente  " & AktPfad
 
 
             TxtStatus.Visible = True
