@@ -323,7 +323,9 @@ Weiter:
 
 
     Private Sub LstNeue_LostFocus(sender As Object, e As EventArgs) Handles LstNeue.LostFocus
-        LstNeue.Visible = False : tv.Visible = True : tv.Focus()
+        ' Focus() while another window is active leaves Mono's ActiveControl on the hidden list, and the
+        ' keys went there when the window came back (n, m, Escape, then b opened the snippets).
+        LstNeue.Visible = False : tv.Visible = True : ActiveControl = tv : tv.Focus()
     End Sub
 
 

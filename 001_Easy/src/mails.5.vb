@@ -228,7 +228,7 @@ Partial Public Class mails
 
         Select Case e.KeyData
             Case Keys.Control Or Keys.M Or Keys.Shift
-                e.SuppressKeyPress = True : FokusWort = lsvOrdner.Items(LsvOrdIndex).Text : memo.ShowDialog()
+                e.SuppressKeyPress = True : FokusWort = lsvOrdner.Items(LsvOrdIndex).Text.Split(Chr(7))(0) : memo.ShowDialog()
             Case Keys.Apps, Keys.F10 Or Keys.Shift : e.SuppressKeyPress = True : Cm.Show()
             Case Keys.F2 : e.SuppressKeyPress = True : OrdnerUmbenennenSub()
             Case Keys.Control Or Keys.V : e.SuppressKeyPress = True : DateienEinfügenAufOrdnerEbene()

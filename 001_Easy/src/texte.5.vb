@@ -566,6 +566,7 @@ Abbruch:
                 End Try
             Case Keys.Escape
                 LstWorte.Visible = False
+                CmdAbbruch.Visible = False : CmdOKAY.Visible = False
                 rtf.Enabled = True
                 rtf.Focus()
         End Select
