@@ -267,7 +267,8 @@ Partial Public Class Wissen
     End Sub
 
     Private Sub mdE()
-        WBDELaden()
+        ' This work has no number of its own; the x of a work used before (2) kept its result hidden.
+        x = 0 : WBDELaden()
         LabelEingabe = "Deutsch Englisch    "
         ' AltNE picks which array WBDESuchen searches and which side comes first in the output.
         ' Both arrays are reloaded every time this work is chosen.
@@ -277,7 +278,7 @@ Partial Public Class Wissen
     End Sub
 
     Private Sub MED()
-        WBDELaden()
+        x = 0 : WBDELaden()
         LabelEingabe = "Englisch Deutsch    "
         AltNE = 2
         WBDESuchen()
