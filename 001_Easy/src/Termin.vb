@@ -88,7 +88,7 @@ Public Class Termin
         End If
         Dim MeinZwischenspeicher As String = rtf.Text
         If rtf.SelectionStart >= KontaktGrenze Then Exit Sub
-        rtf.Text = rtf.Text.Substring(0, KontaktGrenze - 1)
+        rtf.Text = rtf.Text.Substring(0, KontaktGrenze)
         Dim MeineZeilen() = rtf.Text.Split(vbLf)
         If MeineZeilen.Length = 1 And rtf.Text.Contains(KT) = True Then Exit Sub
         Prompt = MeineZeilen.Length.ToString & " Termine löschen?"

@@ -419,6 +419,7 @@ Partial Public Class db
                 e.SuppressKeyPress = True
                 F12()
 
+            ' ZeigDs clears Geändert; the flag of the page left is kept, or Ctrl+S saved nothing after a page change.
             ' BsInsArray stores the current page before bs changes. Otherwise edits on the page
             ' being left would not be kept in the array.
             Case Keys.PageDown
@@ -427,7 +428,7 @@ Partial Public Class db
                     Linie = 0
                     BsInsArray()
                     bs += 1
-                    ZeigDs(R, bs)
+                    Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
                 Else
                     xf()
                 End If
@@ -440,7 +441,7 @@ Partial Public Class db
                 ' Linie 99 comes with the jump to the last page, 0 with every other page move.
                 Linie = 99
                 BsInsArray()
-                ZeigDs(R, bs)
+                Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
                 RDS.SelectionStart = RDS.Text.Length
 
             Case Keys.PageUp
@@ -450,7 +451,7 @@ Partial Public Class db
                     BsInsArray()
                     bs -= 1
                     MerkDirAktuellenFeldIndex = 0
-                    ZeigDs(R, bs)
+                    Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
                 End If
 
             Case Keys.PageUp Or Keys.Control
@@ -459,7 +460,7 @@ Partial Public Class db
                 BsInsArray()
                 bs = 1
                 MerkDirAktuellenFeldIndex = 0
-                ZeigDs(R, bs)
+                Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
 
             Case Keys.F Or Keys.Control Or Keys.Shift
                 e.SuppressKeyPress = True

@@ -568,7 +568,8 @@ Pruefe:             For Each Zeile In RCheck
                 End If
 
             Case Keys.Control Or Keys.A
-                BlockInhalt = rtf.Text
+                ' The block is the whole text; the braille conversions put their result between BlockAnfang and BlockEnde.
+                BlockInhalt = rtf.Text : BlockAnfang = 0 : BlockEnde = rtf.TextLength
                 ' With an empty text, no block is offered and the menu is not shown.
                 If BlockInhalt = "" Then
                     Prompt = "Kein Block markiert." & vbCrLf &
