@@ -487,7 +487,7 @@ A1:
         If IO.Directory.GetFiles(PppTmp, "*.*").Count > 0 Then Kill(PppTmp & "*.*")
         My.Computer.FileSystem.WriteAllText(Logdatei, "Alle Konten in Array packen" & vbCrLf, True)
         If NotifyI = 1 Then
-            For Each File As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.konto"}).OrderBy(Function(d) d)
+            For Each File As String In Kontodateien("*.konto")
                 NKontos.Add(File.ToString)
                 ' With NotifyMailMengeI = 0, every account is loaded and notified at once.
                 ' Otherwise accounts are only listed and one sound is played.

@@ -364,7 +364,7 @@ Public Class KontenEinstellung
         LsvKonten.Clear()
         ' Windows raises SelectedIndexChanged when Clear removes a selected item, Mono does not.
         LsvKonten_SelectedIndexChanged(LsvKonten, EventArgs.Empty)
-        For Each Element In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*").OrderBy(Function(d) d)
+        For Each Element In Kontodateien()
             ' Lists only ".konto" and ".imap" files, in any case; other files in the folder are
             ' ignored.
             If Element.ToLower.EndsWith(".konto") Or Element.ToLower.EndsWith(".imap") Then

@@ -419,7 +419,6 @@ Partial Public Class db
                 e.SuppressKeyPress = True
                 F12()
 
-            ' ZeigDs clears Geändert; the flag of the page left is kept, or Ctrl+S saved nothing after a page change.
             ' BsInsArray stores the current page before bs changes. Otherwise edits on the page
             ' being left would not be kept in the array.
             Case Keys.PageDown
@@ -428,7 +427,7 @@ Partial Public Class db
                     Linie = 0
                     BsInsArray()
                     bs += 1
-                    Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
+                    ZeigSeite()
                 Else
                     xf()
                 End If
@@ -441,7 +440,7 @@ Partial Public Class db
                 ' Linie 99 comes with the jump to the last page, 0 with every other page move.
                 Linie = 99
                 BsInsArray()
-                Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
+                ZeigSeite()
                 RDS.SelectionStart = RDS.Text.Length
 
             Case Keys.PageUp
@@ -451,7 +450,7 @@ Partial Public Class db
                     BsInsArray()
                     bs -= 1
                     MerkDirAktuellenFeldIndex = 0
-                    Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
+                    ZeigSeite()
                 End If
 
             Case Keys.PageUp Or Keys.Control
@@ -460,7 +459,7 @@ Partial Public Class db
                 BsInsArray()
                 bs = 1
                 MerkDirAktuellenFeldIndex = 0
-                Dim g As Boolean = Geändert : ZeigDs(R, bs) : Geändert = g
+                ZeigSeite()
 
             Case Keys.F Or Keys.Control Or Keys.Shift
                 e.SuppressKeyPress = True
@@ -503,6 +502,16 @@ Partial Public Class db
             e.KeyChar = ChrW(0)
             Prompt = "Zeile zu breit"
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows page bs of the record. ZeigDs clears Geändert; the flag of the page left is kept, or
+    ''' Ctrl+S saved nothing after a page change.
+    ''' </summary>
+    Private Sub ZeigSeite()
+        Dim g As Boolean = Geändert
+        ZeigDs(R, bs)
+        Geändert = g
     End Sub
 
     Private Sub RDS_KeyUp(sender As Object, e As KeyEventArgs) Handles RDS.KeyUp

@@ -242,7 +242,7 @@ wo:
             mld.Close()
             LstKonten.Items.Clear()
             Dim MeinFile As String
-            For Each MeinFile In My.Computer.FileSystem.GetFiles(PpMKonten).OrderBy(Function(d) d)
+            For Each MeinFile In Kontodateien()
                 LstKonten.Items.Add("Über das " & My.Computer.FileSystem.GetFileInfo(MeinFile).Name)
             Next
             If LstKonten.Items.Count = 0 Then

@@ -17,8 +17,7 @@ Partial Public Class mails
         tv.Visible = False
         LstKonten.Items.Clear()
         With My.Computer.FileSystem
-            For Each File As String In .GetFiles(
-                  PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap").OrderBy(Function(d) d)
+            For Each File As String In Kontodateien("*.imap")
                 Me.LstKonten.Items.Add(.GetFileInfo(File).Name)
             Next
         End With

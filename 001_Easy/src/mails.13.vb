@@ -115,7 +115,7 @@ Partial Public Class mails
     ''' <summary>LstKonten: the POP3 accounts in name order. Lsv: "Vorname Zuname address" of each contact with a mail address.</summary>
     Private Sub LadeMailadressen()
         LstKonten.Items.Clear()
-        For Each k In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+        For Each k In Kontodateien("*.konto")
             LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(k).Name)
         Next
         LadeKontakte()

@@ -37,7 +37,7 @@ Partial Public Class mails
         LblProgress.Visible = True
         LblProgress.Focus()
 
-        For Each xKonto In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+        For Each xKonto In Kontodateien("*.konto")
             If NurEinKonto = True Then
                 If EinzelKonto.Replace("\", "/") <> xKonto.Replace("\", "/") Then GoTo Überspringen
             End If
@@ -491,7 +491,7 @@ Doppelt:
             Dim ii As Integer = -1
             ' Chooses the account whose own address equals EingepackteMailadresse or appears among
             ' the recipients; the last match wins and ii stays -1 without one.
-            For Each zKonto In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+            For Each zKonto In Kontodateien("*.konto")
                 If ImapAktiv = True Then Exit For
                 i += 1 : LadeKonto(zKonto)
                 If mEigeneMailadresse.ToLower = EingepackteMailadresse.ToLower Or GesendetAn.ToLower.Contains(mEigeneMailadresse.ToLower) Then ii = i
@@ -510,7 +510,7 @@ Doppelt:
                     If kMail(Kz).StartsWith(ReplyAdresse & ":überdas:") Then
                         xP = kMail(Kz).Substring(kMail(Kz).ToLower.LastIndexOf(":") + 1)
                         ii = -1
-                        For Each yKonto In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+                        For Each yKonto In Kontodateien("*.konto")
                             ii += 1
                             If yKonto.ToLower = PpMKonten.ToLower & xP Then Call LadeKonto(yKonto) : Exit For
                         Next
@@ -535,7 +535,7 @@ Imap:
             LstKonten.Visible = False
             If ImapAktiv = False Then
                 If ii = -1 Then ii = 0
-                ' Assumes LstKonten lists the .konto files in the same order as GetFiles above.
+                ' Assumes LstKonten lists the .konto files in the same order as the loop above (Kontodateien).
                 LstKonten.SelectedIndex = ii
                 LstKonten.Visible = True
                 Call LadeKonto(PpMKonten & LstKonten.SelectedItem.ToString)

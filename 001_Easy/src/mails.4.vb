@@ -273,7 +273,7 @@ st:     Select Case e.ClickedItem.ToString
                 ' appear and can be switched back on. The single-account choice below offers only
                 ' *.konto files. In name order, as Windows lists them, also after Space renamed one (Linux
                 ' lists a renamed file elsewhere, and the selection kept by index would be another account).
-                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*").OrderBy(Function(d) d)
+                For Each Konto As String In Kontodateien()
                     LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(Konto).Name)
                 Next
                 NurEinKonto = True
@@ -287,7 +287,7 @@ st:     Select Case e.ClickedItem.ToString
                 EinzelKonto = ""
                 lsvOrdner.Visible = False
                 LstKonten.Items.Clear()
-                For Each Konto As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+                For Each Konto As String In Kontodateien("*.konto")
                     LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(Konto).Name)
                 Next
                 NurEinKonto = True

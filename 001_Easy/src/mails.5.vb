@@ -205,7 +205,7 @@ Partial Public Class mails
                     End If
                     Dim k = LstKonten.SelectedIndex
                     LstKonten.Items.Clear()
-                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.*").OrderBy(Function(d) d)
+                    For Each FND As String In Kontodateien()
                         LstKonten.Items.Add(My.Computer.FileSystem.GetFileInfo(FND).Name)
                     Next
                     LstKonten.SelectedIndex = k
@@ -283,7 +283,7 @@ Partial Public Class mails
                 e.SuppressKeyPress = True
                 LstKonten.Items.Clear()
                 With My.Computer.FileSystem
-                    For Each imap As String In .GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.imap").OrderBy(Function(d) d)
+                    For Each imap As String In Kontodateien("*.imap")
                         LstKonten.Items.Add(.GetFileInfo(imap).Name)
                     Next
 
@@ -421,7 +421,7 @@ Partial Public Class mails
                     ' only while LstKonten lists the same files in the same order. Each LadeKonto
                     ' overwrites the loaded account data, and the loop stops at the account whose
                     ' address matches.
-                    For Each FND As String In My.Computer.FileSystem.GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+                    For Each FND As String In Kontodateien("*.konto")
                         mein += 1 : LadeKonto(FND)
                         If mEigeneMailadresse.ToLower = Anempfänger.ToLower Then LstKonten.SelectedIndex = mein : Exit For
                     Next

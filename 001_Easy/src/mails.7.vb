@@ -411,7 +411,7 @@ WeiterGehts:
                     With My.Computer.FileSystem
                         ' Only the first account whose address appears in GesendetAn sends the
                         ' receipt. If no account matches, nothing is sent.
-                        For Each Konto As String In .GetFiles(PpMKonten, FileIO.SearchOption.SearchTopLevelOnly, "*.konto").OrderBy(Function(d) d)
+                        For Each Konto As String In Kontodateien("*.konto")
                             LadeKonto(Konto)
                             If GesendetAn.ToLower.Contains(mEigeneMailadresse.ToLower) Then
                                 SendeLeseBestätigung = True
