@@ -11,7 +11,7 @@ pd=$run/Programmdaten
 easy=$here/001_Easy/src/bin/Debug/net48
 upd=$here/002_eSUpdate/src/bin/Debug/net48
 
-stale() { [ ! -f "$1" ] || [ -n "$(find "$2" "$here/stubs" -name '*.vb' -newer "$1" | head -1)" ]; }
+stale() { [ ! -f "$1" ] || [ -n "$(find "$2" "$here/stubs" -name '*.vb' -not -path '*/obj/*' -newer "$1" | head -1)" ]; }
 stale "$easy/Easy.exe" "$here/001_Easy/src" && flock /tmp/easybuild.lock dotnet build "$here/001_Easy/src/Easy.vbproj" -v q -nologo
 stale "$upd/esupdate.exe" "$here/002_eSUpdate/src" && { flock /tmp/easybuild.lock dotnet build "$here/002_eSUpdate/src/eSUpdate.vbproj" -v q -nologo; }
 

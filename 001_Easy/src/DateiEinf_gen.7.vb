@@ -76,19 +76,11 @@
         If Tv.Visible AndAlso Tv.SelectedNode IsNot Nothing Then TxtStatus.Text = Pfad & Tv.SelectedNode.Text.Trim
     End Sub
 
-    ' Windows' TreeView selects the folder whose name begins with the letters typed one after
-    ' another (within a second), "-" and "." too; Mono's does not (and its SendKeys raises no KeyPress).
-    Private TvSuche As String = "", TvSucheBis As Date
+    ' Windows' TreeView selects the folder whose name begins with the letters typed; Mono's does not.
+    ' This tree takes the search of the others (BaumSuche) from KeyDown, as Mono's SendKeys raises no KeyPress.
     Private Sub Tv_KeyDown2(sender As Object, e As KeyEventArgs) Handles Tv.KeyDown
         Dim z = Zeichen(e.KeyCode)
-        If (e.Modifiers And Not Keys.Shift) <> Keys.None Or Tv.Nodes.Count = 0 Or z.Trim = "" OrElse Char.IsControl(z(0)) Then Exit Sub
-        If Now > TvSucheBis Then TvSuche = ""
-        TvSuche &= z : TvSucheBis = Now.AddSeconds(1)
-        Dim n As TreeNode = Tv.Nodes(0)
-        Do Until n Is Nothing OrElse n.Text.Trim.StartsWith(TvSuche, StringComparison.CurrentCultureIgnoreCase)
-            n = n.NextVisibleNode
-        Loop
-        If n IsNot Nothing Then Tv.SelectedNode = n
+        If (e.Modifiers And Not Keys.Shift) = Keys.None And z <> "" Then BaumSuche(Tv, z(0))
     End Sub
 
     ''' <summary>

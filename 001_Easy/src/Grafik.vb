@@ -149,13 +149,17 @@ Public Class grafik
                 End If
                 TimerDias.Enabled = False
                 Close()
+        End Select
+    End Sub
 
+    ' The help comes at the key press, as on Windows, whichever of Ctrl and Space is let go first.
+    Private Sub grafik_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Select Case e.KeyData
             Case Windows.Forms.Keys.Space Or Windows.Forms.Keys.Control
                 Module1.Prompt = "## Bilder"
                 If Module1.DiaSchau Then Module1.Prompt = "## Diaschau"
 
-                ' Shown once the key has gone by: Mono's focused button took the Space release, read
-                ' after the help had closed, as a click and closed this window.
+                ' Shown once the key press has gone by, so its character does not reach the help.
                 BeginInvoke(New MethodInvoker(Sub() mld.ShowDialog()))
         End Select
     End Sub

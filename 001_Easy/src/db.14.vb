@@ -193,7 +193,7 @@ Endlose:
                             ZeigDs(R, bs)
 
                             Application.DoEvents()
-                            Dim Link As String = Feld.GetValue(TrefferFeld).ToString
+                            Dim Link As String = Feld.GetValue((bs - 1) * DefBSI + TrefferFeld).ToString
                             If IgnorGroßKlein And Link.ToLower.Contains(SuchWort) Or IgnorGroßKlein = False And Link.Contains(SuchWort) Then
                             Else
                                 ZeigFeldErweiterung()

@@ -294,7 +294,7 @@ enr:
                                         My.Computer.FileSystem.MoveFile(dat, PppPapierkorb & My.Computer.FileSystem.GetFileInfo(dat).Name, True)
                                         CountES += 1
                                     Else
-                                        My.Computer.FileSystem.MoveFile(dat, AktPfad & My.Computer.FileSystem.GetFileInfo(dat).Name, True)
+                                        My.Computer.FileSystem.MoveFile(dat, NichtSieSelbst(dat, AktPfad & My.Computer.FileSystem.GetFileInfo(dat).Name), True)
                                         CountES += 1
                                     End If
                                 Else
@@ -320,7 +320,7 @@ Mächtig:
                                                     ErfolgreicherMcUpload &= ListenName & "  " & FileSystem.FileLen(dat) & "  " & FileIO.FileSystem.GetFileInfo(dat).LastWriteTime & vbNewLine
                                                 End If
                                             Else
-                                                FileIO.FileSystem.CopyFile(dat, (AktPfad & FileIO.FileSystem.GetFileInfo(dat).Name), True)
+                                                FileIO.FileSystem.CopyFile(dat, NichtSieSelbst(dat, AktPfad & FileIO.FileSystem.GetFileInfo(dat).Name), True)
                                             End If
                                             CountES += 1
                                         End If

@@ -176,6 +176,25 @@ Public Class DateiTests
         Assert.StartsWith("2 Elemente kopiert bzw. verschoben!", Ui.Gezeigt.Last)
     End Sub
 
+    ''' <summary>A file copied or cut and pasted into its own folder stays whole, and the problem file is named.</summary>
+    <Fact>
+    Public Sub J38_Einfügen_in_den_eigenen_Ordner_lässt_die_Datei_ganz()
+        Dim o = Ordner("a.txt")
+        Ui.Run(Sub()
+                   For Each t In {Keys.Space, Keys.Control Or Keys.X}
+                       Dim d = Liste(o, "a.txt")
+                       Taste(d.Lsv, Keys.Space)
+                       If t <> Keys.Space Then Taste(d.Lsv, t)
+                       Ui.Gezeigt.Clear()
+                       Ui.Vorher = Function(f2) TypeOf f2 Is kopieren
+                       Taste(d.Lsv, Keys.Control Or Keys.V)
+                       Assert.Equal("Inhalt a.txt", IO.File.ReadAllText(o & "a.txt"))
+                       Assert.Contains(Ui.Gezeigt, Function(p) p.Contains("Problemdatei: " & o & "a.txt"))
+                       d.Close()
+                   Next
+               End Sub)
+    End Sub
+
     ''' <summary>A file picked for the editor's "Datei einfügen" stays unmarked: Delete in the file list takes the file in focus.</summary>
     <Fact>
     Public Sub J38_Datei_einfügen_im_Editor_lässt_keine_Markierung()

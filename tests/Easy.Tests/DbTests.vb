@@ -123,6 +123,25 @@ Public Class DbTests
                End Sub)
     End Sub
 
+    ''' <summary>A hit in a field on a later page shows that page, and no field extension: the hit is in the field itself.</summary>
+    <Fact>
+    Public Sub J30_Suchtreffer_auf_Seite_2()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   GetType(db).GetField("DefBSI", Bf).SetValue(f, 4)
+                   Dim erweitert = False
+                   Ui.Vorher = Function(f2)
+                                   erweitert = erweitert Or TypeOf f2 Is texte
+                                   Return False
+                               End Function
+                   Ui.Eingabe = "gartenweg"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Assert.Contains("Gartenweg", f.RDS.Text)
+                   Assert.False(erweitert)
+                   Zu(f)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J32_TabelleUndFiltertabelle()
         Ui.Run(Sub()

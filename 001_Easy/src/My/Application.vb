@@ -8,6 +8,7 @@ Namespace My
             System.Windows.Forms.Application.AddMessageFilter(New UnterdrücktesZeichen)
             System.Windows.Forms.Application.AddMessageFilter(New FremdeLeertaste)
             System.Windows.Forms.Application.AddMessageFilter(New OrdnerbaumStern)
+            System.Windows.Forms.Application.AddMessageFilter(New BaumPfeil)
         End Sub
     End Class
 End Namespace
