@@ -49,7 +49,7 @@ Partial Public Class DateiEinfügen
         If Pfad = "" Then Exit Sub
         ' Start bound for the search: only folders with an OLE creation date below 60000 can be
         ' chosen, and the lowest one wins.
-        Dim FunktionsWert As Single = 60000
+        Dim FunktionsWert As Double = 60000
         Dim StringWert = ""
         'wir finden den ersten Ordner:
         For Each OrdnerName In FileIO.FileSystem.GetDirectories(Pfad)
@@ -230,15 +230,14 @@ Partial Public Class DateiEinfügen
         ' Anything from the marker onward is not part of the folder name and is cut off.
         If AktPfad.Contains("  " & ChrW(7) & "  ") Then AktPfad = AktPfad.Substring(0, AktPfad.IndexOf("  " & ChrW(7) & "  "))
 
-        Dim FunktionsWert As Single = 0
-        Dim Wert As Single = CSng(FileIO.FileSystem.GetDirectoryInfo(AktPfad).CreationTimeUtc.ToOADate)      'das erstellungsdatum des akteullen Ordners
-        Dim höchstesDatum As Single = 0
+        Dim FunktionsWert As Double = 0
+        Dim Wert As Double = FileIO.FileSystem.GetDirectoryInfo(AktPfad).CreationTimeUtc.ToOADate      'das erstellungsdatum des akteullen Ordners
+        Dim höchstesDatum As Double = 0
         'wir finden den Ordner, der am nächsten vor dem Aktuellen liegt:
         For Each OrdnerName In FileIO.FileSystem.GetDirectories(Pfad)
-            ' CSng keeps about 1/256 day (roughly 5.6 minutes) at current OLE dates, so folders
-            ' created closer together than that compare as equal and the nearer one can be
-            ' skipped.
-            FunktionsWert = CSng(FileIO.FileSystem.GetDirectoryInfo(OrdnerName).CreationTimeUtc.ToOADate)    'kürzer zefasst, um Zeit zu sparen
+            ' The OLE date is compared as the full Double, so folders created close together
+            ' still compare as different.
+            FunktionsWert = FileIO.FileSystem.GetDirectoryInfo(OrdnerName).CreationTimeUtc.ToOADate    'kürzer zefasst, um Zeit zu sparen
             ' Only strictly earlier folders count; the latest of them is the direct predecessor.
             ' If none exists, OHD keeps the current name and the check below ends without moving.
             If FunktionsWert < Wert Then
@@ -274,12 +273,12 @@ Partial Public Class DateiEinfügen
         AktPfad = Pfad & Bez
         If AktPfad.Contains("  " & ChrW(7) & "  ") Then AktPfad = AktPfad.Substring(0, AktPfad.IndexOf("  " & ChrW(7) & "  "))
 
-        Dim FunktionsWert As Single = 0
-        Dim Wert As Single = CSng(FileIO.FileSystem.GetDirectoryInfo(AktPfad).CreationTimeUtc.ToOADate()) 'das Erstellungsdatum des aktuell angewählten Ordners
-        Dim niedrigstesDatum As Single = 99999                  'wir suchen den Ordner mit dem niedrigsten Erstellungsdatum, das aber höher als der Wert oben ist
+        Dim FunktionsWert As Double = 0
+        Dim Wert As Double = FileIO.FileSystem.GetDirectoryInfo(AktPfad).CreationTimeUtc.ToOADate() 'das Erstellungsdatum des aktuell angewählten Ordners
+        Dim niedrigstesDatum As Double = 99999                  'wir suchen den Ordner mit dem niedrigsten Erstellungsdatum, das aber höher als der Wert oben ist
         'wir finden den Ordner, der am nächsten nach dem Aktuellen liegt:
         For Each OrdnerName In FileIO.FileSystem.GetDirectories(Pfad)
-            FunktionsWert = CSng(FileIO.FileSystem.GetDirectoryInfo(OrdnerName).CreationTimeUtc.ToOADate)    'kürzer zefasst, um Zeit zu sparen
+            FunktionsWert = FileIO.FileSystem.GetDirectoryInfo(OrdnerName).CreationTimeUtc.ToOADate    'kürzer zefasst, um Zeit zu sparen
             ' Only strictly later folders count; the earliest of them is the direct successor.
             ' Folders with an OLE date of 99999 or more are never picked.
             If FunktionsWert > Wert Then
@@ -472,7 +471,13 @@ Partial Public Class DateiEinfügen
             If EingabeES.Length > 0 And Not My.Forms.WortEingabe.DialogResult = DialogResult.Cancel Then
                 ' Keeps only the file name part of the input, so the new DB always goes into
                 ' PpDaten.
-                EingabeES = FileIO.FileSystem.GetFileInfo(EingabeES).Name
+                Try
+                    EingabeES = FileIO.FileSystem.GetFileInfo(EingabeES).Name
+                Catch
+                    Prompt = """" & EingabeES & """ ist als Name unzulässig!"
+                    My.Forms.mld.ShowDialog()
+                    Exit Sub
+                End Try
                 If Not EingabeES.ToLower.EndsWith(".daten") Then EingabeES &= ".daten"
                 ' An existing file is never overwritten; the user has to enter a new name.
                 If IO.File.Exists(PpDaten & EingabeES) Then
