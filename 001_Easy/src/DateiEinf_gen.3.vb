@@ -455,7 +455,7 @@ ZWEI:
             End Using
             Form1.TimerWartenBeep.Enabled = False
             If Prompt = Ppp & "tmp" Then
-                FileSystem.Kill(Delname & ".zip")
+                If Delname.StartsWith(PppTmp) Then FileSystem.Kill(Delname)
             Else
                 EingabeES = EingabeES.Replace("\\", "\")
                 Prompt = "Das ZIP-Archiv wurde entpackt in den Ordner:" & vbCrLf & EingabeES
