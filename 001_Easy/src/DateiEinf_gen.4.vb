@@ -167,13 +167,20 @@ Partial Public Class DateiEinfügen
                     Exit Sub
                 End If
             End If
-            Rename(Delname, AktPfad + EingabeES)
+            Try
+                Rename(Delname, AktPfad + EingabeES)
+            Catch
+                MessageBox.Show(ErrorToString)
+                Rename(akt, AlterName)
+                Delname = AlterName
+                Exit Sub
+            End Try
             ' The new row is built by putting the new name in place of DateiOhnePfad inside
             ' LstElement. Both must hold the selected row's name and text beforehand.
             Lsv.Items.Remove(Lsv.Items(LBoxIndex))
             LstElement = LstElement.Replace(DateiOhnePfad, EingabeES)
             Lsv.Items.Add(LstElement)
-            LBoxIndex = Lsv.FindItemWithText(EingabeES).Index
+            LBoxIndex = Lsv.FindItemWithText(LstElement, False, 0, False).Index
             Lsv.Items(LBoxIndex).Focused = True
             Lsv.Items(LBoxIndex).EnsureVisible()
             Lsv.Focus()
@@ -324,6 +331,8 @@ Partial Public Class DateiEinfügen
             End If
         Catch
             LblMoment.Visible = False
+            MessageBox.Show(ErrorToString)
+            ZeigLaufwerkeUndOrdner()
         End Try
     End Sub
 
@@ -413,6 +422,7 @@ Partial Public Class DateiEinfügen
             Next Laufwerk
             Dim NC As String = ""
             For i = 0 To NWOMax
+                Prompt = " Nicht verfügbar!"
                 If FileIO.FileSystem.DirectoryExists(NWO(i)) Then
                     ' The host name is cut out of a UNC path for the ping, e.g. "\\server\share\x"
                     ' gives "server".
@@ -425,7 +435,7 @@ Partial Public Class DateiEinfügen
                     Catch
                     End Try
                 End If
-                If Prompt = NWOC Then
+                If Prompt = NWOC OrElse InStr(NWO(i), "ftp", CompareMethod.Text) = 1 Then
 
                     Try
                         If Directory.GetDirectories(NWO(i)).Count > 0 Then
@@ -440,7 +450,7 @@ Partial Public Class DateiEinfügen
 
                     Catch
                         If NWO(i).ToLower.StartsWith("ftp") Then
-                            TVLW.Nodes.Add(NWO(i))
+                            J0 += 1 : TVLW.Nodes.Add(NWO(i))
                             Continue For
                         End If
                         ' The access error is reported once, not once per network folder.

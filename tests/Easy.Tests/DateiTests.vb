@@ -140,6 +140,9 @@ Public Class DateiTests
                    Module1.Puste = "a.txt  " : d.BittePusten()
                    Ui.Eingabe = "b.txt" : Taste(d.Lsv, Keys.F2)
                    Assert.True(IO.File.Exists(z & "b.txt") And Not IO.File.Exists(z & "a.txt"))
+                   ' A name the folder can't take leaves the file under its old name.
+                   Ui.Eingabe = "fehlt\c.txt" : Taste(d.Lsv, Keys.F2)
+                   Assert.True(IO.File.Exists(z & "b.txt") And Not IO.File.Exists(z & "Easys92vx.tmp"))
                    Dim eig = ""
                    Ui.Vorher = Function(f2)
                                    If TypeOf f2 IsNot EigDialog Then Return False
