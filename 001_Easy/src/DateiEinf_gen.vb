@@ -127,8 +127,12 @@ Partial Public Class DateiEinfügen
     ''' added. The drive argument is a zero-based drive index, where 0 is A:, not a drive letter.
     ''' </summary>
     <DllImport("shell32", EntryPoint:="SHFormatDrive", CharSet:=CharSet.Ansi, SetLastError:=True, ExactSpelling:=True)>
-    Public Shared Function SHFormatDrive(ByVal hwndOwner As Long, ByVal lngDrive As Long, ByVal lngCapacity As Long, ByVal lngFormatType As Long) As Long
+    Private Shared Function SHFormatDriveNative(ByVal hwndOwner As IntPtr, ByVal drive As UInteger, ByVal fmtID As UInteger, ByVal options As UInteger) As UInteger
 
+    End Function
+
+    Public Shared Function SHFormatDrive(ByVal hwndOwner As Long, ByVal lngDrive As Long, ByVal lngCapacity As Long, ByVal lngFormatType As Long) As Long
+        Return SHFormatDriveNative(New IntPtr(hwndOwner), CUInt(lngDrive), CUInt(lngCapacity), CUInt(lngFormatType))
     End Function
 
     ''' <summary>
