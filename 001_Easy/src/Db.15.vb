@@ -119,7 +119,7 @@ Partial Public Class db
             Geändert = nein
             ' Special field functions need their fields on page one; otherwise their indexes
             ' become -1.
-            If AnredeFeld > DefBSI Or MailFeldI > DefBSI Or MGNRFeld > DefBSI Or OrtsFeld > DefBSI Then
+            If AnredeFeld >= DefBSI Or VornameFeld >= DefBSI Or MailFeldI >= DefBSI Or MGNRFeld > DefBSI Or OrtsFeld >= DefBSI Then
                 Prompt = "Die Felder Anrede, Vorname, Mail, MGNR und Ort müssen auf" + vbCrLf + _
                 "Bildschirmseite eins liegen. Bei mindestens einem Feld liegt dies nicht vor!" + vbCrLf + _
                 "Lösung: Erhöhe die Felderzahl pro Bildschirmseite oder benenne das Feld um!" + vbCrLf + _
@@ -298,7 +298,7 @@ Partial Public Class db
                     ' When SerienMailAktiv is off nothing is sent, and every mail is reported as a
                     ' failure.
                     If SerienMailAktiv Then
-                        Dim mysmtp As New System.Net.Mail.SmtpClient
+                        Using mysmtp As New System.Net.Mail.SmtpClient
                         Dim newmail As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage()
                         mysmtp.UseDefaultCredentials = False
                         mysmtp.Credentials = New System.Net.NetworkCredential(mBenutzername, mPasswort)
@@ -311,7 +311,7 @@ Partial Public Class db
                             mysmtp.EnableSsl = True
                         End If
                         mysmtp.Host = mSMTP
-                        Dim Mailerstellung As New System.Net.Mail.MailMessage
+                        Using Mailerstellung As New System.Net.Mail.MailMessage
                         Mailerstellung.From = New System.Net.Mail.MailAddress(mEigeneMailadresse, mVorZuname.ToString)
                         Mailerstellung.To.Add(AdressenSchwung(0)) 'Empfängermailadresse
                         Mailerstellung.IsBodyHtml = nein
@@ -341,6 +341,8 @@ Partial Public Class db
                         Erfolg += 1
                         ' Skips the failure line; both paths still wait below.
                         GoTo Versendet
+                        End Using
+                        End Using
                     End If
                 Catch
                 End Try
