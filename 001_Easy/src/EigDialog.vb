@@ -15,6 +15,7 @@ Public Class EigDialog
             Prompt = "Der Datei- oder Ordnername wurde nicht angegeben!"
             mld.ShowDialog()
             Close()
+            Exit Sub
         End If
         LW1 = ""
         rtf.Text = ""
@@ -72,9 +73,9 @@ Public Class EigDialog
 
 
             ' Derives the sample rate from the byte rate. For example, 176400 bytes/s at 16 bits
-            ' gives 88200, and stereo halves that to 44100. Only 16-bit and stereo files are
-            ' divided.
-            If b = 16 Then k = k \ 2
+            ' gives 88200, and stereo halves that to 44100. The byte rate is divided by the bytes
+            ' per sample, and stereo files are divided by two.
+            If b > 0 Then k = k \ ((b + 7) \ 8)
             If sr = "Stereo" Then k = k \ 2
 
             Prompt &= "Khz            " & k.ToString & vbCrLf
