@@ -97,18 +97,20 @@ EINLESEN:
 
     Private Sub BWNachPDF_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BWNachPDF.DoWork
 
-        If File.Exists(Ppp & "scan.jpg") Then Kill(Ppp & "scan.jpg")
         Try
+            If File.Exists(Ppp & "scan.jpg") Then Kill(Ppp & "scan.jpg")
             ' ChDir changes the process-wide directory, so the relative "scan.jpg" lives in the
             ' IrfanView folder.
             ChDir(Ppp & "iview438g\")
+            If File.Exists("scan.jpg") Then Kill("scan.jpg")
             If ScanResult = DialogResult.Yes Then
                 ' With Yes the page is only printed and no image or PDF is kept.
                 iE = Shell($"""i_view32.exe"" /print /scanhidden", 0, True, 30000)
             Else
                 iE = Shell($"""i_view32.exe"" /scanhidden /convert=scan.jpg", 3, True, -1)
-                Do
-                Loop Until File.Exists("scan.jpg") = True
+                Do Until File.Exists("scan.jpg") = True Or iE = 0
+                    Thread.Sleep(100)
+                Loop
                 xW()
                 If NachPdfScannen = False Then FileCopy("scan.jpg", PppAJPGDir & iName) Else FileCopy("scan.jpg", Ppp & "scan.jpg")
                 If NachPdfScannen Then
@@ -117,8 +119,9 @@ EINLESEN:
                     If File.Exists(PdfDatei) = True Then Kill(PdfDatei)
                     xW()
                     Tesserract(".jpg")
-                    Do
-                    Loop Until File.Exists(PdfDatei) = True
+                    Do Until File.Exists(PdfDatei) = True Or iE = 0
+                        Thread.Sleep(100)
+                    Loop
                     ' Picks the first free name from img1000.pdf upward. If img1000.pdf and
                     ' img1001.pdf exist, this page becomes img1002.pdf and " img1002.pdf" is
                     ' appended to PdfDateikette.
@@ -135,8 +138,7 @@ EINLESEN:
             End If
 
         Catch
-            TimerWartenBeep.Enabled = False
-            Prompt = ErrorToString() & vbCrLf & "Fehler beim Scannen oder Kopieren!" : mld.ShowDialog()
+            Prompt = ErrorToString() & vbCrLf & "Fehler beim Scannen oder Kopieren!" : e.Result = False
         End Try
 
     End Sub
@@ -144,11 +146,12 @@ EINLESEN:
     Private Sub BWNachPDF_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BWNachPDF.RunWorkerCompleted
         Application.DoEvents()
         TimerWartenBeep.Enabled = False
+        If e.Result IsNot Nothing Then mld.ShowDialog()
         LblMoment.Visible = False : TxtStatus.Visible = True : tv.Visible = True : tv.Focus()
         JaNein.DialogResult = DialogResult.None
         Prompt = "nächste Seite scannen?" : JaNein.ShowDialog()
-        ' The count is raised before the answer is read, so the page just scanned is counted.
-        If NachPdfScannen Then WievieleBlätter += 1
+        ' The count is raised before the answer is read, so a page scanned without error is counted.
+        If NachPdfScannen AndAlso e.Result Is Nothing Then WievieleBlätter += 1
         If JaNein.DialogResult = DialogResult.Yes Then
             WarteBisAktiv(Me)
             ' Mono sends keys to the window focused when they are sent, so the question that "f" asks
