@@ -296,11 +296,13 @@ Partial Public Class Form1
             mciSendString("Close capture", returnstring, 128, callback)
             Application.DoEvents()
 
-            ' On this early exit, and on the ffmpeg exit below, AufnahmeLäuft and PauseIstAktiv
-            ' are not reset.
+            ' On this early exit, and on the ffmpeg exits below, AufnahmeLäuft and PauseIstAktiv
+            ' are reset, because the capture device is already closed.
             If System.IO.File.Exists(SoundDateiES) = False Then
                 Prompt = "Die Aufnahme ist nicht gelungen. Bitte wiederholen!"
                 mld.ShowDialog()
+                AufnahmeLäuft = False
+                PauseIstAktiv = False
                 Exit Sub
             End If
 
@@ -315,6 +317,8 @@ Partial Public Class Form1
                     "Bitte entpacke das im Programmordner enthaltene ZIP-Archiv und kopiere" + vbNewLine +
                     "den entstandenen Ordner ""m4aNachMP3"" in den Programmordner von Easys!"
                 mld.ShowDialog()
+                AufnahmeLäuft = False
+                PauseIstAktiv = False
                 Exit Sub
             End If
             Dim Ok As Long = 0
@@ -328,12 +332,19 @@ Partial Public Class Form1
             FileCopy(SoundDateiES, "tmp.wav")
 
             ' With Wait True and a 30000 ms timeout, Shell returns 0 when ffmpeg finished in time
-            ' and its process ID otherwise. Ok is not read afterwards.
+            ' and its process ID otherwise.
             Ok = Shell("""ffmpeg.exe""  -i tmp.wav tmp.mp3", AppWinStyle.Hide, True, 30000)
             ' The extension is swapped, e.g. ...\n1000.wav becomes ...\n1000.mp3.
             Dim NeueSoundDatei As String = SoundDateiES.Replace(".wav", ".mp3")
-            ' This spins without a timeout or sleep until ffmpeg has written tmp.mp3. If ffmpeg
-            ' never creates it, the loop does not end.
+            ' Shell has already waited for ffmpeg. If it timed out or tmp.mp3 is still missing,
+            ' the conversion failed and the recording ends here instead of waiting in the loop below.
+            If Ok <> 0 OrElse System.IO.File.Exists("tmp.mp3") = False Then
+                Prompt = "Die Umwandlung in MP3 ist nicht gelungen. Bitte wiederholen!"
+                mld.ShowDialog()
+                AufnahmeLäuft = False
+                PauseIstAktiv = False
+                Exit Sub
+            End If
             Do While Not System.IO.File.Exists("tmp.mp3") = True
             Loop
             FileCopy("tmp.mp3", NeueSoundDatei)
