@@ -46,17 +46,18 @@ Partial Public Class Form1
                 If pos > 2 Then
                     If " f1 f2 f3 f4 f5 f6 f7 f8 f9 f10 f11 f12 ".Contains(www.Substring(0, 2)) = True Then
                         macro = macro & "{f" & Mid(www, 2, 2).Trim & "}" & vbNewLine
-                        www = Mid(www, 4).Trim
+                        www = Mid(www, 4).TrimStart
+                        y(Zaehler) = Mid(y(Zaehler).ToString.Trim, 4).Trim
                     End If
                 End If
                 If www = "" Then Exit Do ' Die Schleife verlassen
                 If www.StartsWith("öffne datenbank ") = True Then
                     macro &= "d" & vbNewLine & Mid(www.TrimEnd(), 17)
-                    pos = 16
+                    pos = 999
                     gefunden = True
                 ElseIf www.StartsWith("öffne dokumentmappe ") = True Then
                     macro &= "k" & vbNewLine & Mid(www.TrimEnd(), 21)
-                    pos = 20
+                    pos = 999
                     gefunden = True
                 ElseIf www.StartsWith("öffne notizen ") = True Then
                     macro &= "{F5}"
@@ -226,11 +227,11 @@ Partial Public Class Form1
                     macro &= "{END}"
                     pos = 11
                 Else
-                    If www <> "" Then 'dann kann irgendetwas in der Datei stehen, das aber Quatsch ist und daher stört und eine Fehlermeldung provoziert!
-                        macro &= y(Zaehler).ToString
-                    Else
+                    If www.Trim <> "" Then 'dann kann irgendetwas in der Datei stehen, das aber Quatsch ist und daher stört und eine Fehlermeldung provoziert!
                         IstOkay = False
                         gefunden = False
+                    Else
+                        macro &= y(Zaehler).ToString
                     End If
                 End If
                 macro &= vbNewLine
