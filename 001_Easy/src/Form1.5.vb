@@ -133,10 +133,10 @@ Partial Public Class Form1
         My.Computer.FileSystem.WriteAllText(Logdatei, "Startzeit wurde gespeichert" & vbCrLf, True)
         Dim ProgIDString2 As String = System.IO.File.ReadAllText(ProgIDDatei)
         ProgIdString = System.IO.File.GetLastWriteTime(ProgIDDatei).ToShortDateString
-        ' Only the last two characters of the counter file are read: for "0 1 2 " they are "2 "
+        ' Only the last entry of the counter file is read: for "0 1 2 " it is "2"
         ' and ProgId becomes 3. The new value and a space are then appended, so the file grows by
         ' one entry on every start and the title bar shows this count.
-        ProgId = Val(ProgIDString2.Substring(ProgIDString2.Length - 2)) + 1
+        ProgId = Val(ProgIDString2.Trim.Split(" "c).Last) + 1
         System.IO.File.WriteAllText(ProgIDDatei, ProgIDString2 & ProgId.ToString & " ")
         If System.IO.File.Exists(Ppp & NLEasys) Then
             ' Move throws if the target exists, so the old copy is deleted first.
