@@ -157,7 +157,11 @@ RAUS:
                         SetzeTausenderPunkt(LwName) : PrüfAufMbGbOderTb()
                         LwName = "  " & Lw & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
                     Else
-                        LwName = "  " & "0" & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
+                        Lw = (.GetDriveInfo(LwBezeichnung).TotalSize \ 1000000).ToString
+                        SetzeTausenderPunkt(Lw) : PrüfAufMbGbOderTb() : Lw = Prompt
+                        LwName = "0"
+                        SetzeTausenderPunkt(LwName) : PrüfAufMbGbOderTb()
+                        LwName = "  " & Lw & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
                     End If
                 Catch : End Try
                 If .Drives(i).DriveType.ToString = "CDRom" Then If .Drives(i).IsReady Then LwName = " verfügbar"
