@@ -31,6 +31,7 @@ Partial Public Class Form1
                     MusikLäuft = True
                 Else
                     MP3_Play = False
+                    mciSendString("close " & sAlias, CStr(0), 0, 0)
                 End If
             End If
         End If
@@ -245,6 +246,7 @@ Partial Public Class Form1
                             "Der Programmstart ist nicht möglich!", "Information",
             MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
+            Exit Sub
         End If
 
         ' Most checks below use relative names and depend on this working directory.
