@@ -245,10 +245,11 @@ Partial Public Class DateiEinfügen
                         ChDir(PpGsOrdner)
                         FileIO.FileSystem.CopyFile(EinzelDatei, PpGsOrdner & "\esinput.pdf", True)
                         Dim Argument = "-dBATCH -dNOPAUSE -sDEVICE=pdfwrite -sOutputFile=ausgabe.pdf esinput.pdf"
-                        Dim GsProzess = Process.Start(PpGsOrdner & "\" & "gswin64.exe", Argument)
-                        ' Waiting keeps the runs one after another, because every run reuses the
-                        ' same two fixed file names.
-                        GsProzess.WaitForExit()
+                        Using GsProzess = Process.Start(PpGsOrdner & "\" & "gswin64.exe", Argument)
+                            ' Waiting keeps the runs one after another, because every run reuses the
+                            ' same two fixed file names.
+                            GsProzess.WaitForExit()
+                        End Using
                         FileIO.FileSystem.CopyFile(PpGsOrdner & "\ausgabe.pdf", PdfDatei, True)
                         PdfDatei = ""
                     End If
