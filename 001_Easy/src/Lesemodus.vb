@@ -154,9 +154,9 @@ Public Class Lesemodus
                 ' intact.
                 Dim SOffset As Integer = 0
                 For i As Integer = VonSpalte To BisSpalte - 1
-                    SOffset += sB(i - 1) + 1
+                    SOffset += sB(i - 1) + 2
                 Next
-                rtf.SelectionStart = ZStart + SOffset + 2
+                rtf.SelectionStart = ZStart + SOffset
             Case Keys.P Or Keys.Control
                 'Strg+P
                 DruckES = rtf.Text
@@ -251,7 +251,7 @@ Public Class Lesemodus
                 End If
             Next
         Next
-        If lsSp > BzbI Then
+        If lsSp + 2 > BzbI Then
             Prompt = "Spalte Nummer " + (lS + 1).ToString + " ist " + lsSp.ToString +
                      " Zeichen breit!" + vbCrLf +
                      "Als Braillezeilenbreite hast Du nur " + BzbI.ToString + " angegeben." + vbCrLf +
