@@ -3,7 +3,7 @@ Imports System.Windows
 Public Class ListeZeigen
 
     Private Sub ListeZeigen_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If DialogResult = Windows.Forms.DialogResult.OK Then
+        If DialogResult = Windows.Forms.DialogResult.OK AndAlso LstAuswahl.SelectedItem IsNot Nothing Then
             Prompt = LstAuswahl.SelectedItem.ToString
         End If
     End Sub
