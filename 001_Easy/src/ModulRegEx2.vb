@@ -26,10 +26,10 @@ Module ModulRegEx2
     End Sub
     Public Sub ZähleWorteImString(prüfstring As String)
         ' Double spaces are collapsed first so each gap counts once.
+        prüfstring = prüfstring.Replace(vbLf, " ")
         Do
             prüfstring = prüfstring.Replace("  ", " ")
         Loop Until prüfstring.Contains("  ") = False
-        prüfstring = prüfstring.Replace(vbLf, " ")
         Dim zähler2 As String = ""
         Dim regex2 As New Regex("\b(?<word>\w+)\s+(\k<word>)\b",
             RegexOptions.IgnoreCase Or RegexOptions.Compiled)
