@@ -104,7 +104,7 @@ Partial Module Module1
     End Sub
 
     Public Function Zufallszahl(minimum As Integer, maximum As Integer) As Integer
-        Dim Zufall As New Random(Environment.TickCount)
+        Static Zufall As New Random(Environment.TickCount)
         ' The maximum is exclusive, so (1, 7) returns 1 to 6.
         Return Zufall.Next(minimum, maximum)
     End Function
