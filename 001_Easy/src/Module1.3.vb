@@ -15,7 +15,7 @@ Partial Module Module1
     ''' <summary>
     ''' Tokens are matched as the token plus a space inside this string.
     ''' </summary>
-    Public Const ZeilenStartC As String = "• - 1. 2. 3. 4. 5. 6. 7. 8. 9.  a) b c) d) e) f) g) h) ) i) j) # ## ### #### ##### ###### "
+    Public Const ZeilenStartC As String = "• - 1. 2. 3. 4. 5. 6. 7. 8. 9.  a) b) c) d) e) f) g) h) ) i) j) # ## ### #### ##### ###### "
 
     Public Sub FormatierSubModule1()
         NichtTrennbareWorte = ""
@@ -210,14 +210,16 @@ FormatierenEnde:
                 .UseShellExecute = False
             End With
             With networkview
-                .Start() : .WaitForExit()
+                .Start()
                 ' extract the information line by line
                 Dim linetext As String = ""
-                Do Until .StandardOutput.Peek = -1
+                Do
                     linetext = .StandardOutput.ReadLine
+                    If linetext Is Nothing Then Exit Do
                     ' Only lines starting with "\\" are kept.
                     If linetext.StartsWith(C2) Then comps.Add(linetext.ToString)
                 Loop
+                .WaitForExit()
             End With
             Return comps
         Catch : MessageBox.Show(Microsoft.VisualBasic.ErrorToString, iNf)
@@ -288,8 +290,8 @@ FormatierenEnde:
             ' Only text in front of "http" or "ftp" is dropped, so a link that already starts with
             ' them is kept.
             Dim hI As Integer = Los.ToLower.IndexOf("http")
-            If hI > 0 Then Los = Los.Substring(hI)
-            hI = Los.ToLower.IndexOf("ftp")
+            Dim fI As Integer = Los.ToLower.IndexOf("ftp")
+            If fI > -1 And (hI = -1 Or fI < hI) Then hI = fI
             If hI > 0 Then Los = Los.Substring(hI)
         End If
         If Los.Trim.EndsWith("(Doppelklick") Then
@@ -379,9 +381,9 @@ FormatierenEnde:
         System.Array.Sort(GuterWortschreibstil)
         Prompt = "Dein Text hat " + (GuterWortschreibstil.Length - 1).ToString + " Worte" + vbBell
         Dim DieVorherigeSilbe = GuterWortschreibstil.GetValue(0).ToString
-        Dim Treffer As Integer = 1
-        'Prüfung ob Wortwiederholungen im Text: Sie kommt beim ersten Wort nicht vor.
-        For B = 1 To GuterWortschreibstil.Length - 1
+        Dim Treffer As Integer = 0
+        'Prüfung ob Wortwiederholungen im Text.
+        For B = 0 To GuterWortschreibstil.Length - 1
             If GuterWortschreibstil.GetValue(B).ToString <> DieVorherigeSilbe Then
                 ' The report is capped at 1200 repeated words.
                 If Anz < 1200 Then
@@ -457,7 +459,7 @@ FormatierenEnde:
         Prompt = Prompt + "Bewertung des verwendeten Stils:" + vbCrLf
         Do : If Not Papierkorb.GetValue(1).ToString.StartsWith("0") Then Exit Do
             Papierkorb.SetValue(Papierkorb.GetValue(1).ToString.Substring(1), 1) : Loop
-        If WortAngefüllt Then
+        If WortAngefüllt And Papierkorb.GetValue(1).ToString <> "" Then
             Dim krbr As System.Array = Papierkorb.GetValue(1).ToString.Split(" ")
             Prompt = Prompt + "Das Wort " + krbr.GetValue(2).ToString + " kommt am Häufigsten vor." _
           + vbCrLf
@@ -633,7 +635,7 @@ FormatierenEnde:
             If " 01 03 05 07 08 10 12 ".Contains(MM) Then AnzahlTage = 31
             If MM = "02" Then
                 AnzahlTage = 28
-                If Val(JJJJ) / 4 = Val(CLng(JJJJ) \ 4) Then AnzahlTage = 29
+                If Date.IsLeapYear(CInt(Val(JJJJ))) Then AnzahlTage = 29
             End If
             MM = "." + MM + "."
             Dim Nulla As String = "0"
