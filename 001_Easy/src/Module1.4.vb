@@ -106,7 +106,7 @@ Partial Module Module1
                 PosDesErstenX = Int(zZ * PosDesErstenX)
 
                 Letzter = Len(LetzeZeile.Substring(UmbruchAb + 6))
-                If Letzter < PosDesErstenX Then
+                If Letzter <= PosDesErstenX Then
                     Prompt = Prompt + vbCrLf + "Arial " + DruckGrößeI.ToString + " mit " +
                         zZ.ToString + " Zeichen pro Zeile würde passen." + vbCrLf +
                         "Drücke Enter, um das Dokument so zu drucken" + " oder Escape zum Abbruch!" & vbCrLf
