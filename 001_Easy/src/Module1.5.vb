@@ -14,6 +14,7 @@ Partial Module Module1
         If File.Exists(PpVerschiedenes + "nwo.txt") Then
             Using leser As New StreamReader(PpVerschiedenes + "nwo.txt")
                 Do
+                    If NWOZaehler > UBound(NWO) Then Exit Do
                     NWO(NWOZaehler) = leser.ReadLine()
                     ' Reading stops at the first empty line or at end of file, so later lines are
                     ' ignored; NWOMax is -1 if the first line is empty.
@@ -41,12 +42,18 @@ Start:  ReDim Q(1024)
                         qz += 1
                     End If
 
-                    If qz = 64000 Then Exit Do
+                    If qz > UBound(Q) Then Exit Do
                 Loop
                 leser.Close()
             End Using
             QMax = qz - 1
         Catch
+            If File.Exists(QSD) Then
+                QMax = qz - 1
+                Prompt = "Die Quickis-Datei konnte nicht gelesen werden: " + QSD
+                mld.ShowDialog()
+                Exit Sub
+            End If
             My.Computer.FileSystem.WriteAllText(QSD, "ElrabexHomepage https://www.elrabex.de", False)
             GoTo Start
         End Try
