@@ -362,6 +362,10 @@ Wiederholen:
                             PpDaten = UsrDBOrdnerVariable & "\"
                         End If
                     End If
+                Catch
+                    ZeigeUserOrdnerFehler()
+                End Try
+                Try
                     If UsrDKOrdnerVariable <> "" Then
                         UsrTmp = UsrDKOrdnerVariable
                         If UsrTmp.StartsWith(C2) Then
@@ -380,6 +384,10 @@ Wiederholen:
                             PpDokumente = UsrDKOrdnerVariable & "\"
                         End If
                     End If
+                Catch
+                    ZeigeUserOrdnerFehler()
+                End Try
+                Try
                     If UsrEditorOrdnerVariable <> "" Then
                         UsrTmp = UsrEditorOrdnerVariable
                         If UsrTmp.StartsWith(C2) Then
@@ -398,6 +406,10 @@ Wiederholen:
                             ppEditor = UsrEditorOrdnerVariable & "\"
                         End If
                     End If
+                Catch
+                    ZeigeUserOrdnerFehler()
+                End Try
+                Try
                     If UsrMailOrdnerVariable <> "" Then
                         UsrTmp = UsrMailOrdnerVariable
                         If UsrTmp.StartsWith(C2) Then
@@ -419,6 +431,10 @@ Wiederholen:
                             erstellezugehörigeMailOrdner()
                         End If
                     End If
+                Catch
+                    ZeigeUserOrdnerFehler()
+                End Try
+                Try
                     If UsrOCROrdnerVariable <> "" Then
                         UsrTmp = UsrOCROrdnerVariable
                         If UsrTmp.StartsWith(C2) Then
@@ -437,6 +453,10 @@ Wiederholen:
                             PpOCR = UsrOCROrdnerVariable & "\"
                         End If
                     End If
+                Catch
+                    ZeigeUserOrdnerFehler()
+                End Try
+                Try
                     If UsrVerOrdnerVariable <> "" Then
                         UsrTmp = UsrVerOrdnerVariable
                         If UsrTmp.StartsWith(C2) Then
@@ -456,8 +476,8 @@ Wiederholen:
                         End If
                     End If
                 Catch
-                    ' UsrTmp still holds the folder that failed. Folder blocks after the failing
-                    ' one are skipped, so their Pp paths keep their current values.
+                    ' UsrTmp still holds the folder that failed. Each folder block has its own
+                    ' Try, so only the failing folder's Pp path keeps its current value.
                     Prompt = "Auf Deinen Userordner " & UsrTmp & "kann nicht zugegriffen werden bzw." & vbCrLf &
                         "Es gilt daher der Easys Standardordner!"
                     mld.ShowDialog()
@@ -471,6 +491,12 @@ Wiederholen:
             My.Computer.FileSystem.WriteAllText(Ppp & "Easys.ini", DefaultIni, False)
             GoTo Wiederholen
         End Try
+    End Sub
+
+    Private Sub ZeigeUserOrdnerFehler()
+        Prompt = "Auf Deinen Userordner " & UsrTmp & "kann nicht zugegriffen werden bzw." & vbCrLf &
+            "Es gilt daher der Easys Standardordner!"
+        mld.ShowDialog()
     End Sub
 
 End Module
