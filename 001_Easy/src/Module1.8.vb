@@ -137,23 +137,23 @@ Partial Module Module1
                 ' never runs past the end. Any decimals beyond the sixth are cut off without
                 ' rounding.
                 Opfer &= "0000000" : Dim anfang As String = Opfer.ToString.Remove(Opfer.IndexOf(",") + 7)
-                Dim fub As Single
+                Dim fub As Decimal
                 Dim Ziffer As String = anfang.ToString.Substring(anfang.Length - 1, 1)
 
                 ' Digits are compared as strings, so only 5 to 9 round up. Each carry goes through
-                ' Single and back to text, so the comma is the current culture's decimal
+                ' Decimal and back to text, so the comma is the current culture's decimal
                 ' separator. With a comma culture, "12,345" becomes "12,355" here, and "12,35" is
                 ' what ends up in Prompt.
-                If Ziffer > "4" Then : fub = CSng(anfang) + 0.00001 : anfang = fub : End If
+                If Ziffer > "4" Then : fub = CDec(anfang) + 0.00001D : anfang = fub : End If
                 anfang = anfang.ToString.Remove(anfang.Length - 1)
                 Ziffer = anfang.ToString.Substring(anfang.Length - 1, 1)
-                If Ziffer > "4" Then : fub = CSng(anfang) + 0.0001 : anfang = fub : End If
+                If Ziffer > "4" Then : fub = CDec(anfang) + 0.0001D : anfang = fub : End If
                 anfang = anfang.ToString.Remove(anfang.Length - 1)
                 Ziffer = anfang.ToString.Substring(anfang.Length - 1, 1)
-                If Ziffer > "4" Then : fub = CSng(anfang) + 0.001 : anfang = fub : End If
+                If Ziffer > "4" Then : fub = CDec(anfang) + 0.001D : anfang = fub : End If
                 anfang = anfang.ToString.Remove(anfang.Length - 1)
                 Ziffer = anfang.ToString.Substring(anfang.Length - 1, 1)
-                If Ziffer > "4" Then : fub = CSng(anfang) + 0.01 : anfang = fub : End If
+                If Ziffer > "4" Then : fub = CDec(anfang) + 0.01D : anfang = fub : End If
                 Prompt = anfang.ToString.Remove(anfang.Length - 1)
             End If
             ' Only the first dot is put back, at its original index. For example "1.234,5" becomes
