@@ -183,8 +183,8 @@ Partial Module Module1
                                 Dim vwKlein As String = VW.ToLower
                                 If IchWorte.ToString.Contains(" " & vwKlein & " ") Or VW.EndsWith(",") Then Exit Select
                                 Dim ErcodVorher As Integer = Rsk.IndexOf(vwKlein.ToUpper)
-                                If ErcodVorher > 0 And Not PersFürworte.Contains(" " & vwKlein & " ") Then
-                                    Dim bmx As Integer = Val(RskZahlen(ErcodVorher).Substring(0, 1))
+                                If ErcodVorher >= 0 And Not PersFürworte.Contains(" " & vwKlein & " ") Then
+                                    Dim bmx As Integer = Val((RskZahlen(ErcodVorher).ToString & "0").Substring(0, 1))
                                     If SiebenSpezial.Contains(" " & RSPAnfang & " ") Then
                                         If bmx = 3 Then Exit Select
                                         If bmx = 7 Then
@@ -331,7 +331,7 @@ Partial Module Module1
 
     Sub SuffixundOrdnerDran()
         Dim tt As String = TxtName.ToLower
-        If tt.Contains(".") Then tt = " " & tt.Substring(tt.LastIndexOf(".")) & " "
+        If tt.Contains(".") Then tt = " " & tt.Substring(tt.LastIndexOf(".")) & " " Else tt = " " & tt & " "
         ' Each extension is wrapped in spaces, so only whole extensions match. For example,
         ' "brief" with SuffixI 2 becomes "brief.txt", while "a.htm" is kept.
         If (" " & ".htm" & " " & ".html" & " " & ".php" & " " & " " & ".apv" & " " & ".asc" & " " & ".bas" & " " & ".bat" & " " & ".brl" & " " & ".cfg" & " " & ".config" & " " & ".css" & " " & ".dwe" & " " & ".dwm" & " " & " " & ".enc" &
@@ -386,7 +386,8 @@ Partial Module Module1
         If SerienMailAktiv = True And SerienBriefIstAktiv = False Then
             If DruckES.StartsWith("*LinkerR") Then
                 DruckES = DruckES.Substring(2)
-                DruckES = DruckES.Substring(DruckES.IndexOf("*"))
+                DruckES = DruckES.Substring(DruckES.IndexOf("*") + 1)
+                If DruckES.StartsWith(vbLf) Then DruckES = DruckES.Substring(1)
             End If
         Else
             If Not DruckES.ToString.StartsWith("*LinkerRand") Then DruckES = "*LinkerRandNormal*" & vbLf & DruckES
@@ -477,6 +478,7 @@ Partial Module Module1
     Sub WaveHeaderAuslesen(WDN As String)
         Dim fs As New FileStream(WDN, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Dim reader As New BinaryReader(fs)
+        Try
         ' This assumes the canonical 44-byte header. The seek rereads the fields from offset 4,
         ' which holds the file length minus 8.
         Dim HeaderTeile As Array = reader.ReadBytes(44)
@@ -517,8 +519,10 @@ Partial Module Module1
         Prompt = Prompt & "Bit per Sample: " & BitPerSample.ToString & vbNewLine
         Prompt = Prompt & "PCM-ID: " & PCMID1.ToString & PCMID2.ToString & PCMID3.ToString & PCMID4.ToString & vbNewLine
         Prompt = Prompt & "Datenlänge ohne Header: " & DateiLängeReze.ToString & vbNewLine
-        reader.Close()
-        fs.Close()
+        Finally
+            reader.Close()
+            fs.Close()
+        End Try
     End Sub
 
     Sub WähleDieNummer(TelNr As String)
