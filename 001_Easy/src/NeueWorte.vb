@@ -11,7 +11,10 @@ Public Class NeueWorte
         ' alone cannot restore it.
         If sWorte = 9 Then
             word = InputBox("Wie wird das Wort genau geschrieben?", "Abfrage", AnkommendesWort)
-            If word = "" Then Me.Close()
+            If word = "" Then
+                Me.Close()
+                Exit Sub
+            End If
             word = word & " "
         End If
         ' One line per word is appended, never rewritten: the upper-cased word, a space, for code
