@@ -86,7 +86,7 @@ Public Class Reportlisten
         ' separated by tabs, and the AlleFelder entry always comes first.
         Liste = s.ToString.Split(Chr(9))
         Lst.Items.Clear()
-        Lst.Update()
+        Lst.BeginUpdate()
         For ix = 0 To Liste.Length - 1
             If Liste(ix) <> "" Then
                 lElemente = Liste(ix).ToString.Split(Chr(8))

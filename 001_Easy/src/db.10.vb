@@ -314,7 +314,7 @@ EinfügenWirklich:
                 Else
                     LsvTab.Visible = False
                     FokusZeileEs = LsvTab.Items(LsvTabellenIndex).Text
-                    LsvTab.Update()
+                    LsvTab.BeginUpdate()
                     LsvTab.Items(LsvTabellenIndex).Remove()
                     LsvTab.EndUpdate()
                     ' After the last row is deleted, the index falls back to the new last row.

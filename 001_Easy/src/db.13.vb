@@ -431,7 +431,7 @@ etikettenRest:
         LsvTabellenIndex = 0   ' as in TabelleZusammenstellen
         LsvTab.Sorting = SortOrder.None
         TabellenKopf = " " & Chr(7) & "Datum/Uhrzeit  Aktion  Erstes Feld  DSN:"
-        LsvTab.Update()
+        LsvTab.BeginUpdate()
         LsvTab.Items.Add(TabellenKopf)
         For h = 0 To theLog1.Length - 2
             ' Item 0 is the header, so the count shown below is one less than the item count.

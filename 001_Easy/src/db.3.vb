@@ -238,7 +238,7 @@ Partial Public Class db
                     For w = 0 To LSVVorname.Items.Count - 1
                         If LSVVorname.Items(w).Text = Vornam Then Exit Sub
                     Next
-                    LSVVorname.Update()
+                    LSVVorname.BeginUpdate()
                     LSVVorname.Items.Add(Vornam)
                     LSVVorname.EndUpdate()
                     SpeicherVornamen()

@@ -382,7 +382,7 @@ Weiter:
         Dim I As Integer
         Lsv.Visible = False
         If BefehleFelderVariablenSammeln = False Then Lsv.Clear()
-        Lsv.Update()
+        Lsv.BeginUpdate()
         If Jaws Then Lsv.AccessibleName = "Felder"
 
         For I = 1 To FMenge
