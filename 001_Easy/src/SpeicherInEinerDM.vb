@@ -8,6 +8,7 @@ Public Class SpeicherInEinerDM
 
     Private Sub CmdOK_Click(sender As Object, e As EventArgs) Handles CmdOK.Click
         ' geht nur wenn die zu speichernde Datei im Ordner 'Dokumente' zur Verfügung steht
+        If LsvDmIndex >= LsvDm.Items.Count Then Exit Sub
         Dim SFileDM = LsvDm.Items(LsvDmIndex).Text.Substring(0, LsvDm.Items(LsvDmIndex).Text.IndexOf("  " & Chr(7) & "  "))
         SFileDM = PpDokumente & SFileDM
         TextStringFürDm = TextStringFürDm & Chr(6)
