@@ -22,7 +22,7 @@ Public Class TabellenFelder
             Case 27
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Case 32
-                If mld.Visible Then Exit Sub
+                If mld.Visible OrElse LstAlle.SelectedIndex < 0 Then Exit Sub
                 ' Keeps the cursor at the same position after removal. With 5 items, removing
                 ' index 4 leaves 4, so the index steps back to 3.
                 Dim Abstand As Integer = LstAlle.SelectedIndex
