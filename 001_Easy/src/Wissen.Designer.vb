@@ -48,7 +48,7 @@ Partial Class Wissen
         Me.Rtf.AccessibleName = "Ergebnisse"
         Me.Rtf.AcceptsTab = True
         Me.Rtf.AutoWordSelection = True
-        Me.Rtf.BackColor = System.Drawing.SystemColors.ControlText
+        Me.Rtf.BackColor = System.Drawing.SystemColors.Window
         Me.Rtf.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.Rtf.Cursor = System.Windows.Forms.Cursors.Default
         Me.Rtf.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
