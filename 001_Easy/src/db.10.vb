@@ -20,7 +20,7 @@ Partial Public Class db
     ''' </summary>
     Private Const MindestensZweiWorte As String = _
         " Do CaseElse EinzelschrittBeginn EinzelschrittEnde else End EndIf EndSelect EndSub ExitFor ExitLoop ExitSub " & _
-        "FeldinhalteÄndern IgnoriereDieNummernzeichenZeilen Jaws6PunkteCursor Jaws78PunkteCursor JawsSpracheAusschaltenJawsSpracheEinschalten " & _
+        "FeldinhalteÄndern IgnoriereDieNummernzeichenZeilen Jaws6PunkteCursor Jaws78PunkteCursor JawsSpracheAusschalten JawsSpracheEinschalten " & _
         "Konvert.Alle.Felder.Linksbündig Konvert.Datensatz.Groß Konvert.Datensatz.Klein Loop Next ProgrammierlaufAbbrechen Pause PlayFehlerton " & _
         "PlayKontrollton PrxZeileAusschalten PrxZeileEinschalten PlayWarnton Stop Suche_freie_MGNR Zähler.hochzählen Zähler.runterzählen " & _
         " Pa PaDreiklang Pais Pc PcDreiklang PcDreiklangHoch PcHoch Pcis Pd PdDreiklang Pdis Pe PeDreiklang Pf PfDreiklang Pfis Pg PgDreiklang Pgis Ph PhDreiklang " & _
@@ -44,6 +44,7 @@ Partial Public Class db
             Case Keys.Enter, Keys.Space
                 ' This needs a selected item. The account name is taken as everything after its
                 ' first nine characters.
+                If LstKonten.SelectedIndex = -1 Then Exit Sub
                 Dim Kontoname As String = LstKonten.SelectedItem.ToString.Substring(9)
                 LadeKonto(PpMKonten & Kontoname)
                 LstKonten.Items.Clear()
