@@ -240,7 +240,7 @@ Partial Public Class db
                     Feld(i) = ""
                     ' Lines of RDS carry a 20-character prefix before the field text. A line
                     ' shorter than that makes Remove throw, and the Catch below reports it.
-                    Feld(i) = BsFelder(BsFe).ToString.Remove(0, 20) & vbBack & FeldErw(i).ToString & Chr(7)
+                    Feld(i) = BsFelder(BsFe).ToString.Remove(0, 20)
                     Db(R) &= BsFelder(BsFe).ToString.Remove(0, 20) & vbBack & FeldErw(i).ToString & Chr(7)
                     Module1.DsBlock &= BsFelder(BsFe).ToString.Remove(0, 20) & vbLf
                     BsFe += 1
