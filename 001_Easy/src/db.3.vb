@@ -376,7 +376,8 @@ Partial Public Class db
             BsInsArray()
             BlockInhalt = ""
             ImFeldLänge = RDS.SelectionStart - ImFeldStart
-            ' Inside one field the block runs from ImFeldStart to the caret. Across fields it is
+            If ImFeldLänge < 0 Then ImFeldStart = RDS.SelectionStart : ImFeldLänge = -ImFeldLänge
+            ' Inside one field the block runs between ImFeldStart and the caret. Across fields it is
             ' the whole fields MarkeEins..BisI, each ending in LF.
             If MarkeEins = BisI Then
                 BlockInhalt = RDS.Text.Substring(ImFeldStart, ImFeldLänge)
