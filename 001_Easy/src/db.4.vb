@@ -108,10 +108,12 @@ Partial Public Class db
                 End If
                 If JaNein.DialogResult = DialogResult.Yes Or JaNein.DialogResult = DialogResult.None Then
                     If TxtName.ToLower.EndsWith(".rtf") Then
+                        Dim SaveInhalt As String = RPro.Text
                         RPro.Text = BlockInhalt
                         RPro.Visible = True
                         RPro.SaveFile(TxtName)
                         RPro.Visible = False
+                        RPro.Text = SaveInhalt
                     Else
                         ' Removing every CR first and then turning each LF into CRLF makes all
                         ' line ends CRLF. For example "a" & vbCrLf & "b" & vbLf & "c" gives CRLF
@@ -328,7 +330,7 @@ Partial Public Class db
                 End If
             Case VerdoppleElement
                 Dim Eintrag As String = LsvTab.Items.Item(LsvTabellenIndex).Text
-                LsvTab.Update()
+                LsvTab.BeginUpdate()
                 ' Items.Add(String) copies only the first column's text, not the subitems.
                 LsvTab.Items.Add(Eintrag)
                 LsvTab.EndUpdate()
