@@ -121,6 +121,11 @@ Partial Public Class db
             End If
         End If
 e1:
+        If dBName.StartsWith(BEL) Then
+            dBName = dBName.Substring(1)
+            DsBeimVerlassen0 = dBName.Substring(dBName.LastIndexOf(":") + 1)
+            dBName = dBName.Substring(0, dBName.LastIndexOf(":"))
+        End If
         Text = "Datenbank: " & dBName.Remove(0, dBName.LastIndexOf("\") + 1) & "  Easys " & ProgId.ToString
         LadeVornamen()
         KontaktDBAktiv = False
@@ -231,11 +236,6 @@ e1:
             CmRPro.Items.Add("Weitersuchen      F3")
             CmRPro.Items.Add(ZeigLogDatei)
         End If
-        If dBName.StartsWith(BEL) Then
-            dBName = dBName.Substring(1)
-            DsBeimVerlassen0 = dBName.Substring(dBName.LastIndexOf(":") + 1)
-            dBName = dBName.Substring(0, dBName.LastIndexOf(":"))
-        End If
         VCount = 0
         Verlauf.Clear()
         Laden()
@@ -260,7 +260,7 @@ e1:
                 "Bitte melde Deine letzte Aktion vor der Sicherung an Elrabex." & vbNewLine &
                  "Maile mich an unter support@mail.example." & vbNewLine &
                 "Die DB kann weiter genutzt werden, allerdings mit vermutlich verschobenen Feldhilfen!"
-            Prompt = vbNewLine & ":" & fHilfeBlock & ":"
+            Prompt &= vbNewLine & ":" & fHilfeBlock & ":"
             mld.ShowDialog()
         End If
         Datum6 = Format(Now, "dd.MM.").ToString & " "
@@ -316,7 +316,7 @@ e1:
                     Using reader As New IO.StreamReader(fName)
                         Do
                             Tmp = reader.ReadLine()
-                            If Tmp = Nothing Then Exit Do
+                            If Tmp Is Nothing Then Exit Do
                             az += 1
                         Loop
                     End Using
