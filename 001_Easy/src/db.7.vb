@@ -63,9 +63,9 @@ Partial Public Class db
                 Case "Datum.Index" '20.11.15
                     ' EVar(8) is read as an OLE Automation date, e.g. 2.0 gives 1 January 1900,
                     ' shown in the current culture's short format.
-                    VFKette &= Date.FromOADate(EVar(8)).ToShortDateString & " " '21.10.17
-                    If SpeicherArtI = 2 Then VFKette &= vbNewLine
                     Try '21.10.17
+                        VFKette &= Date.FromOADate(EVar(8)).ToShortDateString & " " '21.10.17
+                        If SpeicherArtI = 2 Then VFKette &= vbNewLine
                     Catch
                         Prompt = "Als Parameter muss ein 10stelliges Datum vorliegen!" &
                                  vbNewLine & "Aktueller Wert: " & Prompt &
@@ -168,10 +168,10 @@ Partial Public Class db
             Dim S = RDS.SelectionStart
             ' Each line of the block goes into its own field.
             Dim T As Array = DruckES.Split(vbLf) 'letzteZ<LF>füss
-            Dim U = Linie + Abfeld
+            Dim U = Linie
             ' The block's last line must land below FMenge. For example, with Linie + Abfeld = 5,
             ' FMenge = 8 and 3 lines, 5 + 2 = 7 fits.
-            If U + T.Length - 1 >= FMenge Then
+            If U + Abfeld + T.Length - 1 >= FMenge Then
                 Prompt = "Der Block passt nicht in den Datensatz!"
                 mld.ShowDialog()
             Else

@@ -142,6 +142,26 @@ Public Class DbTests
                End Sub)
     End Sub
 
+    ''' <summary>A block of lines goes into the fields from the caret's line on, on page 2 and after Ctrl+A too.</summary>
+    <Fact>
+    Public Sub J30_MehrzeiligerBlockAufSeite2NachStrgA()
+        Ui.Run(Sub()
+                   Dim f = Öffne()
+                   GetType(db).GetField("DefBSI", Bf).SetValue(f, 4)
+                   GetType(db).GetField("bSTotal", Bf).SetValue(f, 9.0F)
+                   Taste(f, Keys.PageDown)
+                   Taste(f, Keys.Control Or Keys.A)
+                   f.CmBlock.Close()
+                   Module1.DruckES = "a" & vbLf & "b"
+                   Rufe(f, "FügeTextEin")
+                   Dim z As String() = f.RDS.Text.Split(ControlChars.Lf)
+                   Assert.Equal("a", z(0).Substring(20))
+                   Assert.Equal("b", z(1).Substring(20))
+                   Assert.DoesNotContain(CStr(ChrW(7)), f.RDS.Text)
+                   Zu(f)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub J32_TabelleUndFiltertabelle()
         Ui.Run(Sub()
