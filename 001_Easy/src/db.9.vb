@@ -269,7 +269,12 @@ Weiter:
             II = 0
             Do
                 II += 1
-                If Db(II) = ChrW(0) Then Db(II) = Db(II + 1) : II -= 1 : Total -= 1
+                If Db(II) = ChrW(0) Then
+                    For J As Integer = II To Total - 1
+                        Db(J) = Db(J + 1)
+                    Next
+                    Dsn.RemoveAt(II) : II -= 1 : Total -= 1
+                End If
                 If II = Total Then Exit Do
             Loop
             TotalHat0drin = False
@@ -487,10 +492,15 @@ Weiter:
 
         Select Case e.KeyData
             Case Keys.Space, Keys.Enter
+                If BackgroundWorker1.IsBusy Then
+                    Prompt = "Speicherung aktuell nicht möglich. Bitte später wiederholen!"
+                    mld.ShowDialog()
+                    Exit Sub
+                End If
                 If LstAlleFeldnamen.SelectedIndex = 0 Then
                     NeuerFeldIndex = 1
                     LstAlleFeldnamen.SelectedIndex = -1
-                    fHilfeBlock = Chr(8) & Chr(8) & fHilfeBlock
+                    fHilfeBlock = Chr(8) & fHilfeBlock
                     ' Substring(2) drops a one-character element 0 and its Chr(7). Element 0
                     ' becomes Chr(6) and the new name becomes field 1.
                     KopfZeile = Chr(6) & Chr(7) & EingabeES & Chr(7) & KopfZeile.Substring(2)
@@ -568,6 +578,11 @@ Weiter:
                     Exit Select
                 End If
 
+                If BackgroundWorker1.IsBusy Then
+                    Prompt = "Speicherung aktuell nicht möglich. Bitte später wiederholen!"
+                    mld.ShowDialog()
+                    Exit Sub
+                End If
                 Dim Puf As String = ""
                 Puf = fName(0) & Chr(7)
                 KillFeldIndex = LstFNamen.SelectedIndex
