@@ -67,8 +67,8 @@ Public Class ersetzZeichenkette
     ''' all-caps or capitalized spelling.
     ''' </summary>
     Public Sub Konvert(Rein As String)
-        Dim I1 As Integer = 0
-        Dim i2 As Integer = 0
+        Dim I1 As Double = 0
+        Dim i2 As Double = 0
         Dim Tausch As Integer
         UniCodeSuchWort = ""
         Rein = Rein.ToString.Replace("<TAB>", vbTab)
@@ -104,9 +104,14 @@ Public Class ersetzZeichenkette
                 i2 = I1
             End If
             Rein = ""
-            For X As Integer = I1 To i2
-                Rein += ChrW(X)
-            Next
+            If I1 <= i2 And (I1 < -32768 Or i2 > 65535) Then
+                Prompt = "Erlaubte Werte liegen zwischen -32768 und 65535!" & vbCrLf & "Deine Eingabe: " & I1.ToString & "-" & i2.ToString
+                mld.ShowDialog()
+            ElseIf I1 <= i2 Then
+                For X As Integer = I1 To i2
+                    Rein += ChrW(X)
+                Next
+            End If
         End If
         FertigerString = Rein
     End Sub
