@@ -206,23 +206,22 @@ Endtry:
         B = B.Replace("=C3=9F", "ß")
 
         B = B.Replace("=C3=A4", "ä")
-        B = B.Replace("=C3=A9", "è")
-        B = B.Replace("=C3=AD", "Ã")
+        B = B.Replace("=C3=A9", "é")
+        B = B.Replace("=C3=AD", "í")
         B = B.Replace("=C3=B6", "ö")
         B = B.Replace("=C3=BC", "ü")
         B = B.Replace("=C4=85", "ä")
         B = B.Replace("=C5=82", "l")
-        B = B.Replace("=E2=80=BA=0A", "->")
+        B = B.Replace("=E2=80=BA" & vbCrLf, "->")
         B = B.Replace("=E2=82=AC", "Euro")
     End Sub
     Function Decode(ByVal Text As String) As String
-        ' Code page 1200 is UTF-16 little-endian, so every character becomes two bytes, which are
-        ' then read as single Windows-1252 characters. Example: "A" gives the bytes 41 00 and
-        ' comes back as "A" followed by a NUL character.
-        Dim UniEn As System.Text.Encoding = System.Text.Encoding.GetEncoding(1200)
-        Dim Bytes() As Byte = UniEn.GetBytes(Text)
+        ' Text whose UTF-8 bytes were read as Windows-1252 characters is turned back into those
+        ' bytes, which are then read as UTF-8. Example: "Ã¤" comes back as "ä".
+        Dim UniEn As System.Text.Encoding = System.Text.Encoding.UTF8
         Dim WanEn As System.Text.Encoding = System.Text.Encoding.GetEncoding(1252)
-        Return WanEn.GetString(Bytes)
+        Dim Bytes() As Byte = WanEn.GetBytes(Text)
+        Return UniEn.GetString(Bytes)
     End Function
     Private Sub TimernachEDK_Tick(sender As Object, e As EventArgs) Handles TimernachEDK.Tick
         ' Each timer disables itself first, so its key is sent only once per start.
@@ -312,7 +311,7 @@ Endtry:
                         x = SvrView(z).ToString.LastIndexOf(".") + 1
                         tv.Nodes(im1).Nodes(im2).Nodes(im3).Nodes.Add(SvrOrdner(z).ToString, SvrView(z).ToString.Substring(x))
                     Case 5
-                        tv.Nodes(im1).Nodes(im2).Nodes(im3).Nodes(im4).Nodes.Add(SvrOrdner(z).ToString, SvrView(z).ToString)
+                        tv.Nodes(im1).Nodes(im2).Nodes(im3).Nodes(im4).Nodes.Add(SvrOrdner(z).ToString, SvrView(z).ToString.Substring(SvrView(z).ToString.LastIndexOf(".") + 1))
                 End Select
             Catch
             End Try
