@@ -87,7 +87,7 @@ Partial Public Class mails
         Prompt = Prompt.Replace("Kr?mling", "Krömling")
         Prompt = Prompt.Replace("K?mmerer", "Kämmerer")
         Prompt = Prompt.Replace("le Gr??e", "le Grüße")
-        Prompt = Prompt.Replace("M?nchen", "München ")
+        Prompt = Prompt.Replace("M?nchen", "München")
         Prompt = Prompt.Replace("n?chtern", "nüchtern")
         Prompt = Prompt.Replace("verst?rk", "verstärk")
         Prompt = Prompt.Replace("Verst?rk", "Verstärk")
@@ -413,10 +413,9 @@ Partial Public Class mails
         Prompt = Prompt.Replace("l?cke", "lücke")
         Prompt = Prompt.Replace("L?cke", "Lücke")
         Prompt = Prompt.Replace("l?ssl", "lässl")
-        ' Only the second "?" is settled here, as ß. The first stays "?" for any later entry that
-        ' matches it.
-        Prompt = Prompt.Replace("m??ig", "m?ßig")
-        Prompt = Prompt.Replace("M??ig", "M?ßig")
+        ' Both marks are settled here, the first as ä and the second as ß.
+        Prompt = Prompt.Replace("m??ig", "mäßig")
+        Prompt = Prompt.Replace("M??ig", "Mäßig")
         Prompt = Prompt.Replace("M?cke", "Mücke")
         Prompt = Prompt.Replace("m?dch", "mädch")
         Prompt = Prompt.Replace("M?dch", "Mädch")
