@@ -91,9 +91,9 @@ Partial Public Class mails
                         Try
                             Messages.Add(client.GetMessage(iHoleSchleife))
                         Catch
-                            ' A message that cannot be downloaded is marked for deletion; a POP3
-                            ' server carries out deletions only when the session ends with QUIT.
-                            client.DeleteMessage(iHoleSchleife)
+                            ' A message that cannot be downloaded stays on the server and is
+                            ' skipped, so it is not marked for deletion.
+                            Continue For
                         End Try
                         Try
                             If MailAufServerLassen = "0" Then client.DeleteMessage(iHoleSchleife)
@@ -260,7 +260,7 @@ Doppelt:
         ' The search includes LsvAdrIndex itself; a further search moves on only if the index is
         ' advanced past the hit.
         For index As Integer = LsvAdrIndex To Lsv.Items.Count - 1
-            If Lsv.Items(index).ToString.Contains(LstSuchWort) Then
+            If Lsv.Items(index).ToString.ToLower.Contains(LstSuchWort) Then
                 LsvAdrIndex = index
                 Lsv.Items(index).Focused = True
                 Lsv.Items(index).EnsureVisible()
@@ -290,7 +290,7 @@ Doppelt:
             ' CRLF so Subject starts its own line.
             If MsgIdDerAngekommenenMail <> "" Then
                 A = "Message-ID: " & MsgIdDerAngekommenenMail
-                If RefString <> "" Then A &= vbCrLf & "Reference: " & RefString
+                If RefString <> "" Then A &= vbCrLf & "References: " & RefString
                 If Not A.EndsWith(vbCrLf) Then A &= vbCrLf
             End If
             ' Format uses the current culture, hence the translation; no zone offset is appended.
@@ -599,9 +599,9 @@ Imap:
         Dim FlipFlop As Boolean
         For A = 0 To Wo.Length - 1
             Check = Wo(A).ToString
+            If Check = "" Then FlipFlop = False
             If Check.Contains("_NextPart_") Or Check.Contains("==_mimepart") Or Check.StartsWith("Content-T") Then FlipFlop = True : Check = ""
             If FlipFlop = False Then B &= Check & "<br>"
-            If Check = "" Then FlipFlop = False
         Next
     End Sub
 
