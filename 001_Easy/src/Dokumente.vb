@@ -924,12 +924,12 @@ ho:
                 Dim S = Rtf.SelectionStart
                 ' This relies on the selection that BlockEndeMarkieren made, which starts at
                 ' BlockAnfang.
-                Rtf.Text = Rtf.Text.Remove(S, BlockInhalt.Length)
+                Rtf.Text = Rtf.Text.Remove(S, BlockEnde - BlockAnfang)
                 Rtf.SelectionStart = S
                 Exit Sub
             Case "Y Löschen   Entf."
                 Dim S = Rtf.SelectionStart
-                Rtf.Text = Rtf.Text.Remove(S, BlockInhalt.Length)
+                Rtf.Text = Rtf.Text.Remove(S, BlockEnde - BlockAnfang)
                 Rtf.SelectionStart = S
                 Exit Sub
             Case "Drucken   Strg+P"
@@ -946,7 +946,7 @@ ho:
                 e.SuppressKeyPress = True
                 CmBlock.Close()
                 Dim Sicher = Rtf.SelectionStart
-                Rtf.Text = Rtf.Text.Remove(Sicher, BlockInhalt.Length)
+                Rtf.Text = Rtf.Text.Remove(Sicher, BlockEnde - BlockAnfang)
                 Rtf.SelectionStart = Sicher
             Case Keys.C Or Keys.Control
                 CmBlock.Close()
@@ -958,7 +958,7 @@ ho:
                 Clipboard.SetText(BlockInhalt)
                 Dateiliste.Clear()
                 Dim Sicher = Rtf.SelectionStart
-                Rtf.Text = Rtf.Text.Remove(Sicher, BlockInhalt.Length)
+                Rtf.Text = Rtf.Text.Remove(Sicher, BlockEnde - BlockAnfang)
                 Rtf.SelectionStart = Sicher
             Case Keys.P Or Keys.Control
                 CmBlock.Close()

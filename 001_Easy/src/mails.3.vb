@@ -238,10 +238,12 @@ Partial Public Class mails
                     If TxtName.ToLower.EndsWith(".rtf") Then
                         ' The block is saved as RTF by briefly putting it into the body, then the
                         ' full text is restored.
-                        Dim ganzerText = RtfBody.Text
+                        Dim ganzerText = RtfBody.Rtf
+                        Dim merkPos = RtfBody.SelectionStart
                         RtfBody.Text = BlockInhalt
                         RtfBody.SaveFile(TxtName)
-                        RtfBody.Text = ganzerText
+                        RtfBody.Rtf = ganzerText
+                        RtfBody.SelectionStart = merkPos
                     Else
                         ' Stripping CR first, then turning LF into CR LF, gives uniform CR LF
                         ' whatever the mix was.
@@ -255,9 +257,9 @@ Partial Public Class mails
             Case "X Ausschneiden"
                 Clipboard.SetText(BlockInhalt)
                 Dim xx = RtfBody.SelectionStart
-                ' Removes BlockInhalt.Length characters from the selection start. This assumes the
+                ' Removes the length of the marked range from the selection start. This assumes the
                 ' selection still starts at the marked block start.
-                RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
+                RtfBody.Text = RtfBody.Text.Remove(xx, BlockEnde - Module1.BlockAnfang)
                 RtfBody.SelectionStart = xx
 
             Case "C Kopieren"
@@ -266,7 +268,7 @@ Partial Public Class mails
 
             Case "Y Löschen   Entf."
                 Dim xx = RtfBody.SelectionStart
-                RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
+                RtfBody.Text = RtfBody.Text.Remove(xx, BlockEnde - Module1.BlockAnfang)
                 RtfBody.SelectionStart = xx
 
             Case "Drucken   Strg+P"
@@ -302,7 +304,7 @@ Partial Public Class mails
                 e.SuppressKeyPress = True
                 CmBlock.Close()
                 Dim xx = RtfBody.SelectionStart
-                RtfBody.Text = RtfBody.Text.Remove(xx, BlockInhalt.Length)
+                RtfBody.Text = RtfBody.Text.Remove(xx, BlockEnde - Module1.BlockAnfang)
                 RtfBody.SelectionStart = xx
             Case Keys.Control Or Keys.P
                 CmBlock.Close()

@@ -157,11 +157,11 @@ Public Class notizen
                 Dim t As Integer = rtf.SelectionStart
                 ' The block's length is cut at the caret, which relies on the caret still standing
                 ' at the block start set by BlockendeMarkieren.
-                rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
+                rtf.Text = rtf.Text.Remove(t, NotizBlockEnde - NotizBlockAnfang)
                 rtf.SelectionStart = t
             Case "Y Löschen   Entf."
                 Dim t As Integer = rtf.SelectionStart
-                rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
+                rtf.Text = rtf.Text.Remove(t, NotizBlockEnde - NotizBlockAnfang)
                 rtf.SelectionStart = t
             Case "Drucken   Strg+P"
                 DruckES = BlockInhalt
@@ -177,7 +177,7 @@ Public Class notizen
                 e.SuppressKeyPress = True
                 CmBlock.Close()
                 Dim t As Integer = rtf.SelectionStart
-                rtf.Text = rtf.Text.Remove(t, BlockInhalt.Length)
+                rtf.Text = rtf.Text.Remove(t, NotizBlockEnde - NotizBlockAnfang)
                 rtf.SelectionStart = t
             Case Keys.Control Or Keys.P
                 CmBlock.Close()

@@ -16,7 +16,7 @@ Partial Public Class texte
 
     Private Sub CmBlock_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles CmBlock.ItemClicked
         CmBlock.Close()
-        Dim l As Integer = BlockInhalt.Length
+        Dim l As Integer = BlockEnde - BlockAnfang
         Select Case e.ClickedItem.ToString
             Case "C Kopieren"
                 Clipboard.SetText(BlockInhalt)
@@ -134,7 +134,7 @@ wenigerals81:
                 rtf.SelectionStart = offset
             Case "Y Löschen   Entf."
                 Dim offset As Integer = rtf.SelectionStart
-                rtf.Text = rtf.Text.Remove(offset, BlockInhalt.Length)
+                rtf.Text = rtf.Text.Remove(offset, l)
                 rtf.SelectionStart = offset
         End Select
     End Sub
@@ -145,7 +145,7 @@ wenigerals81:
                 CmBlock.Close()
                 e.SuppressKeyPress = True
                 Dim offset As Integer = rtf.SelectionStart
-                rtf.Text = rtf.Text.Remove(offset, BlockInhalt.Length)
+                rtf.Text = rtf.Text.Remove(offset, BlockEnde - BlockAnfang)
                 rtf.SelectionStart = offset
 
             Case (Keys.Control Or Keys.P)

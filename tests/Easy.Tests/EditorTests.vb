@@ -165,6 +165,15 @@ Public Class EditorTests
                    Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
                    Assert.Equal("Anfang Ende neu", t.rtf.Text)
                    Assert.Equal(0, t.rtf.SelectionLength)
+                   ' A link wrapped over two lines is deleted whole.
+                   t.rtf.Text = "x http://ab" & vbLf & "cd y"
+                   t.rtf.SelectionStart = 2
+                   Taste(t, Keys.Control Or Keys.F1)
+                   t.rtf.SelectionStart = 14
+                   Taste(t, Keys.Control Or Keys.F2)
+                   Menü(t, t.CmBlock, "CmBlock_ItemClicked", "Y Löschen   Entf.")
+                   Assert.Equal("x  y", t.rtf.Text)
+                   t.rtf.Text = "Anfang Ende neu"
                    ' Delete in the shown block menu, as Mono hands it on (PreviewKeyDown only)
                    t.rtf.SelectionStart = 7
                    Taste(t, Keys.Control Or Keys.F1)
