@@ -76,8 +76,8 @@ Partial Public Class mails
                         ' + 1.
                         For u As Integer = 0 To KFMenge - 4
                             Dim ÜK As String = ""
-                            If u = ZunameK Then ÜK = EingabeES.Substring(EingabeES.IndexOf(" ") + 1)
-                            If u = VornameK Then ÜK = EingabeES.Remove(EingabeES.IndexOf(" "))
+                            If u = ZunameK Then ÜK = z
+                            If u = VornameK Then ÜK = i
                             If u = MailK Then ÜK = AdressenSchwung(0).ToString
                             kAlleFelder(kTotal) &= ÜK & Chr(7)
                         Next
