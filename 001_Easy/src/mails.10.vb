@@ -394,6 +394,8 @@ Endtry:
                     Dateiliste.Remove(Name)
                     If Dateiliste.Count > 0 Then
                         My.Computer.Clipboard.SetFileDropList(Dateiliste)
+                    Else
+                        My.Computer.Clipboard.Clear()
                     End If
                 End If
                 Exit Sub
