@@ -88,10 +88,12 @@ Partial Public Class mails
 99:     'weiter hier
 
         Try
-            ' Errors are ignored, so the list item below is removed even if the folder could not
-            ' be deleted.
+            ' If the folder cannot be deleted, the error is shown and the list item stays.
             My.Computer.FileSystem.DeleteDirectory(X, FileIO.DeleteDirectoryOption.DeleteAllContents)
         Catch
+            xf()
+            MessageBox.Show(ErrorToString())
+            Exit Sub
         End Try
         LsvThemen.Update()
         LsvThemen.Items(LsvThemenIndex).Remove()
@@ -507,9 +509,9 @@ Partial Public Class mails
                 Try
                     ' A name equal to the current last path segment goes through EasysTmpDir as an
                     ' intermediate name, since a direct rename to the same name would be refused.
-                    If AktPfad.EndsWith("\" & EingabeES.ToLower & "\") = True Then
+                    If AktPfad.ToLower.EndsWith("\" & EingabeES.ToLower & "\") = True Then
                         .RenameDirectory(AktPfad, EasysTmpDir)
-                        .RenameDirectory(AktPfad & EasysTmpDir, EingabeES)
+                        .RenameDirectory(Path.Combine(Path.GetDirectoryName(AktPfad.TrimEnd("\"c)), EasysTmpDir), EingabeES)
                     Else
                         .RenameDirectory(AktPfad, EingabeES)
                     End If
