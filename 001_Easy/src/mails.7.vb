@@ -60,11 +60,12 @@ Partial Public Class mails
                         LI.SubItems.Add(Nachricht.Headers.Subject.ToString)
                     End If
                 Catch ex As Exception
+                    LI.SubItems.Add("")
                 End Try
 
                 Try
                     If ThemenWahl And Not KommeVonThemenWahl Then
-                        Rein = Nachricht.Headers.Subject.ToString
+                        Rein = If(Nachricht.Headers.Subject, "")
                         BetreffBereinigen()
 
                         If Rein = "" Then Rein = "Mails ohne Betreff"
@@ -77,7 +78,12 @@ Partial Public Class mails
                         Err.Number = -1
 
                         If Not My.Computer.FileSystem.DirectoryExists(AktPfad & Rein) Then
-                            My.Computer.FileSystem.CreateDirectory(AktPfad & Rein)
+                            Try
+                                My.Computer.FileSystem.CreateDirectory(AktPfad & Rein)
+                            Catch
+                                verweigert &= AktPfad & Rein & vbCrLf
+                                GoTo WeiterGehts
+                            End Try
                         End If
                         ' A folder that could not be created is collected for the report, and the
                         ' mail is left where it is.
@@ -103,7 +109,7 @@ WeiterGehts:
                 ' View 0 shows the first To recipient. Any other view shows the attachment count,
                 ' left empty when there are none.
                 If MailAnsichtI = 0 Then
-                    LI.SubItems.Add(Nachricht.Headers.To(0).ToString)
+                    LI.SubItems.Add(If(Nachricht.Headers.To.Count > 0, Nachricht.Headers.To(0).ToString, ""))
                 Else
                     Dim anh As Integer = Nachricht.FindAllAttachments().Count
 

@@ -312,6 +312,26 @@ Public Class MailTests
                End Sub)
     End Sub
 
+    ''' <summary>A mail with no To (only Bcc) is listed and shown in the view with the recipient column.</summary>
+    <Fact>
+    Public Sub J27_MailOhneEmpfängerInDerEmpfängeransicht()
+        Dim t = Tag("J27o"), p = "", ansicht = Module1.MailAnsichtI
+        Ui.Run(Sub()
+                   Try
+                       p = Eml(t)
+                       Dim ohne = MimeMessage.Load(p) : ohne.To.Clear() : ohne.WriteTo(p)
+                       Module1.MailAnsichtI = 0
+                       Dim m = MailsÖffnen()
+                       OrdnerÖffnen(m, "Posteingang")
+                       MailWählen(m, t)
+                       Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
+                   Finally
+                       Module1.MailAnsichtI = ansicht
+                       Schließen(p)
+                   End Try
+               End Sub)
+    End Sub
+
     ''' <summary>Down to a later mail, Escape, Enter on the same folder: the first mail is selected and shown, and Entf takes that one.</summary>
     <Fact>
     Public Sub J27_EntfNachWiederöffnenNimmtDieGezeigteMail()
