@@ -269,7 +269,6 @@ LabelRechenergebnis:
                         ' AktPfad must start with PpM; if AktPfad is shorter than PpM, Substring
                         ' throws.
                         AktuellerMailOrdner = AktPfad.Substring(PpM.Length)
-                        Gießkanne(FokusWort)
                     End If
                 Else
                     Exit Sub
