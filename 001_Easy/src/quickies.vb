@@ -8,6 +8,7 @@ Public Class quickies
     Private LBoxIndex As Integer = 0
 
     Private Sub Bearbeiten()
+        If lsv.Items.Count = 0 Then Exit Sub
         If LBoxIndex = -1 Then LBoxIndex = 0
         EingabeES = ChrW(7) & lsv.Items(LBoxIndex).Text
         ' Cancel keeps the entry from being opened when this dialog closes for editing.
@@ -69,7 +70,7 @@ Public Class quickies
         End Select
     End Sub
     Private Sub Löschen()
-        If LBoxIndex = -1 Then Exit Sub
+        If LBoxIndex = -1 OrElse LBoxIndex >= lsv.Items.Count Then Exit Sub
         ' The entry's name is the text before its first space.
         Prompt = "Den Quickstart """ & lsv.Items(LBoxIndex).Text.Substring(0, lsv.Items(LBoxIndex).Text.IndexOf(" ")) & """ löschen?"
         ' Reset so a Yes left over from an earlier use of JaNein does not count.
