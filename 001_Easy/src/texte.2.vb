@@ -166,7 +166,7 @@ Partial Public Class texte
                     If jZ(x) = "" Or jZ(x) = "." Then jZ(x) = "0"
                     If jZ(x).ToString.Contains(" ") Then
                         AuswahlAbbruch()
-                        Prompt = "Der Wert: " & jZ(x).ToString & " in Zeile " & Zeile.ToString & vbCrLf &
+                        Prompt = "Der Wert: " & jZ(x).ToString & " in Zeile " & (Zeile + 1).ToString & vbCrLf &
                                   "kann nicht addiert werden!"
                         mld.ShowDialog()
                         Exit Sub
