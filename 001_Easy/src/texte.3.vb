@@ -29,6 +29,7 @@ Partial Public Class texte
                 ' This line changes the document. A final line feed is added so IndexOf below
                 ' always finds the end of the current line.
                 If Not rtf.Text.EndsWith(vbLf) Then rtf.Text += vbLf
+                rtf.SelectionStart = Z
                 Dim I As Integer = rtf.Text.Substring(rtf.GetFirstCharIndexOfCurrentLine).IndexOf(vbLf)
                 ' Pads the line with spaces up to the requested column. For example, a line of
                 ' length 5 and column 10 gets 5 spaces, and the caret then lands after the ninth
@@ -56,7 +57,7 @@ Partial Public Class texte
                     ' character offset.
                     x2 += tZ(k).ToString.Length + 1
                 Next
-                Prompt = "Das Dokument hat weniger als " & I.ToString & " Zeilen!" : mld.ShowDialog()
+                Prompt = "Das Dokument hat weniger als " & (I + 1).ToString & " Zeilen!" : mld.ShowDialog()
             Case "Gehe zu Absatz Nr."
                 EingabeES = "      Absatznummer? "
                 WortEingabe.ShowDialog()
@@ -233,7 +234,7 @@ Textstatistik:
             End If
         Next
         Prompt &= "Zeile " & (MaxZeile + 1).ToString & " ist die längste mit " & MaxZeichen.ToString & " Zeichen" & vbCrLf
-        Prompt &= "Zeile " & (MinZeile + 1).ToString & " ist die kürzeste mit " & MinZeichen.ToString & " Zeichen" & vbCrLf
+        If MaxZeichen > 0 Then Prompt &= "Zeile " & (MinZeile + 1).ToString & " ist die kürzeste mit " & MinZeichen.ToString & " Zeichen" & vbCrLf
         '' wie viele doppelte Leerzeilen gibt es?
         EingabeES = vbLf & vbLf & vbLf
         AnzahlTrefferinEinemString(rtf.Text, EingabeES)
