@@ -73,10 +73,10 @@ Breite:
                     If TxtName.ToLower.EndsWith(".rtf") Then
                         ' SaveFile writes the control's own content. The text is swapped for
                         ' the block, saved, then the full text is put back.
-                        Dim H As String = rtf.Text
+                        Dim H As String = rtf.Rtf
                         rtf.Text = BlockInhalt
                         rtf.SaveFile(TxtName)
-                        rtf.Text = H
+                        rtf.Rtf = H
                     Else
                         ' Line ends are normalised to CRLF: "a\r\nb\nc" is written as
                         ' "a\r\nb\r\nc". The False argument overwrites an existing file.
@@ -549,8 +549,8 @@ Abbruch:
                             ' Every kept word gets a trailing space, so rebuilt lines end with
                             ' a space.
                             If Not iNum = WortNummer Then neuerZeileninhalt &= tLZ(iNum).ToString & " "
-                            tZ(num) = neuerZeileninhalt
                         Next
+                        tZ(num) = neuerZeileninhalt
                         My.Computer.FileSystem.WriteAllText(ErzeugtDurch, tZ(num).ToString & vbLf, True)
                     Next
                     LblMoment.Visible = False

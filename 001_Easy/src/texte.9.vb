@@ -141,13 +141,12 @@ Textanfang:
         For i = 0 To tZ.Length - 1
             jZ = tZ(i).ToString.Split(" ")
             Dim Y As String = ""
-            ' With x = 2 the last word of each line is dropped. A one-word line is not entered by
-            ' this loop and stays unchanged.
+            ' With x = 2 the last word of each line is dropped.
             For j = 0 To jZ.Length - x
                 ' Every kept word is followed by a space, so each rebuilt line ends in a space.
                 If j <> WortNummer Then Y += jZ(j).ToString & " "
-                tZ(i) = Y
             Next
+            tZ(i) = Y
             rtf.Text += tZ(i).ToString & vbLf
         Next
         AuswahlAbbruch()
