@@ -2450,9 +2450,12 @@ lerNochMal:
         Dim Posi As Integer = Rtf.SelectionStart
         EingabeES = "    Unicodezeichen? "
         WortEingabe.ShowDialog()
-        Dim Unicod As Integer = CInt(Val(EingabeES))
-        Rtf.Text = Rtf.Text.Insert(Rtf.SelectionStart, ChrW(Unicod))
-        Rtf.SelectionStart = Posi + 1
+        Dim UnicodD As Double = Val(EingabeES)
+        If UnicodD < -32768 Or UnicodD > &H10FFFF Then Exit Sub
+        Dim Unicod As Integer = CInt(UnicodD)
+        Dim Zeichen As String = If(Unicod > 65535, Char.ConvertFromUtf32(Unicod), CStr(ChrW(Unicod)))
+        Rtf.Text = Rtf.Text.Insert(Rtf.SelectionStart, Zeichen)
+        Rtf.SelectionStart = Posi + Zeichen.Length
         Xk()
     End Sub
 

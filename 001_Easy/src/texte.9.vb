@@ -162,12 +162,15 @@ Textanfang:
         EingabeES = "    Unicodezeichen? "
         WortEingabe.ShowDialog()
         ' Val reads the leading number of the input, so "65" inserts "A". Input without a leading
-        ' number gives 0. ChrW throws for values above 65535.
-        Dim UCodeI As Integer = (Val(EingabeES))
-        rtf.Text = rtf.Text.Insert(SelStart, ChrW(UCodeI))
+        ' number gives 0. Values above 65535 are inserted as a surrogate pair.
+        Dim UCodeD As Double = Val(EingabeES)
+        If UCodeD < -32768 Or UCodeD > &H10FFFF Then Exit Sub
+        Dim UCodeI As Integer = UCodeD
+        Dim Zeichen As String = If(UCodeI > 65535, Char.ConvertFromUtf32(UCodeI), CStr(ChrW(UCodeI)))
+        rtf.Text = rtf.Text.Insert(SelStart, Zeichen)
         ' Replacing rtf.Text moves the caret, so it is set explicitly to just after the inserted
         ' character.
-        rtf.SelectionStart = SelStart + 1
+        rtf.SelectionStart = SelStart + Zeichen.Length
         Xk()
     End Sub
     Public Sub WiSiG()

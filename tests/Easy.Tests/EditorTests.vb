@@ -263,6 +263,10 @@ Public Class EditorTests
                    t.rtf.Text = "Maedchen" & vbLf & "aergern"
                    Taste(t, Keys.Control Or Keys.Alt Or Keys.U)
                    Assert.Equal("Mädchen" & vbLf & "ärgern", t.rtf.Text)
+                   ' A code above 65535 goes in as one character.
+                   t.rtf.Text = "" : Ui.Antwort = DialogResult.OK : Ui.Eingabe = "128512"
+                   Taste(t, Keys.Alt Or Keys.U)
+                   Assert.Equal(Char.ConvertFromUtf32(128512), t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
