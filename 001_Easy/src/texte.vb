@@ -76,7 +76,7 @@ Partial Public Class texte
         '
         'SaveFileDialog1
         '
-        Me.SaveFileDialog1.CheckFileExists = True
+        Me.SaveFileDialog1.CheckFileExists = False
         '
         'TimerStatus
         '
