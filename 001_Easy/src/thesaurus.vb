@@ -34,12 +34,11 @@ Public Class thesaurus
             Do
                 ThesTotal += 1
                 Thes(ThesTotal) = sR.ReadLine
-                ' Both a blank line and the end of the file end the read, so lines after a blank
-                ' line are not loaded.
-                If Thes(ThesTotal) = "" Then Exit Do
-                ' A prefix match on the whole line. If several lines match, AktI ends on the last
-                ' one and Lst collects the items of all of them.
-                If Thes(ThesTotal).ToLower.StartsWith(SynSuchWort) = True Then
+                ' Only the end of the file ends the read; ReadLine then returns Nothing.
+                If Thes(ThesTotal) Is Nothing Then Exit Do
+                ' A prefix match on the whole line. If several lines match, only the first one
+                ' is taken into AktI and Lst.
+                If AktI = -1 AndAlso Thes(ThesTotal).ToLower.StartsWith(SynSuchWort) = True Then
                     AktI = ThesTotal
                     Dim jZ As Array = Thes(ThesTotal).Split(";")
                     For j = 0 To jZ.Length - 1
@@ -114,13 +113,14 @@ Public Class thesaurus
 
     Private Sub Synonymzufügen()
         If KommeVonWorteingabe = True Then Exit Sub
+        If AktI = -1 Then Exit Sub
         Dim tES As String = EingabeES
         EingabeES = "    Synonym zufügen "
         WortEingabe.ShowDialog()
         ' Read as (DialogResult = vbOK) = False.
-        If WortEingabe.DialogResult = vbOK = False Then Exit Sub
+        If WortEingabe.DialogResult = vbOK = False Then EingabeES = tES : Exit Sub
         EingabeES = EingabeES.Trim
-        If EingabeES = "" Then Exit Sub
+        If EingabeES = "" Then EingabeES = tES : Exit Sub
         Dim NeueZeile As String = Thes(AktI).ToString & ";" & EingabeES
         Thes(AktI) = NeueZeile
         SpeicherThesaurus()

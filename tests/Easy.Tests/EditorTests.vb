@@ -137,6 +137,16 @@ Public Class EditorTests
                                End Function
                    F.thesaurus.ShowDialog()
                    Assert.Contains("Wohnstätte", gefunden)
+                   ' Ctrl+N on a word without synonyms adds nothing.
+                   Module1.SynSuchWort = "xyzqq"
+                   Ui.Vorher = Function(d As Form) As Boolean
+                                   If TypeOf d IsNot thesaurus Then Return False
+                                   Taste(d, Keys.Control Or Keys.N, "Lst_KeyDown")
+                                   d.Close()
+                                   Return True
+                               End Function
+                   F.thesaurus.ShowDialog()
+                   Assert.DoesNotContain("xyzqq", File.ReadAllText(Module1.ThesaurusDatei).ToLower)
                    Schließe()
                End Sub)
     End Sub
