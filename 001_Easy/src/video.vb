@@ -145,7 +145,7 @@ Public Class video
     Private Sub SpeicherTextMarken()
         'Sprungmarke beim Verlassen unveränderecd,
         'damit beim auseinander gedriekten Event keine Neue geschrieben wird
-        If VideoDatei.EndsWith(".m3u") Then Exit Sub
+        If VideoDatei.EndsWith(".m3u") OrElse tm Is Nothing Then Exit Sub
         'erstmal die Marke einsetzen
         tm(9) = AxWindowsMediaPlayer1.Ctlcontrols.currentPosition.ToString
 
@@ -229,7 +229,7 @@ Public Class video
         ' This runs once, 2.5 s after Shown, when the duration should be known. For example, 754.4
         ' s gives std = 34 and t = 12, shown as "Spielzeit 12:34".
         Dim t As Single = CSng(AxWindowsMediaPlayer1.currentMedia.duration)
-        Dim std As Integer = CInt(t Mod 60)
+        Dim std As Integer = CInt(Int(t Mod 60))
         If std < 10 Then a = "0"
         t = Int(t / 60)
         Dim b As String = ""
