@@ -163,7 +163,7 @@ EINLESEN:
                 AddHandler t.Tick, Sub()
                                        If (ActiveForm Is Nothing Or ActiveForm Is Me) And Now < bis Then Exit Sub
                                        t.Dispose()
-                                       MenüsAnschließen(Nothing, Nothing)
+                                       FormenAnschließen(Nothing, Nothing)
                                        SendKeys.Send("n")
                                    End Sub
                 t.Start()

@@ -108,7 +108,7 @@ Public Class DbTests
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Equal(0, Wert(f, "Abfeld"))
                    ' A block deleted inside a field leaves nothing selected: the next key goes in at the caret.
-                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                   Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                    f.RDS.Select(20, 0)
                    ' The field under the caret (Linie) is taken at KeyUp of Up, as the user reaches the line.
                    Rufe(f, "RDS_KeyUp", f.RDS, New KeyEventArgs(Keys.Up))

@@ -155,7 +155,7 @@ Public Class EditorTests
     Public Sub J15_BlockKopierenUndLoeschen()
         Ui.Run(Sub()
                    Dim t = Öffne("j15.txt", "Anfang Mitte Ende")
-                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                   Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                    t.rtf.SelectionStart = 7
                    Taste(t, Keys.Control Or Keys.F1)
                    t.rtf.SelectionStart = 13
@@ -393,7 +393,7 @@ Public Class EditorTests
                                    If TypeOf d IsNot notizen Then Return False
                                    Dim n = CType(d, notizen)
                                    ' After a block (Ctrl+F1/F2) the new note selects nothing, as on Windows.
-                                   Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                                   Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                                    n.rtf.Select(0, 5)
                                    Taste(n, Keys.F5)
                                    markiert = n.rtf.SelectionLength

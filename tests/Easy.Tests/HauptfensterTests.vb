@@ -232,7 +232,7 @@ Public Class HauptfensterTests
                    e.Show()
                    Ui.Warte(200)
                    Try
-                       Module1.MenüsAnschließen(Nothing, EventArgs.Empty)
+                       Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                        ' as Windows' tree view: the next node with that letter, round to the first
                        For Each t In {"Ordnerkurzangaben festlegen für", "OrdnerVoreinstellungen ändern für", "Ordnerkurzangaben festlegen für"}
                            Rufe(e.Tv, "OnKeyPress", New KeyPressEventArgs("o"c))

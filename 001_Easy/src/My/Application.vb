@@ -3,7 +3,7 @@ Namespace My
     Partial Friend Class MyApplication
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.Easy.Form1
-            AddHandler System.Windows.Forms.Application.Idle, AddressOf MenüsAnschließen
+            AddHandler System.Windows.Forms.Application.Idle, AddressOf FormenAnschließen
             AppsTaste()
             System.Windows.Forms.Application.AddMessageFilter(New UnterdrücktesZeichen)
             System.Windows.Forms.Application.AddMessageFilter(New FremdeLeertaste)
