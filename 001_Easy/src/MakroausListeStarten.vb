@@ -31,7 +31,7 @@ Public Class MakroausListeStarten
         LblStatus.Text = Lst.Items.Count.ToString & Prompt & " vorhanden"
     End Sub
 
-    Private Sub MakroausListeStarten_Shown(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+    Private Sub MakroausListeStarten_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
         If Lst.Items.Count > 0 Then Lst.SelectedIndex = 0
     End Sub
 
