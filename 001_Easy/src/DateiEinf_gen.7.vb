@@ -5,7 +5,7 @@
     Private Const AudioEndungen As String = " .m4a .mp2 .mp3 .wav .wma "
     Private BrennerVon As Control
 
-    Private Sub DateiEinfügen_Shown2(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub DateiEinfügen_ShownNeueDatei(sender As Object, e As EventArgs) Handles Me.Shown
         EDatei = ""
         If NDBAnlegen Or NDMAnlegen Or NEditAnlegen Then TimerWarte.Enabled = True
     End Sub
@@ -78,7 +78,7 @@
 
     ' Windows' TreeView selects the folder whose name begins with the letters typed; Mono's does not.
     ' This tree takes the search of the others (BaumSuche) from KeyDown, as Mono's SendKeys raises no KeyPress.
-    Private Sub Tv_KeyDown2(sender As Object, e As KeyEventArgs) Handles Tv.KeyDown
+    Private Sub Tv_KeyDownBuchstabe(sender As Object, e As KeyEventArgs) Handles Tv.KeyDown
         Dim z = Zeichen(e.KeyCode)
         If (e.Modifiers And Not Keys.Shift) = Keys.None And z <> "" Then BaumSuche(Tv, z(0))
     End Sub
