@@ -62,7 +62,7 @@ Breite:
                 Xk()
             Case "Speichere Block"
                 ' The block file's name is asked in TxtName; the editor keeps its own file.
-                Dim TextName As String = TxtName
+                Dim EditorDatei As String = TxtName
                 SichernUnter()
                 SuffixundOrdnerDran()
                 ' Reset to None so that, when the file does not exist and no question is
@@ -89,7 +89,7 @@ Breite:
                     Xk()
                     rtf.SelectionLength = 0
                 End If
-                TxtName = TextName
+                TxtName = EditorDatei
 
             Case "Konvertiere Text nach Unicode Braille"
                 ' The removal length is taken before the converter runs. The converted
