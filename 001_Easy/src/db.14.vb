@@ -436,20 +436,20 @@ Endlose:
         ' space changes nothing.
         If vRein.ToString.Contains("  ") Then
 
-            Dim fxf As Array = RDS.Text.Split(ChrW(10))
+            Dim BsZeilen As Array = RDS.Text.Split(ChrW(10))
             If AnredeFeld <> -1 Then
                 ' A vRein ending in " Herrn" sets "Herrn", anything else sets "Frau".
                 If vRein.ToString.EndsWith(" Herrn") Then ' Das bedeutet, daß das Feld Anrede im Datensatz immer die "Anrede" ist
                     ' Manchmal ist die Namens-Unterscheidung eine Abteilung
-                    fxf.SetValue(fxf.GetValue(AnredeFeld).ToString.Substring(0, 20) & "Herrn", AnredeFeld) ' Diese Konstruktion läßt es zu, daß es keine "Anrede" gibt, sondern daß es irgendetwas ist
+                    BsZeilen.SetValue(BsZeilen.GetValue(AnredeFeld).ToString.Substring(0, 20) & "Herrn", AnredeFeld) ' Diese Konstruktion läßt es zu, daß es keine "Anrede" gibt, sondern daß es irgendetwas ist
                 Else
-                    fxf.SetValue(fxf.GetValue(AnredeFeld).ToString.Substring(0, 20) & "Frau", AnredeFeld)
+                    BsZeilen.SetValue(BsZeilen.GetValue(AnredeFeld).ToString.Substring(0, 20) & "Frau", AnredeFeld)
                 End If
             End If
             Dim fE As String = ""
-            For I As Int32 = 0 To fxf.Length - 1
-                If I = VornameFeld Then fxf.SetValue(fxf.GetValue(I).ToString.Substring(0, 20) & vRein.ToString.Substring(0, vRein.IndexOf("  ")), I)
-                fE &= fxf.GetValue(I).ToString & ChrW(10)
+            For I As Int32 = 0 To BsZeilen.Length - 1
+                If I = VornameFeld Then BsZeilen.SetValue(BsZeilen.GetValue(I).ToString.Substring(0, 20) & vRein.ToString.Substring(0, vRein.IndexOf("  ")), I)
+                fE &= BsZeilen.GetValue(I).ToString & ChrW(10)
             Next
             OffsetimDS = RDS.SelectionStart
             RDS.Text = fE.ToString

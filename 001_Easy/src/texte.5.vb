@@ -182,13 +182,13 @@ wenigerals81:
                     ' first empty line therefore also ends the list. Lines without a space are
                     ' skipped.
                     If ZeileX = "" Then Exit Do
-                    Dim XxX As Integer = InStr(ZeileX, " ")
-                    If XxX > 0 Then
+                    Dim LeerPos As Integer = InStr(ZeileX, " ")
+                    If LeerPos > 0 Then
                         ' The first space splits a line into display name and program path. A
                         ' braille blank marks the split, and LstÖffnenMit_KeyDown starts the
                         ' program from the text after it. "Editor notepad.exe" runs
                         ' notepad.exe.
-                        ZeileX = ZeileX.Substring(0, XxX) & "                                         ⠀" & ZeileX.Substring(XxX)
+                        ZeileX = ZeileX.Substring(0, LeerPos) & "                                         ⠀" & ZeileX.Substring(LeerPos)
                         LstÖffnenMit.Items.Add(ZeileX.ToString())
                     End If
                 Loop
@@ -433,8 +433,8 @@ Abbruch:
                 If FokusWort = "" And rtf.SelectionLength = 0 Then Exit Sub
                 Dim StR As String = ""
                 StR = LstÖffnenMit.SelectedItem.ToString
-                Dim XxX As Integer = InStr(StR, "⠀")
-                StR = StR.Substring(XxX)
+                Dim TrennPos As Integer = InStr(StR, "⠀")
+                StR = StR.Substring(TrennPos)
                 LstÖffnenMit.Visible = False
                 If rtf.SelectionLength > 0 Then FokusWort = rtf.SelectedText
                 ' Except for these two programs, each space becomes " " inside the argument,
