@@ -17,8 +17,8 @@ Public Class DateiTests
         Ui.Warte(200)
     End Sub
 
-    ''' <summary>A menu text the file manager keeps in a private constant.</summary>
-    Private Shared Function K(name As String) As String
+    ''' <summary>A text the file manager keeps in a private constant (menu items, the new-database notice).</summary>
+    Private Shared Function Konstante(name As String) As String
         Return CStr(GetType(DateiEinfügen).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
     End Function
 
@@ -291,7 +291,7 @@ Public Class DateiTests
                    For Each t In {New String() {"bild.png", "PngNachPdfC", "bild.png.pdf"}, New String() {"ton.wav", "WavNachMp3", "ton.mp3"}}
                        Dim d = Liste(o, t(0))
                        Taste(d.Lsv, Keys.Alt Or Keys.K)
-                       Menü(d, "CmKonv_ItemClicked", d.CmKonv, K(t(1)))
+                       Menü(d, "CmKonv_ItemClicked", d.CmKonv, Konstante(t(1)))
                        Warten(Function() Not d.BgDos.IsBusy And IO.File.Exists(o & t(2)))
                        Ui.Warte(500)
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
@@ -342,7 +342,7 @@ Public Class DateiTests
         Ui.Run(Sub()
                    Ui.Starte()
                    Dim d = Liste(o, "a.txt")
-                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, K("Brennen"))
+                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, Konstante("Brennen"))
                    Assert.True(d.LstBrenner.Visible)
                    d.LstBrenner.SelectedIndex = 1
                    Taste(d.LstBrenner, Keys.Enter)
@@ -363,7 +363,7 @@ Public Class DateiTests
                    F.DateiEinfügen.Show()
                    Dim d = F.DateiEinfügen
                    Warten(Function() d.Rtf.Visible, 5)
-                   Assert.Equal(K("DbNeueDBInfo"), d.Rtf.Text)
+                   Assert.Equal(Konstante("DbNeueDBInfo"), d.Rtf.Text)
                    d.Rtf.Text = "Name" & vbLf & "Ort"
                    Ui.Eingabe = n
                    d.CmdOk.PerformClick()
@@ -451,7 +451,7 @@ Public Class DateiTests
                                    If g.PictureBox1.Image IsNot Nothing And Not gesehen.Contains(Module1.KopierDatei) Then gesehen.Add(Module1.KopierDatei)
                                    Return True
                                End Function
-                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, K("DiaSchauC"))
+                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, Konstante("DiaSchauC"))
                    d.Close()
                End Sub)
         Assert.Equal({o & "a.png", o & "b.png"}, gesehen)
@@ -474,7 +474,7 @@ Public Class DateiTests
                                    letztes = Module1.KopierDatei
                                    Return False
                                End Function
-                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, K("DiaSchauC"))
+                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, Konstante("DiaSchauC"))
                    d.Close()
                End Sub)
         Assert.Equal(o & "b.png", letztes)
