@@ -31,7 +31,7 @@ Public Class MailTests
         Return CType(o.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o), T)
     End Function
 
-    ''' <summary>An account file in the GUIDE §4 format.</summary>
+    ''' <summary>An account file as KontenEinstellung writes it: twelve tab-separated fields.</summary>
     Private Shared Function Konto(name As String, Optional pw As String = "easystest", Optional behalten As String = "1") As String
         Ui.Starte()
         Dim imap = name.EndsWith(".imap")
