@@ -650,7 +650,7 @@ ho:
             sna.DialogResult = DialogResult.None
             Exit Sub
         End If
-        If Wahl = "Tabellenaufbau der markierten Datensätze   Strg+Umschalt+Z" Then If BehaltR.Count > 0 Then MachDSTabelle = True : BgStarteTabellenaufbau()
+        If Wahl = TabelleAusBehaltenenRC Then If BehaltR.Count > 0 Then MachDSTabelle = True : BgStarteTabellenaufbau()
         If Wahl = WechselInTabelle Then WechselInDieTabelle() : Exit Sub
         If Wahl = "Zeilenanfänge durchsuchen" Then
             ZeilenAnfangssucheIstAktiv = True
