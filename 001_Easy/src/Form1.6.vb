@@ -146,23 +146,16 @@ RAUS:
                 Try
                     LwName = .Drives(i).VolumeLabel.ToString
                     If .GetDirectories(LwBezeichnung).Count = 0 Then LwName = " Nicht verfügbar!"
-                    If .GetDriveInfo(LwBezeichnung).AvailableFreeSpace > 0 Then
-                        ' Sizes are whole decimal megabytes. For example, 250,000,000,000 bytes
-                        ' gives 250000 before the thousands separator is added.
-                        Lw = ((.GetDriveInfo(LwBezeichnung).TotalSize - .GetDriveInfo(LwBezeichnung).AvailableFreeSpace) \ 1000000).ToString
-                        ' PrüfAufMbGbOderTb leaves its result in Prompt. Lw must copy it before
-                        ' the second call overwrites Prompt.
-                        SetzeTausenderPunkt(Lw) : PrüfAufMbGbOderTb() : Lw = Prompt
-                        LwName = (.GetDriveInfo(LwBezeichnung).AvailableFreeSpace \ 1000000).ToString
-                        SetzeTausenderPunkt(LwName) : PrüfAufMbGbOderTb()
-                        LwName = "  " & Lw & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
-                    Else
-                        Lw = (.GetDriveInfo(LwBezeichnung).TotalSize \ 1000000).ToString
-                        SetzeTausenderPunkt(Lw) : PrüfAufMbGbOderTb() : Lw = Prompt
-                        LwName = "0"
-                        SetzeTausenderPunkt(LwName) : PrüfAufMbGbOderTb()
-                        LwName = "  " & Lw & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
-                    End If
+                    ' Sizes are whole decimal megabytes. For example, 250,000,000,000 bytes
+                    ' gives 250000 before the thousands separator is added. A full drive shows its
+                    ' whole size as used and 0 as free.
+                    Lw = ((.GetDriveInfo(LwBezeichnung).TotalSize - .GetDriveInfo(LwBezeichnung).AvailableFreeSpace) \ 1000000).ToString
+                    ' PrüfAufMbGbOderTb leaves its result in Prompt. Lw must copy it before
+                    ' the second call overwrites Prompt.
+                    SetzeTausenderPunkt(Lw) : PrüfAufMbGbOderTb() : Lw = Prompt
+                    LwName = (.GetDriveInfo(LwBezeichnung).AvailableFreeSpace \ 1000000).ToString
+                    SetzeTausenderPunkt(LwName) : PrüfAufMbGbOderTb()
+                    LwName = "  " & Lw & "  " & Prompt & "  " & .GetDriveInfo(LwBezeichnung).DriveFormat.ToString
                 Catch : End Try
                 If .Drives(i).DriveType.ToString = "CDRom" Then If .Drives(i).IsReady Then LwName = " verfügbar"
                 If LwName.Trim = "MB" Then LwName = " Nicht verfügbar!"
