@@ -295,14 +295,13 @@ Partial Public Class Form1
 
             mciSendString("Close capture", returnstring, 128, callback)
             Application.DoEvents()
+            ' The capture device is closed, so the recording has ended whichever exit below is taken.
+            AufnahmeLäuft = False
+            PauseIstAktiv = False
 
-            ' On this early exit, and on the ffmpeg exits below, AufnahmeLäuft and PauseIstAktiv
-            ' are reset, because the capture device is already closed.
             If System.IO.File.Exists(SoundDateiES) = False Then
                 Prompt = "Die Aufnahme ist nicht gelungen. Bitte wiederholen!"
                 mld.ShowDialog()
-                AufnahmeLäuft = False
-                PauseIstAktiv = False
                 Exit Sub
             End If
 
@@ -317,17 +316,15 @@ Partial Public Class Form1
                     "Bitte entpacke das im Programmordner enthaltene ZIP-Archiv und kopiere" + vbNewLine +
                     "den entstandenen Ordner ""m4aNachMP3"" in den Programmordner von Easys!"
                 mld.ShowDialog()
-                AufnahmeLäuft = False
-                PauseIstAktiv = False
                 Exit Sub
             End If
             Dim Ok As Long = 0
             ' tmp.wav, tmp.mp3 and "ffmpeg.exe" are relative names, so the working directory must
             ' be the ffmpeg bin folder. This changes the current directory for the whole process.
             ChDir(Ppp + "m4anachmp3\bin\")
-            ' Delete any old tmp.mp3 first. Otherwise the wait loop below would pass at once on a
-            ' stale file, and ffmpeg, run without -y, would stop hidden at its overwrite prompt
-            ' until the 30 s timeout.
+            ' Delete any old tmp.mp3 first. Otherwise the check below would pass on a stale file,
+            ' and ffmpeg, run without -y, would stop hidden at its overwrite prompt until the 30 s
+            ' timeout.
             If System.IO.File.Exists("tmp.mp3") Then Kill("tmp.mp3")
             FileCopy(SoundDateiES, "tmp.wav")
 
@@ -337,16 +334,12 @@ Partial Public Class Form1
             ' The extension is swapped, e.g. ...\n1000.wav becomes ...\n1000.mp3.
             Dim NeueSoundDatei As String = SoundDateiES.Replace(".wav", ".mp3")
             ' Shell has already waited for ffmpeg. If it timed out or tmp.mp3 is still missing,
-            ' the conversion failed and the recording ends here instead of waiting in the loop below.
+            ' the conversion failed and the recording ends here.
             If Ok <> 0 OrElse System.IO.File.Exists("tmp.mp3") = False Then
                 Prompt = "Die Umwandlung in MP3 ist nicht gelungen. Bitte wiederholen!"
                 mld.ShowDialog()
-                AufnahmeLäuft = False
-                PauseIstAktiv = False
                 Exit Sub
             End If
-            Do While Not System.IO.File.Exists("tmp.mp3") = True
-            Loop
             FileCopy("tmp.mp3", NeueSoundDatei)
             ' Only the MP3 stays, so the next recording's search skips this number.
             Kill(SoundDateiES)
