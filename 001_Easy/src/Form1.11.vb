@@ -107,10 +107,9 @@ EINLESEN:
                 ' With Yes the page is only printed and no image or PDF is kept.
                 iE = Shell($"""i_view32.exe"" /print /scanhidden", 0, True, 30000)
             Else
+                ' Shell waits for IrfanView without a time limit, so scan.jpg is written by now, or
+                ' the copy below fails into the Catch.
                 iE = Shell($"""i_view32.exe"" /scanhidden /convert=scan.jpg", 3, True, -1)
-                Do Until File.Exists("scan.jpg") = True Or iE = 0
-                    Thread.Sleep(100)
-                Loop
                 xW()
                 If NachPdfScannen = False Then FileCopy("scan.jpg", PppAJPGDir & iName) Else FileCopy("scan.jpg", Ppp & "scan.jpg")
                 If NachPdfScannen Then
