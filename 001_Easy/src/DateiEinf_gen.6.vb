@@ -122,7 +122,7 @@ Partial Public Class DateiEinfügen
             If DateiMarkierungI = 1 Then Form1.Snd("DateiMarkierung.wav")
         Else
             Dateiliste.Remove(Ordner)
-            If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
+            DateilisteAblegen()
         End If
     End Sub
 

@@ -229,7 +229,7 @@
             Dateiliste.Add(Delname)
             If DateiMarkierungI = 1 Then Form1.Snd("DateiMarkierung.wav")
         End If
-        If Dateiliste.Count > 0 Then Clipboard.SetFileDropList(Dateiliste) Else Clipboard.Clear()
+        DateilisteAblegen()
     End Sub
 
     Private Sub ZeigUndPuste(ByVal Name As String)

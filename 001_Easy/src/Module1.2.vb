@@ -613,6 +613,14 @@ Partial Module Module1
         Prompt = mist
     End Sub
 
+    ''' <summary>
+    ''' Puts the marked files on the clipboard. With none left the clipboard is emptied, as
+    ''' SetFileDropList rejects an empty collection.
+    ''' </summary>
+    Public Sub DateilisteAblegen()
+        If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
+    End Sub
+
     Public Sub AusSchneidenUmschalter()
         Dim DelTon As String
 

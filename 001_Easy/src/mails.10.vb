@@ -392,11 +392,7 @@ Endtry:
                     If DateiMarkierungI = 1 Then Form1.Snd("DateiMarkierung.wav")
                 Else
                     Dateiliste.Remove(Name)
-                    If Dateiliste.Count > 0 Then
-                        My.Computer.Clipboard.SetFileDropList(Dateiliste)
-                    Else
-                        My.Computer.Clipboard.Clear()
-                    End If
+                    DateilisteAblegen()
                 End If
                 Exit Sub
             ' Up and Down are not suppressed, so the tree moves the selection itself.

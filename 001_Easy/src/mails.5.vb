@@ -277,7 +277,7 @@ Partial Public Class mails
                     If DateiMarkierungI = 1 Then Form1.Snd("DateiMarkierung.wav")
                 Else
                     Dateiliste.Remove(Ordner)
-                    If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
+                    DateilisteAblegen()
                 End If
             Case Keys.F9 : e.SuppressKeyPress = True : NurEinKonto = False : Abruf()
             Case Keys.Shift Or Keys.F9
@@ -448,7 +448,7 @@ Partial Public Class mails
                     My.Computer.Clipboard.SetFileDropList(Dateiliste) : xM()
                 Else
                     Dateiliste.Remove(AktPfad & Delname)
-                    If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
+                    DateilisteAblegen()
                 End If
 
             Case Keys.Control Or Keys.X : e.SuppressKeyPress = True : AusSchneidenUmschalter()
