@@ -2450,10 +2450,8 @@ lerNochMal:
         Dim Posi As Integer = Rtf.SelectionStart
         EingabeES = "    Unicodezeichen? "
         WortEingabe.ShowDialog()
-        Dim UnicodD As Double = Val(EingabeES)
-        If UnicodD < -32768 Or UnicodD > &H10FFFF Then Exit Sub
-        Dim Unicod As Integer = CInt(UnicodD)
-        Dim Zeichen As String = If(Unicod > 65535, Char.ConvertFromUtf32(Unicod), CStr(ChrW(Unicod)))
+        Dim Zeichen As String = ZeichenZumCode(EingabeES)
+        If Zeichen Is Nothing Then Exit Sub
         Rtf.Text = Rtf.Text.Insert(Rtf.SelectionStart, Zeichen)
         Rtf.SelectionStart = Posi + Zeichen.Length
         Xk()

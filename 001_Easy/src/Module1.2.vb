@@ -621,6 +621,17 @@ Partial Module Module1
         If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
     End Sub
 
+    ''' <summary>
+    ''' The character for the decimal code that Val reads from the input, a code above 65535 as
+    ''' a surrogate pair. A code outside -32768 to &H10FFFF gives Nothing.
+    ''' </summary>
+    Public Function ZeichenZumCode(Eingabe As String) As String
+        Dim Wert As Double = Val(Eingabe)
+        If Wert < -32768 Or Wert > &H10FFFF Then Return Nothing
+        Dim Code As Integer = CInt(Wert)
+        Return If(Code > 65535, Char.ConvertFromUtf32(Code), CStr(ChrW(Code)))
+    End Function
+
     Public Sub AusSchneidenUmschalter()
         Dim DelTon As String
 

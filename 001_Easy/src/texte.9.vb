@@ -163,10 +163,8 @@ Textanfang:
         WortEingabe.ShowDialog()
         ' Val reads the leading number of the input, so "65" inserts "A". Input without a leading
         ' number gives 0. Values above 65535 are inserted as a surrogate pair.
-        Dim UCodeD As Double = Val(EingabeES)
-        If UCodeD < -32768 Or UCodeD > &H10FFFF Then Exit Sub
-        Dim UCodeI As Integer = UCodeD
-        Dim Zeichen As String = If(UCodeI > 65535, Char.ConvertFromUtf32(UCodeI), CStr(ChrW(UCodeI)))
+        Dim Zeichen As String = ZeichenZumCode(EingabeES)
+        If Zeichen Is Nothing Then Exit Sub
         rtf.Text = rtf.Text.Insert(SelStart, Zeichen)
         ' Replacing rtf.Text moves the caret, so it is set explicitly to just after the inserted
         ' character.
