@@ -478,9 +478,7 @@ Wiederholen:
                 Catch
                     ' UsrTmp still holds the folder that failed. Each folder block has its own
                     ' Try, so only the failing folder's Pp path keeps its current value.
-                    Prompt = "Auf Deinen Userordner " & UsrTmp & "kann nicht zugegriffen werden bzw." & vbCrLf &
-                        "Es gilt daher der Easys Standardordner!"
-                    mld.ShowDialog()
+                    ZeigeUserOrdnerFehler()
                 End Try
             End With
         Catch ' **** *** *** *** *** Dient der Anpassung an alte Einstellungsdaten
