@@ -343,7 +343,9 @@ Beg:
             If MeldungenGeburtstage <> "" Then Prompt = "Fehlerliste in der Kontakte-DB bei denFeiertagen," + vbCrLf + "die Du am besten bald korrigierst:" + vbCrLf + MeldungenGeburtstage : mld.ShowDialog()
         Catch
             ' Any exception while loading overwrites KontaktDB with the factory copy and starts
-            ' again at Beg.
+            ' again at Beg. The user's file is kept first in the security folder, which the message
+            ' names, so no contact is lost.
+            My.Computer.FileSystem.CopyFile(KontaktDB, pppSecurity + "kontakte beschädigt.daten", True)
             My.Computer.FileSystem.CopyFile(Ppp + "kontakte.daten", KontaktDB, True)
             Prompt = "Die Kontakte Datenbank ist beschädigt und kann nicht eingelesen werden." + vbCrLf +
                      "Deshalb wurde die Kontakte DB auf den Werkszustand zurück gesetzt!" + vbCrLf +

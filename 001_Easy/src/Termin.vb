@@ -122,7 +122,7 @@ Public Class Termin
         LöschZeile = Prompt
         EingabeES = "  Termintext ändern " & Prompt.ToString.Substring(15)
         WortEingabe.ShowDialog()
-        If WortEingabe.DialogResult.ToString = "Cancel" Then Exit Sub
+        If WortEingabe.DialogResult.ToString = "Cancel" Then LöschZeile = "" : Exit Sub
         EingabeES = EingabeES.Trim
         If EingabeES.Length = 0 Then
             LöscheEinzelnenTermin(LöschZeile)
@@ -1332,9 +1332,9 @@ aus:
             LöschZeile = Prompt
             EingabeES = "   Umsetzen auf den " & Prompt.ToString.Substring(3, 10)
             WortEingabe.ShowDialog()
-            If WortEingabe.DialogResult.ToString = "Cancel" Then Exit Sub
+            If WortEingabe.DialogResult.ToString = "Cancel" Then LöschZeile = "" : Exit Sub
             ZweiVierSechsAufZehn(EingabeES)
-            If EingabeES = "" Then Exit Sub
+            If EingabeES = "" Then LöschZeile = "" : Exit Sub
             If Val(EingabeES.Substring(6)) < 2079 Then Exit Do
             If Val(EingabeES.Substring(6)) < 2080 And Val(EingabeES.Substring(3, 2)) < 7 And Val(EingabeES.Substring(0, 2)) < 24 Then Exit Do
             Prompt = "Der Terminkalender endet am 23.06.2079!"

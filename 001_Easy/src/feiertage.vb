@@ -268,7 +268,7 @@ Public Class feiertage
             Do
                 i += 1
                 tE(i) = tnDatei.ReadLine
-            Loop Until tE(i) = Nothing
+            Loop Until tE(i) Is Nothing
             ' i now indexes the last line read, so the holidays are stored after it.
             i -= 1
             tnDatei.Close()

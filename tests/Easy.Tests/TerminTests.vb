@@ -76,7 +76,14 @@ Public Class TerminTests
                                        Assert.Contains("Geburtstag Max Sonnig " & Format(Now, "dd.MM.") & "1980  DSN:99", f.rtf.Text)
                                        Assert.Contains(nt.Substring(7) & " Namenstag!", f.rtf.Text)
                                    End Sub)
+                       ' A record that can't be read resets the contacts; the user's file is kept in the security folder.
+                       File.AppendAllText(Module1.KontaktDB, "Kaputt" & Chr(7) & "98" & ControlChars.Lf)
+                       Dim kaputt = File.ReadAllText(Module1.KontaktDB)
+                       Module1.LadeKontakte()
+                       Assert.Equal(kaputt, File.ReadAllText(Module1.pppSecurity & "kontakte beschädigt.daten"))
+                       Assert.DoesNotContain("Sonnig", File.ReadAllText(Module1.KontaktDB))
                    Finally
+                       File.Delete(Module1.pppSecurity & "kontakte beschädigt.daten")
                        File.WriteAllText(Module1.KontaktDB, k)
                    End Try
                End Sub)
@@ -106,6 +113,17 @@ Public Class TerminTests
                                    Taste(f, Keys.Y)
                                    Assert.Equal("", Termine.Trim)
                                    Assert.Contains(Oa(#1/22/2030#) & "Zahnarzt 10 Uhr", File.ReadAllText(Module1.terminDateiBak))
+                                   ' An edit (B) left with Escape deletes nothing when the next new entry is saved.
+                                   Antworten("230130", "Physio")
+                                   Taste(f, Keys.N)
+                                   f.rtf.SelectionStart = 0
+                                   Ui.Antwort = DialogResult.Cancel
+                                   Ui.Vorher = Nothing
+                                   Taste(f, Keys.B)
+                                   Ui.Antwort = DialogResult.OK
+                                   Antworten("240130", "Kino")
+                                   Taste(f, Keys.N)
+                                   Assert.Equal(Oa(#1/23/2030#) & "Physio" & vbLf & Oa(#1/24/2030#) & "Kino", Termine.Trim)
                                    Taste(f, Keys.F)
                                    Taste(f, Keys.Escape)
                                    Assert.False(f.Visible)
@@ -159,9 +177,12 @@ Public Class TerminTests
                                    Taste(f, Keys.B)
                                    Assert.Contains("Ostersonntag".PadRight(33) & "So.21.04.2030", f.rtf.Text)
                                    Ui.Vorher = Nothing
+                                   ' An empty line in the calendar file: the entries after it stay.
+                                   File.WriteAllText(Module1.terminDatei, Oa(#1/2/2031#) & "Eins" & vbCrLf & vbCrLf & Oa(#1/3/2031#) & "Zwei" & vbCrLf)
                                    Taste(f, Keys.I)
                                    Assert.Contains("Die Feiertage 2030 sind im Terminkalender eingetragen.", Ui.Gezeigt.Last)
-                                   Assert.Equal(20, Termine.Split(ControlChars.Lf).Count(Function(l) l <> ""))
+                                   Assert.Equal(22, Termine.Split(ControlChars.Lf).Count(Function(l) l <> ""))
+                                   Assert.Contains(Oa(#1/3/2031#) & "Zwei", Termine)
                                    Assert.Contains(Oa(#4/21/2030#) & "Ostersonntag", Termine)
                                    Assert.Contains(Oa(#12/26/2030#) & "Zweiter Weihnachtstag", Termine)
                                    f.Close()
