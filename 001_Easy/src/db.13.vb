@@ -220,7 +220,7 @@ wo:
             Else
                 SerienBriefZusammenstellen()
 
-                Dim Str As String = Feld(MailFeldI).ToString
+                Dim Str As String = If(MailFeldI = -1, "", Feld(MailFeldI).ToString)
                 Str = Str.Replace(Chr(7), "")
                 Str = Str.Replace(Chr(8), "")
                 ' A mail file holds the address, Chr(7), the subject, Chr(7), then the body.

@@ -332,6 +332,10 @@ lk:                         Continue For
                         Prompt = "Anführungszeichen fehlt."
                         GoTo fehler
                     End If
+                    If SchleifeLäuft And (TA(0) = "Do" Or TA(0) = "Loop" Or TA(0) = "ExitLoop") Then
+                        Prompt = "Do-Loop- und SelectCase-Anweisungen sind in einer Schleife unzulässig!"
+                        GoTo fehler
+                    End If
                     ' Cases ending in Continue For accept the line outright. The others fall
                     ' through to the Next, If, label and command checks below.
                     Select Case TA(0) 'Dabei wird stets der erste Wert der Zeile geprüft.
@@ -351,7 +355,7 @@ lk:                         Continue For
                                 GoTo fehler
                             End If
 
-                        Case Is = "Case", "EndSelect", "CaseElse", "Do", "Loop", "ExitLoop"
+                        Case Is = "Case", "EndSelect", "CaseElse"
                             If SchleifeLäuft Then
                                 Prompt = "Do-Loop- und SelectCase-Anweisungen sind in einer Schleife unzulässig!"
                                 GoTo fehler

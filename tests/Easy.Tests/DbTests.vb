@@ -282,6 +282,16 @@ Public Class DbTests
                    Rufe(f, "LsvTab_KeyDown", f.LsvTab, New KeyEventArgs(Keys.Control Or Keys.P))
                    Assert.Equal(2, dialoge)
                    Zu(f)
+                   ' A database without a MAIL field prints its serial letters too.
+                   File.WriteAllText(Module1.PpDaten & "dbtest.daten", Datei().Replace(ChrW(7) & "Mail" & ChrW(7), ChrW(7) & "Post" & ChrW(7)).Replace(ChrW(8) & "Mail" & ChrW(8), ChrW(8) & "Post" & ChrW(8)))
+                   Global.Easy.My.MyProject.Forms.Form1.ÖffneDatei(Module1.PpDaten & "dbtest.daten")
+                   Ui.Warte(300)
+                   f = Global.Easy.My.MyProject.Forms.db
+                   Taste(f, Keys.F1)
+                   dialoge = 0
+                   Menü(f, "CmLst_ItemClicked", "SerienBriefeC")
+                   Assert.Equal(1, dialoge)
+                   Zu(f)
                End Sub)
     End Sub
 
@@ -376,6 +386,12 @@ Public Class DbTests
                        Rufe(f, "RPro_KeyDown", f.RPro, New KeyEventArgs(Keys.Control Or Keys.Space))
                    Next
                    Assert.Equal(t, f.RPro.Text)
+                   Zu(f)
+                   ' A Do-Loop that no ExitLoop leaves is refused as an endless loop.
+                   Ui.Gezeigt.Clear()
+                   f = Öffne("Do" & vbLf & "Loop" & vbLf & "*** ENDE ***")
+                   Assert.False(File.Exists(Module1.PpDaten & "dbtest.daten.prx"))
+                   Assert.Contains(Ui.Gezeigt, Function(x) x.StartsWith("Achtung, Du hast eine EndlosSchleife programmiert!"))
                    Zu(f)
                End Sub)
     End Sub
