@@ -631,6 +631,7 @@ Partial Public Class einstellungen
                 If EingabeES.StartsWith("\\") Then
                     Prompt = "Das angegebene Netzwerkgerät ist nicht verfügbar!"
                     mld.ShowDialog()
+                    IstOkay = False
                     Exit Sub
                 End If
             End If

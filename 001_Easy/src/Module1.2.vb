@@ -615,10 +615,13 @@ Partial Module Module1
 
     ''' <summary>
     ''' Puts the marked files on the clipboard. With none left the clipboard is emptied, as
-    ''' SetFileDropList rejects an empty collection.
+    ''' SetFileDropList rejects an empty collection. A copy goes there: Mono's clipboard keeps the
+    ''' collection it is given (Windows' copies it), so a later Dateiliste.Clear would empty it.
     ''' </summary>
     Public Sub DateilisteAblegen()
-        If Dateiliste.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Dateiliste) Else My.Computer.Clipboard.Clear()
+        Dim Kopie As New Specialized.StringCollection
+        For Each Datei As String In Dateiliste : Kopie.Add(Datei) : Next
+        If Kopie.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Kopie) Else My.Computer.Clipboard.Clear()
     End Sub
 
     ''' <summary>

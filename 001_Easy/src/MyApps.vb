@@ -117,9 +117,10 @@ Public Class MyApps
         Dateiliste.Clear()
         Select Case e.KeyData
             Case Keys.Delete
-                ' Deletes every path currently in the clipboard's file drop list, which Ctrl+A
-                ' fills from the search results. A file that cannot be deleted is skipped.
-                If Clipboard.ContainsFileDropList Then
+                ' Deletes every path in the clipboard's file drop list once Ctrl+A has filled it from
+                ' the search results; files copied elsewhere are not. A file that cannot be deleted
+                ' is skipped.
+                If Clipboard.ContainsFileDropList AndAlso Clipboard.GetFileDropList.Cast(Of String).All(Function(d) LstSwd.Items.Contains(d)) Then
                     Dateiliste = Clipboard.GetFileDropList
                     For Each suchts In Dateiliste
                         Try
@@ -159,7 +160,7 @@ Public Class MyApps
                 For JJ = 1 To JjMax
                     Dateiliste.Add(LstSwd.Items(JJ).ToString)
                 Next
-                My.Computer.Clipboard.SetFileDropList(Dateiliste)
+                DateilisteAblegen()
                 Prompt = "Alle gefundenen Dateien sind für das Löschen markiert." & vbCrLf & "Drücke die Entf-Taste zum Löschen der Elemente."
                 mld.ShowDialog()
         End Select

@@ -212,6 +212,15 @@ Public Class HauptfensterTests
                                Ui.Eingabe = "100"
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                                Assert.Equal(" Autom. Wortumbruch 100", k.Text)
+                               ' A network folder that can't be reached is refused and not kept.
+                               Dim o = Knoten(e.Tv.Nodes, "Für Komma")
+                               Dim alt = o.Text
+                               e.Tv.SelectedNode = o
+                               Ui.Eingabe = "\\keinrechner\daten"
+                               Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
+                               Assert.Equal("Das angegebene Netzwerkgerät ist nicht verfügbar!", Ui.Gezeigt.Last)
+                               Assert.Equal(alt, o.Text)
+                               e.Tv.SelectedNode = k
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(ChrW(13)))
                                Assert.False(e.Visible)
                            Finally
@@ -573,7 +582,16 @@ Public Class HauptfensterTests
                        Try
                            Assert.Equal("   1 Datei/en gefunden", m.LstSwd.Items(0))
                            Assert.EndsWith(n, m.LstSwd.Items(1).ToString)
+                           ' Delete takes the found files after Ctrl+A, never files copied elsewhere before.
+                           File.WriteAllText(Module1.ppEditor & "x" & n, "F")
+                           Clipboard.SetFileDropList(New Specialized.StringCollection From {Module1.ppEditor & "x" & n})
+                           Ui.Taste(m.LstSwd, Keys.Delete)
+                           Assert.True(File.Exists(Module1.ppEditor & "x" & n))
+                           Ui.Taste(m.LstSwd, Keys.A Or Keys.Control)
+                           Ui.Taste(m.LstSwd, Keys.Delete)
+                           Assert.False(File.Exists(Module1.ppEditor & n))
                        Finally
+                           File.Delete(Module1.ppEditor & "x" & n)
                            m.Close()
                        End Try
                    Finally
