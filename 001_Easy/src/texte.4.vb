@@ -355,6 +355,8 @@ L1:
             End If
           Next
         Catch
+          ' The header was cut off before parsing and goes back on top of the unsorted text.
+          rtf.Text = KopfZeile & rtf.Text
           LblMoment.Visible = False
           Form1.TimerWartenBeep.Enabled = False
           ' LineNr is the zero-based index of the line that failed to parse.

@@ -241,6 +241,10 @@ Public Class EditorTests
                    Taste(t, Keys.Space, "LstSpalteNr_KeyDown")
                    GetType(texte).GetMethod("CmdOKAY_Click", Bf).Invoke(t, {t, EventArgs.Empty})
                    Assert.EndsWith(vbLf & ".  5", t.rtf.Text)
+                   ' A line without a date stops the chronological sort; the Chr(7) header line stays.
+                   t.rtf.Text = Chr(7) & "Tagebuch" & vbLf & "02.01.2024 b" & vbLf & "ohne Datum" & vbLf
+                   Menü(t, t.CmB, "CmB_ItemClicked", "Chronologisch sortieren")
+                   Assert.Equal(Chr(7) & "Tagebuch" & vbLf & "02.01.2024 b" & vbLf & "ohne Datum" & vbLf, t.rtf.Text)
                    Schließe()
                End Sub)
     End Sub
