@@ -261,6 +261,7 @@ enr:
                                 While Dateiliste.Count > 0
                                     If ZipPasswort <> "" Then
                                         zip1.Password = ZipPasswort
+                                        zip1.Encryption = EncryptionAlgorithm.WinZipAes256
                                     End If
 
                                     zip1.AddDirectory(Dateiliste(0).ToString) ' nicht AddEntry

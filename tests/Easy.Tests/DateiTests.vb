@@ -100,9 +100,11 @@ Public Class DateiTests
                    Ui.Warte(1100) : Taste(d.Tv, Keys.A) : Taste(d.Tv, Keys.OemMinus)
                    Assert.Equal("a-b", d.Tv.SelectedNode.Text.Trim)
                    d.Tv.SelectedNode = d.Tv.Nodes.Find("a", False)(0)
-                   Ui.Eingabe = o & "a" : Taste(d.Tv, Keys.Control Or Keys.Z)
+                   Ui.Eingabe = o & "a pw:geheim" : Taste(d.Tv, Keys.Control Or Keys.Z)
                    Using z = Ionic.Zip.ZipFile.Read(o & "a.zip")
-                       Assert.Contains(z.EntryFileNames, Function(n) n.EndsWith("x.txt"))
+                       Dim x = z.Entries.First(Function(n) n.FileName.EndsWith("x.txt"))
+                       ' a password gives AES-256, as for zipped files
+                       Assert.Equal(Ionic.Zip.EncryptionAlgorithm.WinZipAes256, x.Encryption)
                    End Using
                    d.Tv.SelectedNode = d.Tv.Nodes.Find("Kopie von a", False)(0)
                    Ui.Antwort = DialogResult.Yes : Taste(d.Tv, Keys.Delete)
