@@ -102,6 +102,8 @@ Public Class CdPlayer
         End If
 
         cmdText = "status cdaudio position track " & titelWert
+        ' A track after the last one fails and leaves the buffer as it was, so it is emptied first.
+        returnstring = Space(128)
         lokalesActivehandle = mciSendString(cmdText, returnstring, 128, lokalesPosition)
 
         ' This is the start of the next track in milliseconds. If it is 0 or not a number,

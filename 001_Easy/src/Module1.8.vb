@@ -347,7 +347,7 @@ Partial Module Module1
         ' tMarkenDatei names.
         Kill(tMarkenDatei) : Rename(tMarkenDatei & ".tmp", PpVerschiedenes & "tMarken.txt")
     End Sub
-    Public Sub StreamNachAnsi(ByVal Quelle As String)
+    Public Sub StreamNachAnsi(ByRef Quelle As String)
         'stream nach ansi, der Rückweg zur Unicode-Datei.
         Quelle = Quelle.Replace("\01", "ä")
         Quelle = Quelle.Replace("\02", "ö")

@@ -409,7 +409,7 @@ Doppelt:
         RtfBody.Visible = False
         WebBrowser1.Visible = False
         If AktPfad = "" Then
-            AktPfad = PpM & AktPfad.Remove(AktPfad.ToString.IndexOf(Chr(7))) & "\"
+            AktPfad = PpM & lsvOrdner.Items(LsvOrdIndex).Text.Split(Chr(7))(0) & "\"
             AktpfadDerThemen = AktPfad
         End If
         Dim meineFilesAnz As Integer = My.Computer.FileSystem.GetDirectoryInfo(AktPfad).EnumerateFiles.Count

@@ -237,10 +237,10 @@ Partial Public Class mails
         '  Fremdmailer mailto:empfaenger@beispiel.de?subject=test&body=Hallo
         If ImapAktiv Then LadeKonto(ImapKonto)
         Dim ss As String = "Mailto:" & RtfAn.Text.Trim
-        If RtfCc.Text.Trim <> "" Then ss += "&cc=" & RtfCc.Text.Trim
-        If RtfBcc.Text.Trim <> "" Then ss += "&bcc=" & RtfBcc.Text.Trim
         If RtfBetreff.Text.Trim = "" Then RtfBetreff.Text = " ohne Betreff"
         ss += "?subject=" & RtfBetreff.Text
+        If RtfCc.Text.Trim <> "" Then ss += "&cc=" & RtfCc.Text.Trim
+        If RtfBcc.Text.Trim <> "" Then ss += "&bcc=" & RtfBcc.Text.Trim
         Dim bmerker$ = RtfBody.Text.Replace(vbLf, "%0D")
         ss += "&body=" & bmerker
         Process.Start(ss)
