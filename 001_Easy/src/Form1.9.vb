@@ -89,7 +89,7 @@ Partial Public Class Form1
         Using sR As StreamReader = New StreamReader(terminDatei)
             Do
                 zZeile = sR.ReadLine()
-                If (zZeile = vbNullString) Then
+                If (zZeile Is Nothing) Then
                     Exit Do
                 End If
                 If zZeile.Length > 9 Then

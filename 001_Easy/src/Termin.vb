@@ -575,6 +575,8 @@ Public Class Termin
             Do    '                        KZ,                             ZEILE,       AKTUELLE ZEILE
                 tTotal += 1
                 tE(tTotal) = reader.ReadLine
+                ' An empty line inside the file is skipped, so the entries after it are still read.
+                If tE(tTotal) = "" AndAlso Not reader.EndOfStream Then tTotal -= 1 : Continue Do
                 If tE(tTotal) = Nothing Then
                     Exit Do
                 Else

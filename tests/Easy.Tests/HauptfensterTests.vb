@@ -631,7 +631,8 @@ Public Class HauptfensterTests
                                    texte.Add(BoxText(d))
                                    Return False
                                End Function
-                   TerminTick({Jetzt() & " MLD:Zahnarzt anrufen", Jetzt(1) & " MLD:Zahnarzt anrufen"})
+                   ' an empty line before it in the file does not hide the entry
+                   TerminTick({"", Jetzt() & " MLD:Zahnarzt anrufen", Jetzt(1) & " MLD:Zahnarzt anrufen"})
                End Sub)
         Assert.Equal({"Zahnarzt anrufen"}, texte)
     End Sub

@@ -186,6 +186,15 @@ Public Class TerminTests
                                    Assert.Contains(Oa(#4/21/2030#) & "Ostersonntag", Termine)
                                    Assert.Contains(Oa(#12/26/2030#) & "Zweiter Weihnachtstag", Termine)
                                    f.Close()
+                                   ' The calendar opened again reads past an empty line too, so a new entry keeps those after it.
+                                   t.Close()
+                                   File.WriteAllText(Module1.terminDatei, Oa(#1/2/2031#) & "Eins" & vbCrLf & vbCrLf & Oa(#1/3/2031#) & "Zwei" & vbCrLf)
+                                   Dim f1 = Global.Easy.My.MyProject.Forms.Form1
+                                   Rufe(f1, "Tv_KeyDown", f1.tv, New KeyEventArgs(Keys.T Or Keys.Control))
+                                   Ui.Warte(300)
+                                   Antworten("040131", "Drei")
+                                   Taste(Global.Easy.My.MyProject.Forms.Termin, Keys.N)
+                                   Assert.Equal(Oa(#1/2/2031#) & "Eins" & vbLf & Oa(#1/3/2031#) & "Zwei" & vbLf & Oa(#1/4/2031#) & "Drei", Termine.Trim)
                                End Sub)
                End Sub)
     End Sub
