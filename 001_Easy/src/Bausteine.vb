@@ -154,7 +154,9 @@ Public Class Bausteine
         If GeänderterTBS Then
           sna.DialogResult = DialogResult.None
           sna.ShowDialog()
-          ' Any answer other than OK falls through to Laden, which drops the edits.
+          ' As with Escape, cancel keeps the editor open with the edits. Any other answer than OK
+          ' falls through to Laden, which drops them.
+          If sna.DialogResult = DialogResult.Cancel Then Exit Sub
           If sna.DialogResult = DialogResult.OK Then '1. Datei speichern und ausführen, 2. Datei neu laden und aufführen
             TbsSpeichern()
             Exit Sub

@@ -1,7 +1,7 @@
 Public Class CdPlayer
 
     Private Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrReturnString As String,
-                                          ByVal uReturnLength As Long, ByVal hwndCallback As Long) As Long
+                                          ByVal uReturnLength As Integer, ByVal hwndCallback As IntPtr) As Integer
 
     Private callback As Integer = 0
     Private CdTitelNummer As Integer = 0

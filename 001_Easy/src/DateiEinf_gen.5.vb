@@ -287,6 +287,7 @@ Starting: ErsteNr += 1
             FileSystem.FileCopy(PdfDatei, PppAPDfDir + I_pdfnummer)
             DurchSuchPDFmachenAktiv = False
         End If
+        If e.Error IsNot Nothing Then xf() : Prompt = e.Error.Message & vbCrLf & "Anzahl bearbeiteter Dateien: " + BgTotalI.ToString
         mld.Close()
         mld.ShowDialog()
     End Sub

@@ -1932,7 +1932,8 @@ ho:
                 ' before the save, so closing does not change the file's date.
                 If Not SysContextIstSichtbar Then
                     DmDatumZeit = My.Computer.FileSystem.GetFileInfo(dMName).LastWriteTime.ToString
-                    ' RausHier makes ZeigDs and the status timer do nothing while the form closes.
+                    ' RausHier makes ZeigDs and the status timer do nothing while the form closes. It is
+                    ' cleared again when the form stays open.
                     RausHier = True
                     SicherHeit()
                     If sna.DialogResult = DialogResult.No Or sna.DialogResult = DialogResult.None Then
@@ -1945,6 +1946,8 @@ ho:
                             DmDatumZeit = ""
                         End If
                         Me.Close()
+                    Else
+                        RausHier = False
                     End If
                 End If
                 SysContextIstSichtbar = False

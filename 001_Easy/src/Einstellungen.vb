@@ -187,9 +187,9 @@ Partial Public Class einstellungen
         ' even in the editor branch.
         If Rtf.Visible Then
             Rtf.Visible = False
-            ' Leaving the editor with cancel empties AWSignatur in memory. The file keeps the old
-            ' signature until the next save.
-            AWSignatur = ""
+            ' Leaving the editor with cancel keeps AWSignatur as it was; OK and Enter then save the
+            ' old signature.
+            AWSignaturIstAktiv = False
             Tv.Visible = True
             Tv.Focus()
         Else
@@ -217,8 +217,8 @@ Partial Public Class einstellungen
         Tv.Focus()
     End Sub
     Private Sub CmdOk_Click(sender As Object, e As EventArgs) Handles CmdOk.Click
-        ' AWSignaturIstAktiv is never reset in this form. Once the editor has been opened, OK
-        ' copies Rtf.Text even if the editor was later left with cancel.
+        ' AWSignaturIstAktiv is set when the editor is opened and reset when it is left with
+        ' cancel, so OK copies Rtf.Text only from an editor that was not cancelled.
         If AWSignaturIstAktiv Then AWSignatur = Rtf.Text
         EinstellungenSpeichern()
     End Sub

@@ -414,10 +414,8 @@ Raus:
         End If
         Dim mystext As String = Me.Text
         Me.Text = ""
-        pauV = pauV.Replace(".", "")
         Dim pauZ = System.Windows.Forms.Application.ProductVersion.ToString
-        pauZ = pauZ.Replace(".", "")
-        If Val(pauV) > Val(pauZ) Then
+        If New Version(pauV.Trim) > New Version(pauZ) Then
             Prompt = pauS.ToString.Substring(7) & vbCrLf & "Aktuell läuft Version: " & System.Windows.Forms.Application.ProductVersion.ToString & vbLf & "Drücke Enter, um das Update herunterzuladen und zu installieren."
             Spielen = True
             mld.Visible = False

@@ -38,8 +38,12 @@ Public Class grafik
                 Module1.KopierDatei = Module1.GDateien(AktElement).ToString
 
             End If
-            ' Mono's PictureBox draws no JPEG read straight from a stream, only a copy of it.
-            MyImage = New Bitmap(New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Module1.KopierDatei))))
+            ' Mono's PictureBox draws no JPEG read straight from a stream, only a copy of it. The
+            ' picture shown before is released first.
+            If MyImage IsNot Nothing Then MyImage.Dispose()
+            Using Gelesen As New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Module1.KopierDatei)))
+                MyImage = New Bitmap(Gelesen)
+            End Using
             PictureBox1.Image = MyImage
 
             Dim Verhältnis As Single = 0
@@ -141,8 +145,8 @@ Public Class grafik
 
             Case Windows.Forms.Keys.Escape
 
-                ' Escape closes mld first when it has a result; only otherwise does it stop the
-                ' show and close this window.
+                ' The release of the Escape that closed mld finds its result and only closes mld
+                ' again; otherwise Escape stops the show and closes this window.
                 If mld.DialogResult Then
                     mld.Close()
                     Exit Select
@@ -154,6 +158,9 @@ Public Class grafik
 
     ' The help comes at the key press, as on Windows, whichever of Ctrl and Space is let go first.
     Private Sub grafik_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        ' A key pressed here did not close mld, so an older result of mld no longer counts at its
+        ' release.
+        mld.DialogResult = DialogResult.None
         Select Case e.KeyData
             Case Windows.Forms.Keys.Space Or Windows.Forms.Keys.Control
                 Module1.Prompt = "## Bilder"

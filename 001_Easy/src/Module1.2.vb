@@ -524,9 +524,11 @@ Partial Module Module1
             If WortArray(X).ToString.Contains("@") Then
                 If CcDurchgang = False Then
                     MaxAdr = MaxAdr + 1
+                    If MaxAdr > UBound(AdressenSchwung) Then ReDim Preserve AdressenSchwung(MaxAdr)
                     AdressenSchwung(MaxAdr) = WortArray(X).ToString
                 Else
                     MaxAdrCc = MaxAdrCc + 1
+                    If MaxAdrCc > UBound(AdressenSchwungCc) Then ReDim Preserve AdressenSchwungCc(MaxAdrCc)
                     AdressenSchwungCc(MaxAdrCc) = WortArray(X).ToString
                 End If
             End If

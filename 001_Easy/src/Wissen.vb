@@ -973,6 +973,7 @@ L0:
         End Select
         If d <> "" Then
             lsvVögel.Clear()
+            LsvVögelIndex = 0
             ' Vogel has 1001 slots. At most 1000 records fit, because the read that meets the end
             ' also needs a slot.
             ReDim Vogel(1000)

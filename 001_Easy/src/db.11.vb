@@ -520,18 +520,18 @@ Partial Public Class db
             Felderwechsel()
         End If
 
-        ' Postal code lookup runs only in the place field. Backspace is left out so that deleting
-        ' digits never starts a search.
+        ' Postal code lookup runs only in the place field, after a digit or a space. Backspace is
+        ' left out so that deleting digits never starts a search.
         If OrtsFeldAktiv = True Then
             Select Case e.KeyData
                 Case Keys.Back
-                Case Else
+                Case Keys.D0 To Keys.D9, Keys.NumPad0 To Keys.NumPad9, Keys.Space
                     BsFelder = RDS.Text.Split(vbLf)
-                    ' Length 25 means 20 prefix characters plus five typed characters. The first
-                    ' four come from the line and the fifth from the key just released.
+                    ' Length 25 means 20 prefix characters plus five typed characters, the last
+                    ' one from the key just released.
                     If BsFelder(OrtsFeld).Length = 25 Then
                         e.SuppressKeyPress = True
-                        PlzSuche(BsFelder(OrtsFeld).ToString.Substring(20, 4) & Chr(e.KeyValue))
+                        PlzSuche(BsFelder(OrtsFeld).ToString.Substring(20, 5))
                         ' The result is split on Chr(7). With more than 3 parts, the first and
                         ' last are skipped and the rest offered in a list, so 5 parts give 3
                         ' choices. Exactly 3 parts give the single middle entry. Otherwise part 0

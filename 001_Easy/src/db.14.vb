@@ -186,7 +186,7 @@ Endlose:
                             Linie = TrefferFeld
                             ' A hit lying beyond the ChrW(8) in the field is handed on as an
                             ' offset counted from that marker.
-                            If TrefferFeldOffset > P And P <> -1 Then
+                            If TrefferFeldOffset > P And P <> 0 Then
                                 OffsetInFEBeiSuchlauf = TrefferFeldOffset - P
                                 TrefferFeldOffset = -1
                             End If
@@ -198,6 +198,7 @@ Endlose:
                             Else
                                 ZeigFeldErweiterung()
                             End If
+                            EhrenRunde = False
                             Exit Sub
                         End If
                     End If

@@ -966,6 +966,7 @@ lwkk:
                                                                 mld.ShowDialog()
                                                                 xW()
                                                             End If
+                                                            Exit For
                                                         End If
                                                     Next
 

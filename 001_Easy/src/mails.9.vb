@@ -518,7 +518,7 @@ weiter:
             RtfBody.Visible = False
             HolDateinamen()
             Dim MailString As String
-            MailString = My.Computer.FileSystem.ReadAllText(AktPfad & Delname, System.Text.Encoding.UTF7)
+            MailString = My.Computer.FileSystem.ReadAllText(AktPfad & Delname, System.Text.Encoding.GetEncoding(28591))
             Dim MPos% = MailString.ToString.IndexOf(vbCrLf & vbCrLf)
             If MPos > 0 Then
                 MailString = MailString.ToString.Remove(0, MPos)

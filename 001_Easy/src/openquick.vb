@@ -137,8 +137,8 @@ Public Class openquick
                         End If
                         EdAktuell = EdMax - 1
                     End If
-                    Drehrum()
                     Liste = True
+                    Drehrum()
                 End If
             Case Keys.Up
                 e.SuppressKeyPress = True
@@ -152,8 +152,8 @@ Public Class openquick
                         EdAktuell = 0
                         Exit Sub
                     End If
-                    Drehrum()
                     Liste = True
+                    Drehrum()
                 End If
         End Select
     End Sub
@@ -235,6 +235,7 @@ Public Class openquick
                 If MehrOrdner = 1 Then
                     If .GetDirectories(rtf.Text).Count = 0 Then
                         RausHier()
+                        Exit Sub
                     End If
                     rtf.Text &= "\"
                     rtf.SelectionStart = rtf.Text.Length

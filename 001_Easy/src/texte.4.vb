@@ -46,7 +46,7 @@ Partial Public Class texte
         Dim Temp As String
         Temp = rtf.Text
         Temp = Temp.Replace(ChrW(&H8E), "ä")
-        Temp = Temp.Replace(ChrW(&H3F), "ä")
+        Temp = Temp.Replace(ChrW(&H81), "ü")
         Temp = Temp.Replace(ChrW(&H9A), "ü")
         Temp = Temp.Replace(ChrW(&H84), "ä")
         Temp = Temp.Replace(ChrW(&H8E), "ä")

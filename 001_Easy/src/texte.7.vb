@@ -484,6 +484,7 @@ Pruefe:             For Each Zeile In RCheck
                             RueckgabeE += Zeile.ToString & vbCrLf
                             RCheck.Remove(Zeile)
                             Application.DoEvents()
+                            Last = ""
                             GoTo Pruefe
                         End If
                         Last = Zeile.ToString()

@@ -280,6 +280,7 @@ SchonWied:
             SicherUnter = TxtName
             NeuerNameIstDa = True
             SichernUnter()
+            If EingabeES = "" Then TxtName = ""
         End If
         rtf.Focus()
         ' An empty name aborts the save and puts the previous name back.
@@ -456,8 +457,8 @@ SchonWied:
             If ZeilenAnfangssucheIstAktiv Then
                 If Not EingabeES.StartsWith(vbLf) Then EingabeES = vbLf & EingabeES
             End If
-            ' A search word with no capitals uses IndexOf from the caret; any capital switches to
-            ' Find with MatchCase.
+            ' A search word with no capitals uses IndexOf from the caret and ignores case; any
+            ' capital switches to Find with MatchCase.
             If SuchWort.ToLower = SuchWort Then
                 ' The caret is moved back from the very end, because Offset would otherwise be
                 ' Length + 1 and IndexOf would throw.
@@ -467,7 +468,7 @@ SchonWied:
                 End If
 SucheAbFokus:
                 Dim Offset As Integer = rtf.SelectionStart + 1
-                i = rtf.Text.IndexOf(EingabeES, Offset)
+                i = rtf.Text.IndexOf(EingabeES, Offset, StringComparison.CurrentCultureIgnoreCase)
                 If i <> -1 Then rtf.SelectionStart = i
             Else
                 i = Finde(rtf, EingabeES, rtf.SelectionStart + 1, rtf.Text.Length, RichTextBoxFinds.MatchCase)

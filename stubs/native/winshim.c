@@ -245,7 +245,7 @@ static int64_t cdaudio(const char *cmd, char *ret, int64_t len)
 
 static char opened[4096];
 
-int64_t mciSendStringA(const char *cmd, char *ret, int64_t len, int64_t cb)
+uint32_t mciSendStringA(const char *cmd, char *ret, uint32_t len, void *cb)
 {
     char c[4096], *arg;
     (void)cb;
