@@ -299,6 +299,16 @@ Public Class DateiTests
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next
+                   ' A list line without a date makes the worker throw: the message shows the error and the count, not an empty text.
+                   IO.File.WriteAllText(Module1.ppEditor & "Dateiliste.txt", "bild.png ohne Datumsangabe")
+                   Dim d2 = Liste(o, "bild.png")
+                   Taste(d2.Lsv, Keys.Alt Or Keys.K)
+                   Menü(d2, "CmKonv_ItemClicked", d2.CmKonv, Konstante("DatDatumAusListeNehmenC"))
+                   Warten(Function() Not d2.BgDos.IsBusy)
+                   Ui.Warte(500)
+                   IO.File.Delete(Module1.ppEditor & "Dateiliste.txt")
+                   Assert.Matches("Datumsangabe.*\r\nAnzahl bearbeiteter Dateien: 0$", Ui.Gezeigt.Last)
+                   d2.Close()
                End Sub)
         Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(o & "bild.png.pdf"), 0, 4))
         Dim p = Process.Start(New ProcessStartInfo("ffprobe", "-v error -show_entries format=format_name -of csv=p=0 """ & (o & "ton.mp3").Replace("\", "/") & """") With {.RedirectStandardOutput = True, .UseShellExecute = False})
@@ -454,6 +464,18 @@ Public Class DateiTests
                                    Return True
                                End Function
                    Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, Konstante("DiaSchauC"))
+                   ' A second show, after mld closed the first one: Escape closes the slide window (a later call means it stayed).
+                   Dim blieb = False, esc = False
+                   Ui.Vorher = Function(f2)
+                                   If TypeOf f2 IsNot grafik Then Return False
+                                   If esc Then blieb = True : CType(f2, grafik).CmdEnde.PerformClick() : Return True
+                                   esc = True
+                                   Ui.Taste(f2, Keys.Escape)
+                                   GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f2, {New KeyEventArgs(Keys.Escape)})
+                                   Return True
+                               End Function
+                   Menü(d, "cmLstBox_ItemClicked", d.cmLstBox, Konstante("DiaSchauC"))
+                   Assert.True(esc And Not blieb, "Escape ließ das Diafenster offen")
                    d.Close()
                End Sub)
         Assert.Equal({o & "a.png", o & "b.png"}, gesehen)

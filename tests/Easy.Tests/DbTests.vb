@@ -88,6 +88,12 @@ Public Class DbTests
                    Taste(f, Keys.Control Or Keys.N)
                    Warte(f)
                    SetzeZeile(f, 0, "Beispiel")
+                   ' A postal code in the place field whose fifth digit comes from the numeric keypad gets its town.
+                   SetzeZeile(f, 5, "10115")
+                   f.RDS.Select(f.RDS.GetFirstCharIndexFromLine(5) + 25, 0)
+                   Rufe(f, "RDS_KeyUp", f.RDS, New KeyEventArgs(Keys.Up))
+                   Rufe(f, "RDS_KeyUp", f.RDS, New KeyEventArgs(Keys.NumPad5))
+                   Assert.Contains("Berlin", f.RDS.Text.Split(ControlChars.Lf)(5))
                    Taste(f, Keys.Control Or Keys.S)
                    Assert.Contains("  Korrektur  Beispiel  DSN:3" & ChrW(7), File.ReadAllText(Module1.PpDaten & "dbtest.daten.statistik"))
                    Warte(f)
@@ -107,6 +113,11 @@ Public Class DbTests
                    Ui.Eingabe = "xyzqq"
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Equal(0, Wert(f, "Abfeld"))
+                   ' A hit in a field without extension marker puts the caret on the hit.
+                   For i = 1 To CInt(Wert(f, "Total")) : d(i) = d(i).Replace("Gartenweg 5" & ChrW(8), "Gartenweg 5") : Next
+                   Ui.Eingabe = "weg"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Assert.Equal(f.RDS.GetFirstCharIndexFromLine(4) + 26, f.RDS.SelectionStart)
                    ' A block deleted inside a field leaves nothing selected: the next key goes in at the caret.
                    Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                    f.RDS.Select(20, 0)
@@ -138,6 +149,13 @@ Public Class DbTests
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Contains("Gartenweg", f.RDS.Text)
                    Assert.False(erweitert)
+                   ' F3 after a hit found only on the wrap-around pass wraps again: back to the hit's page.
+                   Ui.Eingabe = "hauptstr"
+                   Taste(f, Keys.Control Or Keys.F)
+                   Taste(f, Keys.F3)
+                   Taste(f, Keys.PageUp)
+                   Taste(f, Keys.F3)
+                   Assert.Contains("Hauptstr", f.RDS.Text)
                    Zu(f)
                End Sub)
     End Sub

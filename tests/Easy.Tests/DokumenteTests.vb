@@ -90,6 +90,12 @@ Public Class DokumenteTests
                        Taste(f, Keys.F2 Or Keys.Control)
                        Rufe(f, "CmBlock_KeyDown", f.CmBlock, New KeyEventArgs(Keys.X Or Keys.Control))
                        Assert.Equal("Brief an die Stadtwerke" & vbLf & "Bitte pruefen Sie den stand.", f.Rtf.Text)
+                       ' Escape with the change saved in the question keeps the folder open, and F12 still shows the next document.
+                       Ui.Vorher = Function(d As Form) TypeOf d Is sna AndAlso Rufe(d, "sna_KeyDown", d, New KeyEventArgs(Keys.S)) Is Nothing
+                       Taste(f, Keys.Escape)
+                       Assert.True(f.Visible)
+                       Taste(f, Keys.F12)
+                       Assert.Equal("Einkaufsliste", f.Rtf.Text)
                    Finally
                        Zu(f)
                    End Try

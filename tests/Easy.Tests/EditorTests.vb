@@ -83,7 +83,16 @@ Public Class EditorTests
                    F.texte.rtf.Text &= " Wurzel"
                    Taste(F.texte, Keys.Control Or Keys.S)
                    Assert.EndsWith("Zweite Zeile Wurzel", Datei("j13.txt"))
+                   ' An untitled text whose name question is cancelled is not saved, so the placeholder file stays.
+                   Dim u = Öffne("Unbenannt.txt", "Entwurf")
+                   Module1.AktPfad = Module1.ppEditor
+                   u.rtf.Text &= " mehr"
+                   Ui.Antwort = DialogResult.Cancel
+                   Taste(u, Keys.Control Or Keys.S)
+                   Ui.Antwort = DialogResult.OK
+                   Assert.Equal("Entwurf", Datei("Unbenannt.txt"))
                    Schließe()
+                   File.Delete(Module1.ppEditor & "Unbenannt.txt")
                End Sub)
     End Sub
 
@@ -123,6 +132,11 @@ Public Class EditorTests
                    Assert.Equal(4, t.rtf.SelectionStart)
                    Taste(t, Keys.F3)
                    Assert.Equal(24, t.rtf.SelectionStart)
+                   ' A word without capitals also finds it with one.
+                   t.rtf.Select(0, 0)
+                   Ui.Eingabe = "baum"
+                   Taste(t, Keys.Control Or Keys.F)
+                   Assert.Equal(14, t.rtf.SelectionStart)
                    Module1.WortEins = "ein" : Module1.WortZwei = "kein"
                    Taste(t, Keys.Control Or Keys.E)
                    Assert.Equal("kein Haus, kein Baum, kein Haus", t.rtf.Text)
@@ -281,6 +295,20 @@ Public Class EditorTests
                    t.rtf.Text = "" : Ui.Antwort = DialogResult.OK : Ui.Eingabe = "128512"
                    Taste(t, Keys.Alt Or Keys.U)
                    Assert.Equal(Char.ConvertFromUtf32(128512), t.rtf.Text)
+                   ' ASCII to ANSI turns the DOS ä and leaves question marks.
+                   t.rtf.Text = "Wer? W" & ChrW(&H84) & "hrung"
+                   Menü(t, t.CmB, "CmB_ItemClicked", "Konvertiere Text von Ascii nach Ansi")
+                   Assert.Equal("Wer? Währung", t.rtf.Text)
+                   ' The developer's duplicate removal keeps one of two equal dictionary entries.
+                   Dim rsk = Module1.Ppp & "rsk.exe", vorher = File.ReadAllBytes(rsk), liste = Module1.RCheck.ToList
+                   Module1.IchBins = True
+                   Module1.RCheck.Clear() : Module1.RCheck.AddRange({"AA", "AA", "BB"})
+                   Taste(t, Keys.Shift Or Keys.Control Or Keys.OemMinus)
+                   Module1.IchBins = False
+                   Dim rest = File.ReadAllLines(rsk)
+                   File.WriteAllBytes(rsk, vorher)
+                   Module1.RCheck.Clear() : Module1.RCheck.AddRange(liste)
+                   Assert.Equal({"AA", "BB"}, rest)
                    Schließe()
                End Sub)
     End Sub
@@ -355,7 +383,7 @@ Public Class EditorTests
                    Dim t = Öffne("j20.txt", "Hallo")
                    t.rtf.SelectionStart = 5
                    Ui.Eingabe = "Gruss"
-                   Dim einmal = False
+                   Dim einmal = False, blieb = False
                    Ui.Vorher = Function(d As Form) As Boolean
                                    If TypeOf d IsNot Bausteine Then Return False
                                    If einmal Then Return True
@@ -371,12 +399,23 @@ Public Class EditorTests
                                                                 Taste(b, Keys.Control Or Keys.B, "LsvTbs_KeyDown")
                                                                 b.rtf.Text = "Beste Grüße"
                                                                 Taste(b, Keys.Control Or Keys.S)
+                                                                ' Cancel in the save question of the menu's abort keeps the edits.
+                                                                b.LsvTbs.Items(0).Selected = True
+                                                                Taste(b, Keys.Control Or Keys.B, "LsvTbs_KeyDown")
+                                                                b.rtf.Text = "Entwurf"
+                                                                Ui.Antwort = DialogResult.Cancel
+                                                                Menü(b, b.CmRtf, "CmRtf_ItemClicked", " Abbrechen   Escape")
+                                                                blieb = b.rtf.Visible And b.rtf.Text = "Entwurf"
+                                                                Ui.Antwort = DialogResult.No
+                                                                Taste(b, Keys.Escape)
+                                                                Ui.Antwort = DialogResult.OK
                                                                 b.LsvTbs.FindItemWithText("Gruss").Selected = True
                                                                 Taste(b, Keys.Enter, "LsvTbs_KeyDown")
                                                             End Sub))
                                    Return True
                                End Function
                    Taste(t, Keys.F2)
+                   Assert.True(blieb)
                    Assert.Equal("Hallo und tschüss", t.rtf.Text.TrimEnd)
                    ' Under Mono the editor gets the focus back only after the snippet was inserted
                    GetType(texte).GetMethod("rtf_GotFocus", Bf).Invoke(t, {t.rtf, EventArgs.Empty})
@@ -423,6 +462,13 @@ Public Class EditorTests
                    Taste(w, Keys.D, "LstNw_KeyDown")
                    Ui.Warte(500)
                    Assert.Contains("Frucht des Apfelbaums", w.Rtf.Text)
+                   ' Enter in the IT list, after the second bird was chosen, opens its first entry.
+                   Taste(w, Keys.M, "LstNw_KeyDown")
+                   w.lsvVögel.Items(1).Selected = True
+                   Taste(w, Keys.Escape, "lsvVögel_KeyDown")
+                   Taste(w, Keys.I, "LstNw_KeyDown")
+                   Taste(w, Keys.Enter, "lsvVögel_KeyDown")
+                   Assert.StartsWith("Browser", w.Rtf.Text)
                    Schließe()
                End Sub)
     End Sub

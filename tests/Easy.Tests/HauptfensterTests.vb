@@ -220,6 +220,12 @@ Public Class HauptfensterTests
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                                Assert.Equal("Das angegebene Netzwerkgerät ist nicht verfügbar!", Ui.Gezeigt.Last)
                                Assert.Equal(alt, o.Text)
+                               ' The reply signature editor left with cancel keeps the signature, which Enter then saves.
+                               Module1.AWSignatur = "Gruß Hans"
+                               e.Tv.SelectedNode = Knoten(e.Tv.Nodes, "Antwort- und Weiterleitungsdesigner")
+                               Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
+                               e.Rtf.Text = "Tschüss"
+                               Rufe(e, "CmdAbbruch_Click", e.CmdAbbruch, EventArgs.Empty)
                                e.Tv.SelectedNode = k
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(ChrW(13)))
                                Assert.False(e.Visible)
@@ -227,6 +233,7 @@ Public Class HauptfensterTests
                                e.Close()
                            End Try
                            Assert.Equal("100", File.ReadAllText(ini).Split(vbTab)(40))
+                           Assert.Contains(vbTab & "Gruß Hans" & vbTab, File.ReadAllText(ini))
                            Assert.Equal(100, Module1.BreiteImText)
                        End Sub)
                    Module1.LadeVoreinstellungen()
@@ -410,6 +417,12 @@ Public Class HauptfensterTests
                                                Rufe(o, "rtf_KeyDown", o.rtf, New KeyEventArgs(k))
                                                gezeigt.Add(o.rtf.Text)
                                            Next
+                                           ' After a typed key, Down and Up show the list entries whole again.
+                                           Rufe(o, "rtf_KeyPress", o.rtf, New KeyPressEventArgs("q"c))
+                                           For Each k In {Keys.Down, Keys.Up}
+                                               Rufe(o, "rtf_KeyDown", o.rtf, New KeyEventArgs(k))
+                                               gezeigt.Add(o.rtf.Text)
+                                           Next
                                            Rufe(o, "rtf_KeyDown", o.rtf, New KeyEventArgs(Keys.Enter))
                                            Return True
                                        End Function
@@ -424,7 +437,7 @@ Public Class HauptfensterTests
                        End Sub)
                End Sub)
         Dim ea = "hauptfenster-a.txt " & vbTab & " " & Module1.ppEditor, eb = "hauptfenster-b.txt " & vbTab & " " & Module1.ppEditor
-        Assert.Equal({eb, ea, ea, eb, ea}, gezeigt)
+        Assert.Equal({eb, ea, ea, eb, ea, eb, ea}, gezeigt)
     End Sub
 
     ' ---------- J11 MyApps ----------

@@ -290,12 +290,18 @@ Public Class MailTests
         Ui.Run(Sub()
                    Try
                        p = Eml(t)
+                       File.WriteAllText(p, File.ReadAllText(p).Replace("Hallo aus " & t, "Hallo aus " & t & " 1+1=2"))
                        Dim m = MailsÖffnen()
                        OrdnerÖffnen(m, "Posteingang")
                        MailWählen(m, t)
                        Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
                        Assert.Equal({"anlage.txt"}, m.LstAnlagen.Items.Cast(Of String).ToArray)
                        Assert.Contains("Absender Test <absender@mail.example>", Feld(Of String)(m, "Kopfdaten"))
+                       ' The HTML view of the stored mail keeps "1+1=2" (read as UTF-7, "+1" was taken for base64).
+                       GetType(mails).GetMethod("CmBody_ItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {m.CmBody, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("HTML-Ansicht"))})
+                       Assert.Contains("1+1=2", CStr(GetType(mails).GetMethod("HtmlText", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, Nothing)))
+                       p = p.TrimEnd("u"c)   ' shown, the mail counts as read: .emlu became .eml
+                       Assert.True(File.Exists(p))
                        m.LstAnlagen.SelectedIndex = 0
                        Taste(m.LstAnlagen, Keys.Control Or Keys.S)
                        Dim gespeichert = Directory.GetFiles(Module1.PpAAnlagen, "anlage*.txt").Where(Function(d) File.ReadAllText(d) = "Inhalt " & t).ToList
@@ -476,11 +482,13 @@ Public Class MailTests
                        Assert.Equal("Absender Test <absender@mail.example>", m.RtfAn.Text)
                        Assert.Equal("Re: " & t, m.RtfBetreff.Text)
                        Assert.Contains("Hallo aus " & t, m.RtfBody.Text)
-                       m.RtfAn.Text = Adr
+                       ' 52 recipients (the address list had room for 51); the same one, so the server delivers one mail
+                       m.RtfAn.Text = String.Join("; ", Enumerable.Repeat(Adr, 52))
                        m.LstAnlagen.Items.Add(anl)
                        Taste(m, Keys.Control Or Keys.Enter)
                        Dim an = AufServer("Re: " & t, , 20)
                        Assert.True(an.Count = 1, String.Join(vbLf, Ui.Gezeigt))
+                       Assert.Equal(52, an(0).To.Count)
                        Assert.Equal("<" & t & "@mail.example>", an(0).Headers("In-Reply-To"))
                        Assert.DoesNotContain(vbLf & vbLf, an(0).TextBody.Trim)   ' no blank line after each quoted line
                        Assert.Equal(t & ".txt", an(0).Attachments.Single.ContentDisposition.FileName)
