@@ -521,10 +521,9 @@ Partial Public Class db
         End If
 
         ' Postal code lookup runs only in the place field, after a digit or a space. Backspace is
-        ' left out so that deleting digits never starts a search.
+        ' not among these keys, so deleting digits never starts a search.
         If OrtsFeldAktiv = True Then
             Select Case e.KeyData
-                Case Keys.Back
                 Case Keys.D0 To Keys.D9, Keys.NumPad0 To Keys.NumPad9, Keys.Space
                     BsFelder = RDS.Text.Split(vbLf)
                     ' Length 25 means 20 prefix characters plus five typed characters, the last
