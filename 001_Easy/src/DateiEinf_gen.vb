@@ -72,7 +72,7 @@ Partial Public Class DateiEinfügen
     Private Const jOrdnerC As String = "Jüngster Ordner   Strg+Pfeilrechts"
     Private Const CopieAnfertigenC As String = "Kopie im aktuellen Ordner erstellen   Strg+K"
     Private Const KonvMarkEleC As String = "Konvertierung markierter Elemente   Alt+K"
-    Private Const KopieVon As String = "Kopie von "
+    Friend Const KopieVon As String = "Kopie von "
     Private Const LFormatC As String = "Datenträger formatieren"
     Private Const MarkAnfangC As String = " Markierungsanfang festlegen   Strg+F1"
     Private Const MarkEndeC As String = " Markierungsende festlegen   Strg+F2"

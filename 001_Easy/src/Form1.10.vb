@@ -484,10 +484,11 @@ KontakteZeigen:
     End Sub
 
     ''' <summary>
-    ''' e.Result rethrows the upload's error if it failed, so the message box only appears after a
-    ''' successful upload.
+    ''' A failed upload shows its error (e.Result would rethrow it); the message box "Upload okay"
+    ''' only appears after a successful upload.
     ''' </summary>
     Private Shared Sub UploadDataCallback2(ByVal sender As Object, ByVal e As System.Net.UploadDataCompletedEventArgs)
+        If e.Error IsNot Nothing Then xf() : MessageBox.Show(e.Error.Message, "Information") : Exit Sub
         Dim returnedData As Byte() = e.Result
         Dim resultString As String = System.Text.Encoding.UTF8.GetString(returnedData)
         MessageBox.Show("Upload okay", "Information")

@@ -15,7 +15,7 @@ Partial Module Module1
         Dim Verzeichnisse As String, i As Integer, Anzahl As Integer
         Try
             For Each Verzeichnisse In My.Computer.FileSystem.GetDirectories(KillIhn)
-                Anzahl = My.Computer.FileSystem.GetDirectoryInfo(Verzeichnisse).EnumerateFiles.Count
+                Anzahl = My.Computer.FileSystem.GetDirectoryInfo(Verzeichnisse).EnumerateFiles("*", IO.SearchOption.AllDirectories).Count
                 If Anzahl = 0 Then My.Computer.FileSystem.DeleteDirectory(Verzeichnisse, FileIO.DeleteDirectoryOption.DeleteAllContents)
             Next Verzeichnisse
         Catch

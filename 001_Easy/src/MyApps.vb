@@ -88,9 +88,12 @@ Public Class MyApps
                     IgnorEnter = True
                     WortEingabe.ShowDialog()
                     EingabeES = EingabeES.Trim
-                    If Not EingabeES.EndsWith(".memos") Then EingabeES += ".memos"
-                    My.Computer.FileSystem.WriteAllText(PpVerschiedenes & EingabeES, "", False)
-                    LstMemos.Items.Add(EingabeES)
+                    If EingabeES <> "" And Not EingabeES.EndsWith(".memos") Then EingabeES += ".memos"
+                    ' A cancelled name creates nothing; an existing memo file keeps its memos.
+                    If EingabeES <> "" AndAlso Not My.Computer.FileSystem.FileExists(PpVerschiedenes & EingabeES) Then
+                        My.Computer.FileSystem.WriteAllText(PpVerschiedenes & EingabeES, "", False)
+                        LstMemos.Items.Add(EingabeES)
+                    End If
                     LstMemos.Focus()
                 Else
                     MemoDatei = PpVerschiedenes & LstMemos.SelectedItem.ToString

@@ -164,7 +164,7 @@ Endlose:
                         End If
                         If IgnorGroßKlein Then SText = SText.ToLower()
                         TrefferFeldOffset = InStr(SText, SuchWort)
-                        If TrefferFeldOffset > 0 Then
+                        If TrefferFeldOffset > 0 And (FeldbezogenJa = False Or Abfeld = MerkDirAktuellenFeldIndex) Then
                             TrefferFeld = Abfeld
                             Exit For
                         End If

@@ -1285,6 +1285,7 @@ Weitermachen:
             PGeändert = False
         Catch
             Prompt = "Das Speichern der PRX-Datei" & IstNichtMöglich & vbCrLf & "Kompilierung fehlgeschlagen!"
+            mld.ShowDialog()
         End Try
 
     End Sub

@@ -290,9 +290,13 @@ enr:
                             Else
                                 If Ausgeschnitten Then
                                     If LöschOderMoveDatei Then
-                                        ' Deletion is done by moving the file into PppPapierkorb,
-                                        ' overwriting any file of the same name.
-                                        My.Computer.FileSystem.MoveFile(dat, PppPapierkorb & My.Computer.FileSystem.GetFileInfo(dat).Name, True)
+                                        ' Deletion is done by moving the file into PppPapierkorb. A file
+                                        ' of the same name there stays; the new one gets "Kopie von ".
+                                        Dim Ziel As String = PppPapierkorb & My.Computer.FileSystem.GetFileInfo(dat).Name
+                                        While IO.File.Exists(Ziel)
+                                            Ziel = PppPapierkorb & DateiEinfügen.KopieVon & Ziel.Substring(PppPapierkorb.Length)
+                                        End While
+                                        My.Computer.FileSystem.MoveFile(dat, Ziel, True)
                                         CountES += 1
                                     Else
                                         My.Computer.FileSystem.MoveFile(dat, NichtSieSelbst(dat, AktPfad & My.Computer.FileSystem.GetFileInfo(dat).Name), True)

@@ -231,12 +231,15 @@ Public Class openquick
                 End Try
                 GibtsNochMehrOrdner()
                 ' Exactly one folder matches the typed prefix. It is opened directly if it has no
-                ' subfolders; otherwise the path continues into it.
+                ' subfolders; otherwise, or when it can't be read, the path continues into it.
                 If MehrOrdner = 1 Then
-                    If .GetDirectories(rtf.Text).Count = 0 Then
-                        RausHier()
-                        Exit Sub
-                    End If
+                    Try
+                        If .GetDirectories(rtf.Text).Count = 0 Then
+                            RausHier()
+                            Exit Sub
+                        End If
+                    Catch
+                    End Try
                     rtf.Text &= "\"
                     rtf.SelectionStart = rtf.Text.Length
                     Xk()
