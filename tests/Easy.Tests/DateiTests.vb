@@ -156,9 +156,13 @@ Public Class DateiTests
                    Assert.Contains("b.txt", eig)
                    Assert.Contains("12 Bytes", eig)
                    Assert.Contains(IO.File.GetCreationTime(z & "b.txt").ToString("dd.MM.yyyy"), eig)
+                   ' A b.txt already in the recycle bin stays; the deleted one comes beside it.
+                   IO.File.WriteAllText(Module1.PppPapierkorb & "b.txt", "alt")
+                   IO.File.Delete(Module1.PppPapierkorb & "Kopie von b.txt")
                    Ui.Antwort = DialogResult.Yes : Taste(d.Lsv, Keys.Delete)
                    Assert.False(IO.File.Exists(z & "b.txt"))
-                   Assert.True(IO.File.Exists(Module1.PppPapierkorb & "b.txt"))
+                   Assert.Equal("alt", IO.File.ReadAllText(Module1.PppPapierkorb & "b.txt"))
+                   Assert.Equal("Inhalt a.txt", IO.File.ReadAllText(Module1.PppPapierkorb & "Kopie von b.txt"))
                    d.Close()
                End Sub)
     End Sub

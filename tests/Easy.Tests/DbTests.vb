@@ -118,6 +118,18 @@ Public Class DbTests
                    Ui.Eingabe = "weg"
                    Taste(f, Keys.Control Or Keys.F)
                    Assert.Equal(f.RDS.GetFirstCharIndexFromLine(4) + 26, f.RDS.SelectionStart)
+                   ' Field-bound: a hit in the caret's field (Mail) counts though an earlier field (Vorname) holds the word too.
+                   f.RDS.Select(f.RDS.GetFirstCharIndexFromLine(10) + 20, 0)
+                   Rufe(f, "RDS_KeyUp", f.RDS, New KeyEventArgs(Keys.Up))
+                   Module1.FeldbezogenJa = True
+                   Ui.Eingabe = "max"
+                   Try
+                       Taste(f, Keys.Control Or Keys.F)
+                   Finally
+                       Module1.FeldbezogenJa = False
+                   End Try
+                   Assert.Contains("Mustermann", f.RDS.Text)
+                   Taste(f, Keys.F10)
                    ' A block deleted inside a field leaves nothing selected: the next key goes in at the caret.
                    Module1.FormenAnschließen(Nothing, EventArgs.Empty)
                    f.RDS.Select(20, 0)
@@ -234,6 +246,17 @@ Public Class DbTests
                    Menü(f, "CMX_ItemClicked", "FeldAnalyseC")
                    Assert.Contains("Feldanalyse für das Feld Zuname", Ui.Gezeigt.Last)
                    Assert.Contains("verschiedene Einträge: 2", Ui.Gezeigt.Last)
+                   ' A .prx that can't be written is reported.
+                   Dim prx = Module1.PpDaten & "dbtest.daten.prx"
+                   File.Delete(prx)
+                   Directory.CreateDirectory(prx)
+                   Try
+                       Ui.Gezeigt.Clear()
+                       Rufe(f, "Kompilieren")
+                       Assert.Contains("Das Speichern der PRX-Datei", String.Join("|", Ui.Gezeigt))
+                   Finally
+                       Directory.Delete(prx)
+                   End Try
                    Zu(f)
                End Sub)
     End Sub

@@ -526,6 +526,17 @@ Public Class HauptfensterTests
                        Assert.Equal(" neue Memodatei anlegen", m.LstMemos.Items(0))
                        Rufe(m, "LstMemos_KeyDown", m.LstMemos, New KeyEventArgs(Keys.Enter))
                        Assert.True(File.Exists(neu))
+                       ' The same name again keeps the file's memos and lists it once; a cancelled name makes no file.
+                       File.WriteAllText(neu, "Brot kaufen")
+                       m.LstMemos.SelectedIndex = 0
+                       Rufe(m, "LstMemos_KeyDown", m.LstMemos, New KeyEventArgs(Keys.Enter))
+                       Assert.Equal("Brot kaufen", File.ReadAllText(neu))
+                       Assert.Single(m.LstMemos.Items.Cast(Of String).Where(Function(x) x = "hauptfenstertest.memos"))
+                       Ui.Antwort = DialogResult.Cancel
+                       m.LstMemos.SelectedIndex = 0
+                       Rufe(m, "LstMemos_KeyDown", m.LstMemos, New KeyEventArgs(Keys.Enter))
+                       Ui.Antwort = DialogResult.OK
+                       Assert.False(File.Exists(Module1.PpVerschiedenes & ".memos"))
                        m.LstMemos.SelectedItem = "hauptfenstertest.memos"
                        Rufe(m, "LstMemos_KeyDown", m.LstMemos, New KeyEventArgs(Keys.Enter))
                        Assert.False(m.Visible)

@@ -372,9 +372,14 @@ Public Class MailTests
                        For Each x In t : Eml(x) : Next
                        Dim m = MailsÖffnen()
                        Assert.StartsWith("Posteingang" & ChrW(7), m.lsvOrdner.SelectedItems(0).Text)
+                       ' A folder in it that holds only a folder with files is not empty: it stays.
+                       Directory.CreateDirectory(Module1.PpMPostEingang & b & "\b")
+                       File.WriteAllText(Module1.PpMPostEingang & b & "\b\x.txt", "x")
                        OrdnerÖffnen(m, "Posteingang")
                        Assert.Equal(t, m.LsvMails.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text).Where(Function(x) t.Contains(x)))
+                       Assert.True(File.Exists(Module1.PpMPostEingang & b & "\b\x.txt"))
                    Finally
+                       If Directory.Exists(Module1.PpMPostEingang & b) Then Directory.Delete(Module1.PpMPostEingang & b, True)
                        Schließen(t.Select(Function(x) Module1.PpMPostEingang & x & ".emlu").ToArray)
                    End Try
                End Sub)
