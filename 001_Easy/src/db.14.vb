@@ -164,13 +164,12 @@ Endlose:
                         End If
                         If IgnorGroßKlein Then SText = SText.ToLower()
                         TrefferFeldOffset = InStr(SText, SuchWort)
+                        ' With field-bound search, only a hit in the field the cursor was on counts.
                         If TrefferFeldOffset > 0 And (FeldbezogenJa = False Or Abfeld = MerkDirAktuellenFeldIndex) Then
                             TrefferFeld = Abfeld
                             Exit For
                         End If
                     Next Abfeld
-                    ' With field-bound search, only a hit in the field the cursor was on counts.
-                    If FeldbezogenJa And TrefferFeld <> MerkDirAktuellenFeldIndex Then TrefferFeld = -1
                     If TrefferFeld <> -1 Then
                         GibtsDieDsn(Dsn(CInt(R)))
                         If DsnVorhanden = True Then ' Solange im Suchstring noch Treffer vorkommen
