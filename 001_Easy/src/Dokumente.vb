@@ -1455,7 +1455,7 @@ ho:
             EingabeES = EingabeES.Trim
             If EingabeES.Length > 0 Then
                 ' The number entered is a DSN, not a position.
-                GibtsDieDsn(CInt(EingabeES))
+                GibtsDieDsn(CInt(Val(EingabeES)))
                 If DsnVorhanden Then
                     If VCount = -1 Then VCount = 0
                     VerlaufOffset(VCount) = Rtf.SelectionStart
@@ -1493,10 +1493,11 @@ ho:
         End If
     End Sub
     ''' <summary>
-    ''' Creation is refused beyond 64,998 documents.
+    ''' Creation is refused beyond 63,998 documents, so that the new one still leaves dm the
+    ''' empty slot that DmLaden's last read needs.
     ''' </summary>
     Private Sub NeuesDMAnlegen()
-        If Total > 64998 Then
+        If Total > 63998 Then
             If WarnTonI = 1 Then Form1.Snd("janein.wav")
             Prompt = "In dieser DM können keine neuen Dokumente mehr angelegt werden!"
             mld.ShowDialog()

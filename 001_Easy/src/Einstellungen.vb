@@ -237,9 +237,9 @@ Partial Public Class einstellungen
             Case Keys.Control Or Keys.Shift Or Keys.L
                 Process.Start(LautstärkeProgramm)
             Case Keys.Escape
-                ' This only sets DialogResult. Unlike the cancel button it does not call
-                ' LadeVoreinstellungen, so values toggled in this session stay in the globals
-                ' unsaved.
+                ' As with the cancel button, LadeVoreinstellungen drops the values toggled in this
+                ' session and not saved.
+                LadeVoreinstellungen()
                 DialogResult = System.Windows.Forms.DialogResult.Cancel
         End Select
     End Sub
@@ -465,7 +465,7 @@ Partial Public Class einstellungen
                 StartInfoI.ToString & vbTab & BASoundI.ToString & vbTab & BESoundI.ToString & vbTab & GeburtstagI.ToString & vbTab & DateiMarkierungI.ToString & vbTab & MailRegelnI.ToString & vbTab & RandTonI.ToString & vbTab & BootMarkI.ToString & vbTab & LBAnfordernI.ToString & vbTab & LBSendenI.ToString & vbTab & HalbStundeI.ToString & vbTab & StundeI.ToString & vbTab &
                 FestplatteZuKleinI.ToString & vbTab & Aufrüsten.ToString & vbTab & AnsageHalbI.ToString & vbTab & AnsageVollI.ToString & vbTab & SeitenAnsageI.ToString & vbTab & SprechblasenI.ToString & vbTab &
                 OKAKomma & vbTab & OKASemikolon & vbTab & OKAPunkt & vbTab & OkaUnterStrich & vbTab & OkaBindestrich & vbTab & OkaKlammerZu & vbTab & OkaKlammerAuf & vbTab &
-               AWSignatur & vbTab & RskHotkeySound.ToString & vbTab & BrlZeileI.ToString & vbTab & BrlSeiteI.ToString & vbTab & BrlSchnittStelle & vbTab & BzbI.ToString & vbTab & NamenstagI.ToString & vbTab & GuterStilI.ToString & vbTab & SpruchI.ToString & vbTab & SilbTrennI.ToString & vbTab & UpdatecheckI.ToString & vbTab & RspOhneGroßschreibungI.ToString & vbTab & NotizI.ToString & vbTab & KalenderOnlineI.ToString & vbTab & NotizenOnlineI.ToString & vbTab & KontakteOnlineI.ToString & vbTab & GefüllteMailOrdnerI.ToString & vbTab & NotifyI.ToString & vbTab & NotizenOhneRSPI.ToString & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab
+               AWSignatur.Replace(vbTab, " ") & vbTab & RskHotkeySound.ToString & vbTab & BrlZeileI.ToString & vbTab & BrlSeiteI.ToString & vbTab & BrlSchnittStelle & vbTab & BzbI.ToString & vbTab & NamenstagI.ToString & vbTab & GuterStilI.ToString & vbTab & SpruchI.ToString & vbTab & SilbTrennI.ToString & vbTab & UpdatecheckI.ToString & vbTab & RspOhneGroßschreibungI.ToString & vbTab & NotizI.ToString & vbTab & KalenderOnlineI.ToString & vbTab & NotizenOnlineI.ToString & vbTab & KontakteOnlineI.ToString & vbTab & GefüllteMailOrdnerI.ToString & vbTab & NotifyI.ToString & vbTab & NotizenOhneRSPI.ToString & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab
         ' Append is False, so the whole file is replaced and nothing of its previous content is
         ' kept.
         My.Computer.FileSystem.WriteAllText(Ppp & "Easys.ini", inhalt, False)

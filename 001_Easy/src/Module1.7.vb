@@ -105,6 +105,8 @@ Partial Module Module1
         KompletterHeader = datbr.ReadBytes(44)
         treamw.Write(KompletterHeader, 0, 44)
 
+        ' Finally closes both files on every way out, so neither stays locked.
+        Try
         Select Case BitPerSample
             Case 8
                 TempByte = 255
@@ -181,7 +183,14 @@ Partial Module Module1
                 datbw.Close()
                 datstr.Close()
                 treamw.Close()
+            Case Else
+                ' Other sample sizes, such as 24 bits, are not handled and the file stays as it is.
+                Exit Sub
         End Select
+        Finally
+            datbr.Close()
+            datbw.Close()
+        End Try
         Application.DoEvents()
         FileCopy(DataWav, mvd)
         Kill(Ppp & "vxjj7")

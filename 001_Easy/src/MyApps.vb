@@ -247,14 +247,15 @@ Public Class MyApps
 
     Private Sub rtf_KeyDown(sender As Object, e As KeyEventArgs) Handles rtf.KeyDown
         ' This is the caret column on its line, counted from 1. From column 81 on, a line feed is
-        ' inserted after the last space anywhere before the caret, e.g. typing at column 85 moves
-        ' the current word to a new line. With no space before the caret at all, LastIndexOf gives
-        ' -1 and the break goes to index 0.
+        ' inserted after the last space before the caret on that line, e.g. typing at column 85
+        ' moves the current word to a new line. With no space on the line, the break goes to the
+        ' caret.
         Dim AnzahlZeichen As Integer = (rtf.SelectionStart - rtf.GetFirstCharIndexOfCurrentLine) + 1
         If AnzahlZeichen > 80 Then
             Dim SaveStart = rtf.SelectionStart
             Dim tL1 As String = rtf.Text.Substring(0, SaveStart)
-            Dim tI1 As Integer = tL1.LastIndexOf(" ") + 1
+            Dim tI1 As Integer = tL1.LastIndexOf(" ", SaveStart - 1, AnzahlZeichen - 1) + 1
+            If tI1 = 0 Then tI1 = SaveStart
             rtf.Text = rtf.Text.Insert(tI1, vbLf)
             ' The +1 is needed because the inserted line feed lies before the caret.
             rtf.SelectionStart = SaveStart + 1

@@ -424,11 +424,12 @@ w:
         Dim ld As Integer = 0
         Dim rab As Integer = rtf.SelectionStart - rtf.GetFirstCharIndexOfCurrentLine() + 1
         ' rab is the 1-based column. Past column 80, a line feed goes in after the last ordinary
-        ' space before the caret, and the caret moves one to the right to stay on the same
-        ' character.
+        ' space before the caret on that line, or at the caret if the line has none, and the caret
+        ' moves one to the right to stay on the same character.
         If rab > 80 Then
             Dim t As Integer = rtf.SelectionStart
-            Dim s As Integer = rtf.Text.Substring(0, t).LastIndexOf(" ") + 1
+            Dim s As Integer = rtf.Text.Substring(0, t).LastIndexOf(" ", t - 1, rab - 1) + 1
+            If s = 0 Then s = t
             rtf.Text = rtf.Text.Insert(s, vbLf)
             rtf.SelectionStart = t + 1
         End If
