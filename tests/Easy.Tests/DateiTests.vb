@@ -62,8 +62,8 @@ Public Class DateiTests
         End While
     End Sub
 
-    Private Shared Sub Ton(datei As String)
-        Process.Start("ffmpeg", "-loglevel error -y -f lavfi -i sine=duration=2 """ & datei.Replace("\", "/") & """").WaitForExit()
+    Private Shared Sub Ton(datei As String, Optional format As String = "")
+        Process.Start("ffmpeg", "-loglevel error -y -f lavfi -i sine=duration=2 " & format & """" & datei.Replace("\", "/") & """").WaitForExit()
     End Sub
 
     Private Shared Sub Bild(datei As String, farbe As Color)
@@ -292,6 +292,8 @@ Public Class DateiTests
         Dim o = Ordner()
         Bild(o & "bild.png", Color.Red)
         Ton(o & "ton.wav")
+        Ton(o & "ton24.wav", "-c:a pcm_s24le ")
+        Dim ton24 = IO.File.ReadAllBytes(o & "ton24.wav")
         Ui.Run(Sub()
                    Ui.Starte()
                    For Each t In {New String() {"bild.png", "PngNachPdfC", "bild.png.pdf"}, New String() {"ton.wav", "WavNachMp3", "ton.mp3"}}
@@ -303,6 +305,14 @@ Public Class DateiTests
                        Assert.True(IO.File.Exists(o & t(2)), t(2))
                        d.Close()
                    Next
+                   ' Maximising leaves a 24-bit wave, whose samples it doesn't handle, as it was.
+                   Dim d3 = Liste(o, "ton24.wav")
+                   Taste(d3.Lsv, Keys.Alt Or Keys.K)
+                   Menü(d3, "CmKonv_ItemClicked", d3.CmKonv, Konstante("WavMaxC"))
+                   Warten(Function() Not d3.BgDos.IsBusy)
+                   Ui.Warte(500)
+                   Assert.Equal(ton24, IO.File.ReadAllBytes(o & "ton24.wav"))
+                   d3.Close()
                    ' A list line without a date makes the worker throw: the message shows the error and the count, not an empty text.
                    IO.File.WriteAllText(Module1.ppEditor & "Dateiliste.txt", "bild.png ohne Datumsangabe")
                    Dim d2 = Liste(o, "bild.png")

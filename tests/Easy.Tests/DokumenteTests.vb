@@ -96,6 +96,12 @@ Public Class DokumenteTests
                        Assert.True(f.Visible)
                        Taste(f, Keys.F12)
                        Assert.Equal("Einkaufsliste", f.Rtf.Text)
+                       ' F6 with a document number that isn't a number stays; with a number it shows that document.
+                       Antworten("abc", "1")
+                       Taste(f, Keys.F6)
+                       Assert.Equal("Einkaufsliste", f.Rtf.Text)
+                       Taste(f, Keys.F6)
+                       Assert.StartsWith("Brief an die Stadtwerke", f.Rtf.Text)
                    Finally
                        Zu(f)
                    End Try
@@ -178,6 +184,21 @@ Public Class DokumenteTests
                        Antworten("01.04.2024")
                        Taste(f, Keys.F Or Keys.Control)
                        Assert.Equal("01.04.2024 Zahnarzt", f.Rtf.Text)
+                   Finally
+                       Zu(f)
+                   End Try
+               End Sub)
+    End Sub
+
+    ' A folder of 63,999 documents takes no new one, so it still opens: loading needs one free slot of 64,000.
+    <Fact>
+    Public Sub VolleMappeNimmtKeinNeuesDokument()
+        Ui.Run(Sub()
+                   Dim f = Öffne("voll.esd", Enumerable.Range(1, 63999).Select(Function(i) "Dokument " & i & Chr(6) & i).ToArray())
+                   Try
+                       Taste(f, Keys.N Or Keys.Control)
+                       Assert.Equal("In dieser DM können keine neuen Dokumente mehr angelegt werden!", Ui.Gezeigt.Last)
+                       Assert.Equal(64000, File.ReadAllLines(Pfad("voll.esd")).Length)
                    Finally
                        Zu(f)
                    End Try

@@ -431,7 +431,7 @@ Public Class EditorTests
         Ui.Run(Sub()
                    Dim t = Öffne("j21.txt", "x")
                    Dim heute = Now.ToShortDateString
-                   Dim markiert As Integer = -1
+                   Dim markiert As Integer = -1, umbruch As Boolean
                    Ui.Vorher = Function(d As Form) As Boolean
                                    If TypeOf d IsNot notizen Then Return False
                                    Dim n = CType(d, notizen)
@@ -441,6 +441,12 @@ Public Class EditorTests
                                    Taste(n, Keys.F5)
                                    markiert = n.rtf.SelectionLength
                                    n.rtf.Text = n.rtf.Text.Insert(n.rtf.SelectionStart, "Zahnarzt J21")
+                                   ' Past column 80 a line without a space breaks at the caret; the lines above stay.
+                                   Dim vor = n.rtf.Text & vbLf & New String("y"c, 80)
+                                   n.rtf.Text = vor
+                                   n.rtf.SelectionStart = vor.Length
+                                   Taste(n, Keys.Y)
+                                   umbruch = n.rtf.Text = vor & vbLf
                                    Taste(n, Keys.Control Or Keys.S)
                                    Return True
                                End Function
@@ -448,6 +454,7 @@ Public Class EditorTests
                    Dim s = File.ReadAllText(Module1.NotizenDatei)
                    Assert.Matches("## " & heute & " [0-9:]{8}" & vbLf & "Zahnarzt J21", s)
                    Assert.Equal(0, markiert)
+                   Assert.True(umbruch)
                    Schließe()
                End Sub)
     End Sub

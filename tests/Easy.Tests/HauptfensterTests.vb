@@ -209,6 +209,12 @@ Public Class HauptfensterTests
                            Try
                                Dim k = Knoten(e.Tv.Nodes, " Autom. Wortumbruch ")
                                e.Tv.SelectedNode = k
+                               ' Escape drops a change that wasn't saved, as the cancel button does.
+                               Dim vorher = Module1.BreiteImText
+                               Ui.Eingabe = "123"
+                               Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
+                               Rufe(e, "einstellungen_KeyDown", e, New KeyEventArgs(Keys.Escape))
+                               Assert.Equal(vorher, Module1.BreiteImText)
                                Ui.Eingabe = "100"
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                                Assert.Equal(" Autom. Wortumbruch 100", k.Text)
@@ -220,8 +226,9 @@ Public Class HauptfensterTests
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                                Assert.Equal("Das angegebene Netzwerkgerät ist nicht verfügbar!", Ui.Gezeigt.Last)
                                Assert.Equal(alt, o.Text)
-                               ' The reply signature editor left with cancel keeps the signature, which Enter then saves.
-                               Module1.AWSignatur = "Gruß Hans"
+                               ' The reply signature editor left with cancel keeps the signature, which Enter then saves,
+                               ' a tab in it as a space, so the fields after it keep their places.
+                               Module1.AWSignatur = "Gruß" & vbTab & "Hans"
                                e.Tv.SelectedNode = Knoten(e.Tv.Nodes, "Antwort- und Weiterleitungsdesigner")
                                Rufe(e, "Tv_KeyPress", e.Tv, New KeyPressEventArgs(" "c))
                                e.Rtf.Text = "Tschüss"
@@ -559,6 +566,12 @@ Public Class HauptfensterTests
                        m.rtf.Text = "Zahnarzt" & vbLf & "Apotheke"
                        Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.Control Or Keys.S))
                        Assert.Equal({"Apotheke", "Zahnarzt"}, File.ReadAllLines(Module1.MemoDatei))
+                       ' Past column 80 a memo without a space breaks at the caret; the lines above stay.
+                       Dim vor = "Zahnarzt am Montag" & vbLf & New String("i"c, 80)
+                       m.rtf.Text = vor
+                       m.rtf.SelectionStart = vor.Length
+                       Rufe(m, "rtf_KeyDown", m.rtf, New KeyEventArgs(Keys.I))
+                       Assert.Equal(vor & vbLf, m.rtf.Text)
                    Finally
                        m.Close()
                        File.Delete(Module1.MemoDatei)
